@@ -1,0 +1,189 @@
+Imports System.Windows.Forms
+Imports SharpDX.Direct3D11
+Imports System.Drawing
+
+
+Namespace DX11.Graphics
+
+    Partial Public Class UnShaddedNormalAreas
+        Implements ICloneable
+        Implements IDisposable
+
+        'Declare what we need
+        Public Structure ModelFormat
+            ''' <summary>
+            ''' Normal components follow the position; the vertex buffer layout must match
+            ''' ColorNormalShader.Vertex.
+            ''' </summary>
+            Public x As Single, y As Single, z As Single
+            Public nx As Single, ny As Single, nz As Single
+            Public clr As SharpDX.Color4
+        End Structure
+
+        Private m_VertexBuffer As Buffer
+        Private m_IndexBuffer As Buffer
+        Private m_VertexCount As Integer
+        Private m_IndexCount As Integer
+        Private m_ModelObject As ModelFormat()
+
+        Private Property VertexBuffer As Buffer
+            Get
+                Return m_VertexBuffer
+            End Get
+            Set(value As Buffer)
+                m_VertexBuffer = value
+            End Set
+        End Property
+
+        Private Property IndexBuffer As Buffer
+            Get
+                Return m_IndexBuffer
+            End Get
+            Set(value As Buffer)
+                m_IndexBuffer = value
+            End Set
+        End Property
+
+        Friend Property VertexCount As Integer
+            Get
+                Return m_VertexCount
+            End Get
+            Set(value As Integer)
+                m_VertexCount = value
+            End Set
+        End Property
+
+        Public Property IndexCount As Integer
+            Get
+                Return m_IndexCount
+            End Get
+            Private Set(value As Integer)
+                m_IndexCount = value
+            End Set
+        End Property
+
+        Public Property ModelObject As ModelFormat()
+            Get
+                Return m_ModelObject
+            End Get
+            Private Set(value As ModelFormat())
+                m_ModelObject = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' One vertex and one index per array element. A null array makes UBound throw before
+        ''' buffers are made.
+        ''' </summary>
+        Public Function Initialize(device As Device, inModel As ModelFormat(), textureFileName As String, inBMP As Bitmap) As Boolean
+
+            'Store model
+            ModelObject = inModel
+            ' UBound is the last index: 9 elements give 8 + 1 = 9 vertices, an empty array gives
+            ' 0.
+            VertexCount = UBound(inModel) + 1
+            ' As a triangle list, 9 indices draw 3 triangles.
+            IndexCount = VertexCount
+
+            'Initializse Buffers
+            If Not InitializeBuffers(device) Then Return False
+
+            'Load the texture for this particular model...
+            Return LoadTexture(device, textureFileName, inBMP)
+
+
+        End Function
+
+
+        Public Function Initialize(device As Device, modelFormatFilename As String, textureFileName As String) As Boolean
+
+            'Defunct
+            If Not LoadModel(modelFormatFilename) Then Return False
+
+            'Initializse Buffers
+            If Not InitializeBuffers(device) Then Return False
+
+            'Load the texture for this particular model...
+            Return LoadTexture(device, textureFileName, Nothing)
+
+        End Function
+
+
+        ''' <summary>
+        ''' Always returns True, so only model loading and buffer creation can make Initialize fail.
+        ''' </summary>
+        Private Shadows Function LoadTexture(device As Device, textureFileName As String, inBMP As Bitmap) As Boolean
+
+            textureFileName = DX11.System.SystemConfiguration.DataFilePath & textureFileName
+
+            Return True
+        End Function
+
+
+        Public Sub Shutdown()
+            ' Buffers are disposed and nulled first; the null checks make a second call harmless.
+            ShutdownBuffers()
+            ReleaseModel()
+        End Sub
+
+        Private Sub ReleaseModel()
+            ModelObject = Nothing
+        End Sub
+
+        ''' <summary>
+        ''' Binds buffers and topology only; no draw call is made here.
+        ''' </summary>
+        Public Sub Render(deviceContext As DeviceContext)
+
+            RenderBuffers(deviceContext)
+        End Sub
+
+
+        Private Sub ShutdownBuffers()
+
+            If Not (IndexBuffer Is Nothing) Then
+                IndexBuffer.Dispose()
+                IndexBuffer = Nothing
+            End If
+
+            'Release the vertex buffer
+            If Not (VertexBuffer Is Nothing) Then
+                VertexBuffer.Dispose()
+                VertexBuffer = Nothing
+            End If
+        End Sub
+
+
+        Private Sub RenderBuffers(deviceContext As DeviceContext)
+
+            ' Stride is the size of ColorNormalShader.Vertex; data in another layout would be read
+            ' misaligned.
+            deviceContext.InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(VertexBuffer, SharpDX.Utilities.SizeOf(Of ColorNormalShader.Vertex)(), 0))
+
+            ' 32-bit unsigned indices, four bytes each.
+            deviceContext.InputAssembler.SetIndexBuffer(IndexBuffer, SharpDX.DXGI.Format.R32_UInt, 0)
+
+            deviceContext.InputAssembler.PrimitiveTopology = SharpDX.Direct3D.PrimitiveTopology.TriangleList
+        End Sub
+
+        Public Shadows Function Clone() As Object Implements ICloneable.Clone
+
+            ' Shallow copy: buffers and the model array are shared with the clone, so disposing
+            ' either one disposes both sets.
+            Return MemberwiseClone()
+
+        End Function
+
+        ''' <summary>
+        ''' Standard Dispose function with some concrete disposables
+        ''' </summary>
+        Public Shadows Sub Dispose() Implements IDisposable.Dispose
+
+            ' References are not cleared here, unlike Shutdown.
+            If m_VertexBuffer IsNot Nothing Then m_VertexBuffer.Dispose()
+            If m_IndexBuffer IsNot Nothing Then m_IndexBuffer.Dispose()
+
+        End Sub
+
+    End Class
+End Namespace

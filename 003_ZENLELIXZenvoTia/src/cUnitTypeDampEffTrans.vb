@@ -1,0 +1,155 @@
+Partial Friend Class cUnitTypeDampEffTrans
+    Inherits cUnitTypeBase
+
+    ''' <summary>
+    ''' Translational effective damping, labelled as force-seconds per length. Length sits in
+    ''' the denominator, the opposite of the rotational type.
+    ''' </summary>
+    Friend Overrides Function DisplayUnitType() As cDisplayUnit.eType
+        Return cDisplayUnit.eType.DampEffTrans
+    End Function
+
+    ''' <summary>
+    ''' This is the force ratio divided by the length ratio. The parentheses matter: VB
+    ''' evaluates / from left to right, so without them the base length factor would divide the
+    ''' result instead of multiplying it. Example: a force ratio of 2 and a length ratio of 3
+    ''' give 2/3, about 0.667.
+    ''' </summary>
+    Friend Overrides Function ConversionFactor(ByVal displayUnit As cDisplayUnit, ByVal units As cUnits, ByVal baseLengthUnits As ZenvoTia.cUnits.eLength, ByVal baseForceUnits As ZenvoTia.cUnits.eForce, ByVal baseTemperatureUnits As ZenvoTia.cUnits.eTemperature) As Double
+
+        Return cUnits.Factor.Force(units.Force) / cUnits.Factor.Force(baseForceUnits) _
+               / (cUnits.Factor.Length(units.Length) / cUnits.Factor.Length(baseLengthUnits))
+
+    End Function
+
+    ''' <summary>
+    ''' lb, N and kgf give 2 places for every listed length. kip, kN and tonf share one
+    ''' length-dependent table. Any force or length not listed falls back to
+    ''' DefaultNumberDecimalPlacesElse.
+    ''' </summary>
+    Friend Overrides Function DefaultNumberDecimalPlaces(ByVal displayUnit As cDisplayUnit) As Integer
+
+        Select Case displayUnit.Force
+            Case cUnits.eForce.lb
+                Select Case displayUnit.Length
+                    Case cUnits.eLength.inch : Return 2
+                    Case cUnits.eLength.ft : Return 2
+                    Case cUnits.eLength.micron : Return 2
+                    Case cUnits.eLength.mm : Return 2
+                    Case cUnits.eLength.cm : Return 2
+                    Case cUnits.eLength.m : Return 2
+                    Case Else : Return Me.DefaultNumberDecimalPlacesElse
+                End Select
+
+            ' Micron and mm take the most places (5) and ft and m the fewest (3), the reverse
+            ' of the rotational type. With length in the denominator, a value per mm is 1/1000
+            ' of the same value per m.
+            Case cUnits.eForce.kip
+                Select Case displayUnit.Length
+                    Case cUnits.eLength.inch : Return 4
+                    Case cUnits.eLength.ft : Return 3
+                    Case cUnits.eLength.micron : Return 5
+                    Case cUnits.eLength.mm : Return 5
+                    Case cUnits.eLength.cm : Return 4
+                    Case cUnits.eLength.m : Return 3
+                    Case Else : Return Me.DefaultNumberDecimalPlacesElse
+                End Select
+
+            Case cUnits.eForce.N
+                Select Case displayUnit.Length
+                    Case cUnits.eLength.inch : Return 2
+                    Case cUnits.eLength.ft : Return 2
+                    Case cUnits.eLength.micron : Return 2
+                    Case cUnits.eLength.mm : Return 2
+                    Case cUnits.eLength.cm : Return 2
+                    Case cUnits.eLength.m : Return 2
+                    Case Else : Return Me.DefaultNumberDecimalPlacesElse
+                End Select
+
+            Case cUnits.eForce.kN
+                Select Case displayUnit.Length
+                    Case cUnits.eLength.inch : Return 4
+                    Case cUnits.eLength.ft : Return 3
+                    Case cUnits.eLength.micron : Return 5
+                    Case cUnits.eLength.mm : Return 5
+                    Case cUnits.eLength.cm : Return 4
+                    Case cUnits.eLength.m : Return 3
+                    Case Else : Return Me.DefaultNumberDecimalPlacesElse
+                End Select
+
+            Case cUnits.eForce.kgf
+                Select Case displayUnit.Length
+                    Case cUnits.eLength.inch : Return 2
+                    Case cUnits.eLength.ft : Return 2
+                    Case cUnits.eLength.micron : Return 2
+                    Case cUnits.eLength.mm : Return 2
+                    Case cUnits.eLength.cm : Return 2
+                    Case cUnits.eLength.m : Return 2
+                    Case Else : Return Me.DefaultNumberDecimalPlacesElse
+                End Select
+
+            Case cUnits.eForce.tonf
+                Select Case displayUnit.Length
+                    Case cUnits.eLength.inch : Return 4
+                    Case cUnits.eLength.ft : Return 3
+                    Case cUnits.eLength.micron : Return 5
+                    Case cUnits.eLength.mm : Return 5
+                    Case cUnits.eLength.cm : Return 4
+                    Case cUnits.eLength.m : Return 3
+                    Case Else : Return Me.DefaultNumberDecimalPlacesElse
+                End Select
+            Case Else
+                Return Me.DefaultNumberDecimalPlacesElse
+        End Select
+
+    End Function
+
+    ''' <summary>
+    ''' One significant figure for every unit pair, whatever the display unit.
+    ''' </summary>
+    Friend Overrides Function DefaultNumberSignificantFigures(ByVal displayUnit As cDisplayUnit) As Integer
+        Return 1
+    End Function
+
+    ''' <summary>
+    ''' No tolerance is set per unit here. It comes from the base helper for the same display
+    ''' unit.
+    ''' </summary>
+    Friend Overrides Function DefaultZeroTolerance(ByVal displayUnit As cDisplayUnit) As Double
+        Return Me.GetDefaultZeroToleranceFromDecimalPlaces(displayUnit)
+    End Function
+
+    ''' <summary>
+    ''' The label has length to the first power. The single division by the length ratio in
+    ''' ConversionFactor has to stay in step with it.
+    ''' </summary>
+    Friend Overrides Function Name(ByVal lengthUnit As cUnits.eLength, ByVal forceUnit As cUnits.eForce, ByVal temperatureUnit As cUnits.eTemperature, Optional ByVal lengthUnitSpecial As cDisplayUnit.eLengthSpecial = cDisplayUnit.eLengthSpecial.NotApplicable, Optional ByVal specialUnitName As Integer = 0, Optional ByVal suppressUnitlessText As Boolean = False) As String
+        Return cDisplayUnit.UnitsItemName.Force(forceUnit) + "-s/" + cDisplayUnit.UnitsItemName.Length(lengthUnit)
+    End Function
+
+    Friend Overrides Sub SetDefaultUnits(ByVal displayUnit As cDisplayUnit, ByVal defaultUnitsType As cDisplayUnit.eDefaultUnitsSetType, Optional ByVal length As cUnits.eLength = cUnits.eLength.NotApplicable, Optional ByVal force As cUnits.eForce = cUnits.eForce.NotApplicable, Optional ByVal temperature As cUnits.eTemperature = cUnits.eTemperature.NotApplicable, Optional ByVal lengthSpecial As cDisplayUnit.eLengthSpecial = cDisplayUnit.eLengthSpecial.NotApplicable)
+
+        ' Consistent keeps any length or force the caller passed and fills only NotApplicable
+        ' ones from the display unit's defaults. The named sets below overwrite both. An
+        ' unlisted set type passes the arguments through unchanged, NotApplicable included.
+        Select Case defaultUnitsType
+            Case cDisplayUnit.eDefaultUnitsSetType.Consistent
+                If length = cUnits.eLength.NotApplicable Then length = displayUnit.DefaultLengthUnit()
+                If force = cUnits.eForce.NotApplicable Then force = displayUnit.DefaultForceUnit()
+
+            Case cDisplayUnit.eDefaultUnitsSetType.USCustomary
+                length = cUnits.eLength.inch : force = cUnits.eForce.kip
+            Case cDisplayUnit.eDefaultUnitsSetType.MetricSI
+                length = cUnits.eLength.m : force = cUnits.eForce.kN
+            Case cDisplayUnit.eDefaultUnitsSetType.MetricMKS
+                length = cUnits.eLength.mm : force = cUnits.eForce.tonf
+            Case cDisplayUnit.eDefaultUnitsSetType.MetricMicro
+                length = cUnits.eLength.micron : force = cUnits.eForce.N
+        End Select
+
+        ' Temperature and special length are always NotApplicable, with special index 0. Only
+        ' length and force define this unit.
+        displayUnit.FillUnitsType(length, force, cUnits.eTemperature.NotApplicable, cDisplayUnit.eLengthSpecial.NotApplicable, 0)
+    End Sub
+
+End Class
