@@ -223,13 +223,10 @@ Public Class cJConst
                         Dim TagNodeFE As Integer
                         ' This undoes the 3/4 swap made when tagging the plate, so local force j
                         ' always goes to joint node(iElem, j). For a triangle, local node 4
-                        ' repeats node 3 and plate TagNode(3) is 0, so that node is skipped.
-                        If iNode = 3 Then
+                        ' repeats node 3 and plate TagNode(3) is 0, so its share goes to node 3.
+                        If iNode = 3 Or (iNode = 4 And Triangle) Then
                             TagNodeFE = 4
                         ElseIf iNode = 4 Then
-                            If Triangle = True Then
-                                GoTo NextNode
-                            End If
                             TagNodeFE = 3
                         Else
                             TagNodeFE = iNode
@@ -243,7 +240,6 @@ Public Class cJConst
                         elemLoadForce = Nothing
                         joint = Nothing
                     End If
-NextNode:
                 Next iNode
 #End Region
 

@@ -1,0 +1,57 @@
+using System;
+using System.IO;
+using Xunit;
+using ZENLELIX.QuickAnalysis;
+using ZENLELIX.SAPFire;
+
+namespace QuickAnalysis.Tests
+{
+   public class QuickAnalysisTests : cQuickAnalysis
+   {
+      [Fact]
+      public void IndexHelpersAreOneBasedWithFirstIndexFastestAndChecked()
+      {
+         Assert.Equal(1, Index2D(1, 1, 3));
+         Assert.Equal(10, Index2D(2, 3, 4));
+         Assert.Equal(16, Index3D(1, 2, 2, 3, 4));
+         Assert.Throws<OverflowException>(() => Index2D(1, int.MaxValue, 2));
+         Assert.Throws<OverflowException>(() => Index3D(1, 1, int.MaxValue, 2, 2));
+      }
+
+      [Fact]
+      public void CloseRemovesEveryFileOfTheModelNameOnlyUnlessKept()
+      {
+         string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+         Directory.CreateDirectory(dir);
+         try
+         {
+            cAnalysisModel model = OpenQuickAnalysis(Path.Combine(dir, "sect.dat"));
+            Assert.Equal(Path.Combine(dir, "sect.Y~"), model.FileName);
+            foreach (string f in new[] { "sect.Y~", "sect.GOModel.txt", "other.Y~" })
+               File.WriteAllText(Path.Combine(dir, f), "");
+
+            CloseQuickAnalysis(ref model, true);
+            Assert.Null(model);
+            Assert.Equal(3, Directory.GetFiles(dir).Length);
+
+            model = OpenQuickAnalysis(Path.Combine(dir, "sect.dat"));
+            CloseQuickAnalysis(ref model);
+            Assert.Equal(new[] { Path.Combine(dir, "other.Y~") }, Directory.GetFiles(dir));
+         }
+         finally
+         {
+            Directory.Delete(dir, true);
+         }
+      }
+
+      [Fact]
+      public void ModelWithoutFileNameIsKeptInCoreUnderATempName()
+      {
+         cAnalysisModel model = OpenQuickAnalysis();
+         Assert.True(model.FilesInCore);
+         Assert.Equal(Path.GetTempPath(), Path.GetDirectoryName(model.FileName) + Path.DirectorySeparatorChar);
+         Assert.Equal(".Y~", Path.GetExtension(model.FileName));
+         CloseQuickAnalysis(ref model);
+      }
+   }
+}
