@@ -326,10 +326,9 @@ using System.Drawing.Drawing2D;
                 object ItemValRet;
                 try
                 {
-                    string ColVal = Columns[inCol].Name;
-                    // Column index is turned into its name so the base name-and-row indexer can be
-                    // used.
-                    ItemValRet = this[ColVal, inRow].Value;
+                    // The base column-and-row indexer is hidden by this one, so it is reached
+                    // through base.
+                    ItemValRet = base[inCol, inRow].Value;
                 }
                 catch (Exception ex)
                 {
@@ -347,9 +346,8 @@ using System.Drawing.Drawing2D;
             {
                 try
                 {
-                    string ColVal = Columns[inCol].Name;
                     // Bad indexes are swallowed silently, so a write can be lost with no error.
-                    this[ColVal, inRow].Value = RuntimeHelpers.GetObjectValue(value);
+                    base[inCol, inRow].Value = RuntimeHelpers.GetObjectValue(value);
                 }
                 catch (Exception ex)
                 {
@@ -439,9 +437,9 @@ using System.Drawing.Drawing2D;
 
         protected override void OnCellBeginEdit(DataGridViewCellCancelEventArgs e)
         {
-            // This stores the cell object itself, not its value, and the same object goes into the
-            // cell's Tag.
-            myOldCellVal = base[e.ColumnIndex, e.RowIndex];
+            // The value before the edit goes into the cell's Tag; the validator offers it as the
+            // previous value.
+            myOldCellVal = base[e.ColumnIndex, e.RowIndex].Value;
             base[e.ColumnIndex, e.RowIndex].Tag = RuntimeHelpers.GetObjectValue(myOldCellVal);
             int i, loopTo;
             // Cancelling here happens before base.OnCellBeginEdit, so the CellBeginEdit event is
@@ -539,7 +537,7 @@ using System.Drawing.Drawing2D;
                     {
                         var inCell = base[col, row];
                         string errMsg = "";
-                        if (!ValidateCell(ref inCell, DataTypes.GenNumber, myColLimits[lCol].MinVal, myColLimits[lCol].MaxVal, ref errMsg))
+                        if (!ValidateCell(ref inCell, e.FormattedValue.ToString(), DataTypes.GenNumber, myColLimits[lCol].MinVal, myColLimits[lCol].MaxVal, ref errMsg))
                         {
                             e.Cancel = true;
                         }
@@ -660,10 +658,10 @@ using System.Drawing.Drawing2D;
         /// Any message, including an empty one, is passed to the dialog, and true is returned
         /// either way, so CellValidating never cancels from here.
         /// </summary>
-        private bool ValidateCell(ref DataGridViewCell inCell, DataTypes inDataType, double inMinVal, double inMaxVal, ref string outErrMsg)
+        private bool ValidateCell(ref DataGridViewCell inCell, string inVal, DataTypes inDataType, double inMinVal, double inMaxVal, ref string outErrMsg)
         {
-            string msg = GetValidationMessage(inCell.Value.ToString(), inDataType, inMinVal, inMaxVal);
-            ActivateValidattionDialog(inCell, msg);
+            string msg = GetValidationMessage(inVal, inDataType, inMinVal, inMaxVal);
+            ActivateValidattionDialog(inCell, inVal, msg);
             return true;
         }
 
@@ -765,11 +763,11 @@ using System.Drawing.Drawing2D;
         /// The Tag holds "first|latest" values separated by a pipe: a valid value keeps the first
         /// part and replaces the latest.
         /// </summary>
-        private bool ActivateValidattionDialog(DataGridViewCell inTb, string inMsg)
+        private bool ActivateValidattionDialog(DataGridViewCell inTb, string inVal, string inMsg)
         {
             bool ActivateValidattionDialogRet = default;
             string currVal;
-            currVal = inTb.Value.ToString();
+            currVal = inVal;
 
             if (Operators.CompareString(inMsg, "", true) == 0)
             {
@@ -782,7 +780,7 @@ using System.Drawing.Drawing2D;
                     string tmp = inTb.Tag.ToString();
                     if (Operators.CompareString(tmp, "", true) != 0)
                     {
-                        // A Tag with no pipe, such as the cell object stored at edit start, is
+                        // A Tag with no pipe, such as the value stored at edit start, is
                         // reset to "current|current".
                         string[] tmp1 = tmp.Split("|".ToCharArray());
                         if (tmp1.GetUpperBound(0) == 1)
