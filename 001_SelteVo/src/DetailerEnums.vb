@@ -313,6 +313,7 @@ Public Enum GrEntityTypes
     sLineDotCall
     sSymbol2D
     sTextTable
+    sSectionCut2D
 End Enum
 
 Public Enum GrViewerModes
@@ -367,6 +368,7 @@ Public Enum GridLineTypes
     Primary
     Secondary
     Guide
+    Plan
 End Enum
 
 Public Enum GridSystemTypes
@@ -479,6 +481,8 @@ Public Enum MemberDetViewTypes
     TabSlabCurtailmentCol
     TabSlabCurtailmentMid
     TabRebarShapeSymbols
+    icGeneralLongView
+    icGeneralLongViewComputed
 End Enum
 
 ''' <summary>
@@ -513,6 +517,10 @@ Public Enum MemberTypes
     SubModel
     Frame
     Tendon
+    CirCol
+    RectCol
+    RectWall
+    CurvWall_AngleMod
 End Enum
 
 Public Enum MeshTypes
@@ -595,6 +603,7 @@ Public Enum ObjectCompareResults
     ExactMatch
     PartailMatch
     NoMatch
+    TruePartIn
 End Enum
 
 Public Enum OutputDevices
@@ -945,6 +954,7 @@ Public Enum SectionMarkTypes
     Simple
     TriLine
     CircTriLine
+    CircTriangle
 End Enum
 
 Public Enum SizingDirectionTypes
@@ -1000,6 +1010,8 @@ Public Enum Symbol2DTypes
     LevelSymbol
     TendonJack
     TendonAnchor
+    Circle = TendonAnchor
+    Jack = TendonJack
 End Enum
 
 Public Enum SymbolsItems

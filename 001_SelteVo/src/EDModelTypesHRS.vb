@@ -230,7 +230,7 @@ Public Structure sEDBeamHRS
             End If
 
 
-            tol = cApp.Tol
+            tol = cApp.Tol.PointMerge
 
             ' keep as single item it break up objects by where and where...
             Select Case True
@@ -727,7 +727,7 @@ Public Structure sEDColumnHRS
                 vObj = CType(obj, sEDColumnHRS)
             End If
 
-            tol = cApp.Tol
+            tol = cApp.Tol.PointMerge
 
             ' keep as single item it break up objects by where and where...
             Select Case True

@@ -160,7 +160,7 @@ Public Structure sEDWallSection
       inQuad.Quad.UpdateBounds(tempBounds)
 
       '''''''''''''''''''''''''''''''''''''''''''''''''''''
-      tempL = inQuad.PanelCL()
+      tempL = inQuad.PanelCL
       panA = tempL.AngleDeg
       panL = tempL.Length
 
@@ -226,7 +226,7 @@ Public Structure sEDWallSection
       inQuad.Quad.UpdateBounds(tempBounds)
 
       '''''''''''''''''''''''''''''''''''''''''''''''''''''
-      tempL = inQuad.PanelCL()
+      tempL = inQuad.PanelCL
       panA = tempL.AngleDeg
       panL = tempL.Length
 

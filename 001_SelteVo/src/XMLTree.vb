@@ -815,9 +815,9 @@ Public Class cXSShapeParametric
             myDepth, DataTypes.XSSize)
         Dim myW As String = cApp.WorkUnits.ConvertUnitAndFormatNumber( _
             myWidth, DataTypes.XSSize)
-        GetDimLines.Items(1) = New sDimLine2D(myH, New sPoint2D(-inGap, 0), _
+        GetDimLines.DimLines(1) = New sDimLine2D(myH, New sPoint2D(-inGap, 0), _
             New sPoint2D(-inGap, myDepth), New sPoint2D(0, 0))
-        GetDimLines.Items(2) = New sDimLine2D(myW, New sPoint2D(0, myDepth + inGap), _
+        GetDimLines.DimLines(2) = New sDimLine2D(myW, New sPoint2D(0, myDepth + inGap), _
             New sPoint2D(myWidth, myDepth + inGap), New sPoint2D(0, 0))
     End Function
 End Class

@@ -913,7 +913,7 @@ End Structure
 
 ''' <summary> The Structure of a Design Point along a Beam </summary>
 ''' <remarks></remarks>
-Public Structure sSDAstPointsTB
+Partial Public Structure sSDAstPointsTB
 
 #Region " Variables and Classes "
 #Region " Structures "

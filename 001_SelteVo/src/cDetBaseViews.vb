@@ -19,7 +19,7 @@ Public Class cDetBaseViews
     ''' Matches start at index 1 and index 0 stays empty, so two matching views give a three-element
     ''' array. If nothing matches, the result is Nothing.
     ''' </summary>
-    Default Public Overloads ReadOnly Property Captions(ByVal inType As MemberDetViewTypes) As String()
+    Public Overloads ReadOnly Property Captions(ByVal inType As MemberDetViewTypes) As String()
         Get
             Dim reply() As String
             Dim lcount As Integer
@@ -69,7 +69,7 @@ Public Class cDetBaseViews
     End Sub
 
 
-    Public Overloads ReadOnly Property Item(ByVal Index As Integer) As cDetBaseView
+    Default Public Overloads ReadOnly Property Item(ByVal Index As Integer) As cDetBaseView
         Get
             Return List.Item(Index)
         End Get

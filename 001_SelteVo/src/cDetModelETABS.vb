@@ -469,7 +469,7 @@ Inherits cDetailedModel
 
 	Public Overrides Function StoryElevation(ByVal inID As Integer) As Double
 		Dim mStoryCount As Integer
-		Dim myStory As cStory
+		Dim myStory As sEDStory
 		mStoryCount = mySDModel.Storys.Count
 		' IDs are 1-based. An ID outside 1 to Storys.Count returns the default value, which is 0
 		' here and Nothing for StoryName.
@@ -480,7 +480,7 @@ Inherits cDetailedModel
 
 	Public Overrides Function StoryName(ByVal inID As Integer) As String
 		Dim mStoryCount As Integer
-		Dim myStory As cStory
+		Dim myStory As sEDStory
 		mStoryCount = mySDModel.Storys.Count
 		If inID > 0 And inID <= mStoryCount Then
 			StoryName = mySDModel.Storys(inID).IDName

@@ -2605,7 +2605,7 @@ Public Class cDetObjMatRC
         End Get
     End Property
 
-    Public Overrides Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As CSGraphicsDll.cGraphicViewerGDI) As Boolean
+    Public Overrides Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
         '***********************************************************************************************************************************
 
         myEditingView.AssignViewPropsFromViewOpts()
@@ -2687,7 +2687,7 @@ Public Class cDetObjMatRC
     End Property
     '|*********************************************************************************************************************
 
-    Protected Overrides Sub WriteLocalObjectsToXML(ByRef inFile As CSBaseLib.cXMLFile, ByVal inTabs As Integer)
+    Protected Overrides Sub WriteLocalObjectsToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer)
         '***************************************************************************************************
         mySDObj.WriteToXML(inFile, inTabs, "SDSlabObject")
 
@@ -2696,7 +2696,7 @@ Public Class cDetObjMatRC
 
     End Sub
 
-    Protected Overrides Sub ReadLocalObjectsFromXML(ByRef inFile As CSBaseLib.cXMLFile, ByVal inEndTag As String)
+    Protected Overrides Sub ReadLocalObjectsFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String)
         '*******************************************************************************************************
         Dim DRCount As Integer
         Dim CurTag As String
@@ -2753,7 +2753,7 @@ Public Class cDetObjMatRC
         End If
     End Function
 
-    Public Overrides Function GetRebarCage() As CSBaseLib.sRebarPlines3D
+    Public Overrides Function GetRebarCage() As sRebarPlines3D
         '***************************************************************
         Return myMeshGlobal.Rebars
     End Function

@@ -2955,7 +2955,7 @@ Public Class cDetObjSlabRC
 
                 Dim tbc As New sBounds2D(0)
                 .Quad.UpdateBounds(tbc)
-                tbc.Inflate(0.1)
+                tbc.Inflate(0.1, 0.1)
 
                 Dim t1 As Integer = DetRR.TopQuads.Count
                 For i As Integer = 1 To t1
@@ -2974,7 +2974,7 @@ Public Class cDetObjSlabRC
 
                         Dim tbcr As New sBounds2D(0)
                         pgR.UpdateBounds(tbcr)
-                        tbcr.Inflate(0.1)
+                        tbcr.Inflate(0.1, 0.1)
 
 
                     End With
@@ -3832,7 +3832,7 @@ Public Class cDetObjSlabRC
                 ' A supporting wall below that crosses the centre line is added as a rectangular
                 ' pseudo-column at the crossing point, with the wall's thickness as both depth and
                 ' width.
-                If tDetR.CLOrginal.CheckIntersectionWithLine(mySDObj.Walls.Item(k5).CLine, tPts) = LineCheckTypes.Intersect Then
+                If tDetR.CLOrginal.CheckIntersectionWithLine(mySDObj.Walls.Item(k5).CLine, tPts) = LineLineChecks.Intersect Then
                     Dim tcol As New sSDRCColumn
                     tcol.IDName = mySDObj.Walls.Item(k5).IDName
                     tcol.Location = WallColLocationTypes.Below
@@ -3887,7 +3887,7 @@ Public Class cDetObjSlabRC
                 Dim tPts01() As sPoint2D
 
                 For i As Integer = 1 To tClln.Count
-                    If tCrvOrgLn.CheckIntersectionWithLine(tClln.Item(i), tPts01) = LineCheckTypes.Intersect Then
+                    If tCrvOrgLn.CheckIntersectionWithLine(tClln.Item(i), tPts01) = LineLineChecks.Intersect Then
                         tPts1.Add(tPts01(1))
                     End If
                 Next
@@ -4302,7 +4302,7 @@ Public Class cDetObjSlabRC
     ''' For layers A, B, A with inLayer A, the zero-based result has items 0 and 1 with tags "1" and
     ''' "3".
     ''' </summary>
-    Public Overrides Function GetDetRegionList(ByVal inZeroBased As Boolean, ByVal inLayer As RebarStripLayerTypes) As clsDOTools.sSelectableList
+    Public Overrides Function GetDetRegionList(ByVal inZeroBased As Boolean, ByVal inLayer As RebarStripLayerTypes) As sSelectableList
 
         Dim tCount As Integer = myDetRegions.Count
 
@@ -4476,7 +4476,7 @@ Public Class cDetObjSlabRC
         End Set
     End Property
 
-    Protected Overrides Sub WriteLocalObjectsToXML(ByRef inFile As clsDOTools.cXMLFile, ByVal inTabs As Integer)
+    Protected Overrides Sub WriteLocalObjectsToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer)
 
         ' Save to XML file
 
@@ -4495,7 +4495,7 @@ Public Class cDetObjSlabRC
 
     End Sub
 
-    Protected Overrides Sub ReadLocalObjectsFromXML(ByRef inFile As clsDOTools.cXMLFile, ByVal inEndTag As String)
+    Protected Overrides Sub ReadLocalObjectsFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String)
 
         Dim tTag As String
         ' Read from XML file
@@ -5224,7 +5224,7 @@ Public Class cDetObjSlabRC
     ''' The point is taken into each region's local frame in turn. The first region with a top or
     ''' bottom quad containing it answers; layer A fills T1/B1 and layer B fills T2/B2.
     ''' </summary>
-    Public Overrides Function GetProvidedReinforcement(ByVal inX As Double, ByVal inY As Double) As clsSDInterface.sSlabProvidedReinf
+    Public Overrides Function GetProvidedReinforcement(ByVal inX As Double, ByVal inY As Double) As sSlabProvidedReinf
 
         Dim tRNull As sSlabProvidedReinf
         Dim tReinf As sSlabProvidedReinf

@@ -48,7 +48,7 @@ Public Class cDetObjTendon
         ' The vertical scale is one fifth of the horizontal, so a ScaleX of 50 gives a ScaleY of
         ' 10.
         Dim yScale As Double = xScale / 5
-        Dim appPrefMain As cPrefMain = cAppDet.PrefMain
+        Dim appPrefMain As sDetailingPrefMain = cAppDet.PrefMain
         Dim key As String = Caption
         Dim lViewCount As Integer = MyBase.BaseViews.Count
 
@@ -307,7 +307,7 @@ Public Class cDetObjTendon
 
             .DefineRow(rowN, 1.25, VerAlignTypes.Mid, New String() {"Sr. No.", "Distance-X", "Level"})
             .SetRowFormat(rowN, System.Drawing.Color.Black, System.Drawing.Color.White, 10, True, False, VerAlignTypes.Mid, False)
-            Dim lact As Boolean = cAppDet.DetActivation
+            Dim lact As sDetAppActivation = cAppDet.DetActivation
 
             For cnt As Integer = 1 To cntnos
                 Dim xc As Double = nPLine.Points(cnt).X

@@ -25,7 +25,7 @@ Public Class cDetSubModelBeamsRC
     ''' StoryID, so stories without beams produce no view.
     ''' </summary>
     Public Overrides Sub DefineDefaultViews()
-        Dim aPrefs As sDetPrefMain = cAppDet.PrefMain
+        Dim aPrefs As sDetailingPrefMain = cAppDet.PrefMain
         Dim StorySched As sEDStorys = cAppDet.DetModel.Storys()
         Dim aView As cDetBaseView
         Dim iStory As Integer

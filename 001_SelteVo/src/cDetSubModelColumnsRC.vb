@@ -209,10 +209,10 @@ Public Class cDetSubModelColumnsRC
                         Dim SDObj As sEDColumnStackHRS
                         SDObj = CType(myObjs.Item(iMember), cDetObjColumnStackHRS).SDColumnObject
 
-                        mbrLineAxis = SDObj.CLine()
+                        mbrLineAxis = SDObj.CLine
                         mbrPos = SDObj.Columns(1).StoryID
                         mbrbeamID = myObjs.Item(iMember).Caption
-                        mbrDesString = SDObj.Columns(1).XSection.IDName()
+                        mbrDesString = SDObj.Columns(1).XSection.IDName
                         Try
 
                             ' The upper bound of the split is the number of commas, so "C1,C2,C3"
@@ -320,7 +320,7 @@ Public Class cDetSubModelColumnsRC
         Dim retResponse As FunctionResponse
         Dim aView As sView2D
         aView = New sView2D("Column Section Table")
-        Dim objSheetSetup As cDetSheetSetup = cAppDet.PrefMain.Drg.Setup
+        Dim objSheetSetup As sDODrawingSetup = cAppDet.PrefMain.Drg.Setup
 
         Dim storyList As New sEDStorys
         Dim numStorys As Integer

@@ -136,7 +136,7 @@ Public Class cDetSubModelFootings
             ' Row 1 is the header, so data rows start at Cnt + 1 = 2.
             Call .DefineRow(1, 1.25, VerAlignTypes.Mid, "Sr. No.", "Type", "Nos", "Lx", "Ly", "T", "Rebars-A", "Rebars-B")
             .SetRowFormat(1, Color.Black, Color.White)
-            Dim ActV As sDetActivation = cAppDet.DetActivation
+            Dim ActV As sDetAppActivation = cAppDet.DetActivation
 
             Dim MasObj As cDetObjFootingRC
             Dim M As Integer
@@ -146,7 +146,7 @@ Public Class cDetSubModelFootings
                 If MasObj.IsMaster Then
                     Cnt = Cnt + 1
 
-                    Dim SimilarObjIDs() As String = MasObj.GetSimilarDetObjIDs
+                    Dim SimilarObjIDs() As String = MasObj.GetSimilarDetObjIDs(True)
                     Dim SldObj As sSDSlabObject = MasObj.SDSlabObject
                     ' Slabs is 1-based, and only the first outline sets Lx, Ly and T.
                     Dim Sld As sSDSlabOutline = SldObj.Slabs(1)
@@ -372,7 +372,7 @@ Public Class cDetSubModelFootings
 
             If MasObj.IsMaster Then
                 Cnt = Cnt + 1
-                Dim SimilarSlabIDs() As String = MasObj.GetSimilarDetObjIDs
+                Dim SimilarSlabIDs() As String = MasObj.GetSimilarDetObjIDs(True)
                 Dim SldObj As sSDSlabObject = MasObj.SDSlabObject
                 Dim Sld As sSDSlabOutline = SldObj.Slabs(1)
                 Dim BB As New sBounds2D(0)
@@ -450,7 +450,7 @@ Public Class cDetSubModelFootings
 
             Dim TextMgn As New sMargins2D(0.1, 0.1, 0.1, 0.1, False)
 
-            Dim ActV As sDetActivation = cAppDet.DetActivation
+            Dim ActV As sDetAppActivation = cAppDet.DetActivation
             Dim TotalWt As Double = 0
             For I As Integer = 1 To AllBarsUBound
                 If FtBarQty(I) > 0 Then

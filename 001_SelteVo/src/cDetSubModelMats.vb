@@ -115,7 +115,7 @@ Public Class cDetSubModelMats
                 Dim TY As Double = BB.MinY + 12.0
                 TLoc.Move(TX, TY)
 
-                Dim TB As New sTextBox(FCap, TLoc)
+                Dim TB As New sTextBox(FCap, TLoc, 0)
                 TB.DisplayTag = RCDetViewItems.FootingNo.ToString
                 PV.Annotations.Add(TB)
 

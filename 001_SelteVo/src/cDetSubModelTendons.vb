@@ -456,7 +456,7 @@ Public Class cDetSubModelTendons
             .DefineColumn(3, 1.0, "Quantity", HorAlignTypes.Left)
             .DefineRow(rP, 1.25, VerAlignTypes.Mid, "Sr. No.", "Item", "Quantity")
             .SetRowFormat(rP, System.Drawing.Color.Black, System.Drawing.Color.White, 10, True, False, VerAlignTypes.Mid, False, 0)
-            Dim ha As Double = cAppDet.DetActivation
+            Dim ha As sDetAppActivation = cAppDet.DetActivation
             Dim tot As Double = 0
             For i As Int32 = 1 To sllist.Count
                 rP += 1

@@ -1024,7 +1024,7 @@ Public Class cDetailedSubModel
                         yOffset = plygonBound.MinY - iScaleY
 
                         plygonRefPt.Move(textGapIn1D, yOffset)
-                        Dim newAnnotation As New sTextBox(columnLabel, plygonRefPt)
+                        Dim newAnnotation As New sTextBox(columnLabel, plygonRefPt, 0)
                         newAnnotation.DisplayTag = RCDetViewItems.ColumnNo.ToString
 
                         newSV.Annotations.Add(newAnnotation)
@@ -1083,7 +1083,7 @@ Public Class cDetailedSubModel
                         yOffset = plygonBound.MinY - iScaleY
 
                         plygonRefPt.Move(textGapIn1D, yOffset)
-                        Dim newAnnotation As New sTextBox(columnLabel, plygonRefPt)
+                        Dim newAnnotation As New sTextBox(columnLabel, plygonRefPt, 0)
                         newAnnotation.DisplayTag = RCDetViewItems.ColumnNo.ToString
 
                         newSV.Annotations.Add(newAnnotation)
@@ -1220,7 +1220,7 @@ Public Class cDetailedSubModel
 
 
         Dim desSubStory As Integer = inView.Tag
-        Dim Story1 As cStory = cAppDet.DetModel.Storys()(desSubStory)
+        Dim Story1 As sEDStory = cAppDet.DetModel.Storys()(desSubStory)
 
         Dim textLength As Double
 
@@ -1374,7 +1374,7 @@ Public Class cDetailedSubModel
                 ' Other beams use the continuous-beam centreline, trimmed by their offsets.
                 If Rscobject.Beams.Count() = 1 And Rscobject.Beams(1).CLine.HasCurve = True Then
                     realCount += 1
-                    RCBeamLine(realCount) = Rscobject.Beams(1).CLine()
+                    RCBeamLine(realCount) = Rscobject.Beams(1).CLine
                     RCBeamLine.Lines(realCount).DispTag = RCDetViewItems.BeamFraming.ToString
                     RCBeamLine.Lines(realCount).Alive = True
                     tempText = RCObject.Caption
@@ -1386,7 +1386,7 @@ Public Class cDetailedSubModel
                     RCBeamTextAnnot.Items(realCount) = tannotate
                 Else
                     realCount += 1
-                    RCBeamLine(realCount) = Rscobject.CLine()
+                    RCBeamLine(realCount) = Rscobject.CLine
 
                     Dim OffSet1 As Double = Rscobject.Offset1 + colGap
                     Dim OffSet2 As Double = Rscobject.Offset2 + colGap

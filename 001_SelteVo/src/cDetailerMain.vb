@@ -83,7 +83,7 @@ Public Class cDetailerMain
             cApp.CurrentTextSizeInInch = 0.15
             cApp.LocalLanguage = LocalLanguages.English
             cApp.UserInterfaceLevel = UserInterfaceLevels.Advance
-            cApp.UserInterfaceStyle = Global.CalvoNex.UserInterfaceStyle.XP
+            cApp.UserInterfaceStyle = UserInterfaceStyle.XP
             cApp.AppPath = AppDomain.CurrentDomain.SetupInformation.ApplicationBase
             cApp.TempPath = AppDomain.CurrentDomain.SetupInformation.ApplicationBase
             ' Resource, image and help paths are built by plain concatenation onto AppPath, so
@@ -91,7 +91,7 @@ Public Class cDetailerMain
             cApp.ResurcePath = cApp.AppPath & "Resources\"
             cApp.ImagesPath = cApp.ResurcePath & "General\Images"
             cApp.HelpFilePath = cApp.AppPath & "SAFE2014Detailer.chm"
-            cApp.OutputDevice = Global.CalvoNex.Printing.OutputDevices.GDIPlus
+            cApp.OutputDevice = OutputDevices.GDIPlus
             ' Replaces the TempPath assigned above with the system temp folder.
             cApp.TempPath = System.IO.Path.GetTempPath
 
@@ -101,7 +101,7 @@ Public Class cDetailerMain
 
             Dim mySSFPath As String = cApp.ResurcePath & "General\WorkUnits.ssf"
             cApp.WorkUnits = New cWorkUnitsZENLELIX
-            cApp.WorkUnits.InitializeFromFile(mySSFPath, Global.CalvoNex.WorkUnitTypes.US)
+            cApp.WorkUnits.InitializeFromFile(mySSFPath, WorkUnitTypes.US)
             cApp.CurrentUnitsType = WorkUnitTypes.US
 
             ' Default activation. RunAsDLL(String) replaces it afterwards when it is given a

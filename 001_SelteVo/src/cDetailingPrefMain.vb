@@ -64,6 +64,14 @@ Public Structure sDetailingPrefMain
         Tol.InitializeForStandards(inStandards)
     End Sub
 
+    ''' <summary>
+    ''' Sheet margins across X (left + right) or Y (top + bottom), inches.
+    ''' </summary>
+    Public Function GetSafeMargin(ByVal inDir As DistDirection) As Double
+        If inDir = DistDirection.X Then Return Drg.Setup.MarginLeft + Drg.Setup.MarginRight
+        Return Drg.Setup.MarginTop + Drg.Setup.MarginBottom
+    End Function
+
     'Updating--------------------------------------------------------------------------------
     Public Sub UpdatePrefsAfterEdit()
 

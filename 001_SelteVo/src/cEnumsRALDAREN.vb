@@ -60,7 +60,11 @@ Public Enum DataTypes
 
     DrawingScale
     MouseCord
-
+    Distance
+    DefLength
+    BarSize
+    ForcePerLength
+    Weight
 End Enum
 
 Public Enum DetAreaGroupTypes
@@ -774,6 +778,17 @@ Public Enum DetModelTypes
     Frame = 9
     BeamsHRS = 10
     ColumnsHRS = 11
+    ' Slots of the default object scales (sDODefObjScales), 1 to 10.
+    SlabMod = 1
+    BeamMod = 2
+    MatMod = 3
+    FootingMod = 4
+    ColumnMod = 5
+    WallMod = 6
+    ArCWMod = 7
+    RectWMod = 8
+    StlBmMod = 9
+    StlColMod = 10
 End Enum
 
 Public Enum DetPrefOptsGeneral

@@ -34,4 +34,5 @@ Public Enum RALDARENSlabSectionTypes
     Mat = 5
     Footing = 6
     Opening = 7
+    Suspended = 8
 End Enum

@@ -23,7 +23,7 @@ Public Class cXSShapeParamC
 	End Sub
 	Private Sub GenPolygons()
 		Dim nPolys As Short = 1
-		Dim cp As CSINADLL.sPolygons2D
+		Dim cp As sPolygons2D
 		ReDim cp.Polygons(nPolys)
 		Dim B As Double = Me("B")
 		Dim H As Double = Me("H")
@@ -32,7 +32,7 @@ Public Class cXSShapeParamC
 		Dim HfB As Double = Me("HfB")
 		Dim BfB As Double = Me("BfB")
 
-		cp.Polygons(1) = New CSINADLL.sPolygon2D(9)
+		cp.Polygons(1) = New sPolygon2D(9)
 		With cp.Polygons(1).Points
 			' The outline is traced clockwise from the bottom-left corner, and point 9 closes it.
 			.Points(1) = New sPoint2D(0, 0)

@@ -23,12 +23,12 @@ Public Class cXSShapeParamCircle
 
 	Private Sub GenPolygons(ByVal inX0 As Double, ByVal inY0 As Double, ByVal inNpts As Integer)
 		Dim nPolys As Short = 1
-		Dim cp As CSINADLL.sPolygons2D
+		Dim cp As sPolygons2D
 		ReDim cp.Polygons(nPolys)
 
-		cp.Polygons(nPolys) = New CSINADLL.sPolygon2D(5)
+		cp.Polygons(nPolys) = New sPolygon2D(5)
 		Dim D As Double = Me("D")
-		cp.Polygons(nPolys) = New CSINADLL.sPolygon2D(New sCircle2D(D / 2, inX0, inY0), inNpts)
+		cp.Polygons(nPolys) = New sPolygon2D(New sCircle2D(D / 2, inX0, inY0), inNpts)
 		Polygons = cp
 
 	End Sub
@@ -38,7 +38,7 @@ Public Class cXSShapeParamCircle
 		Dim D As Double = Me("D")
 		Dim strD As String = cApp.WorkUnits.ConvertUnitAndFormatNumber(D, DataTypes.XSSize)
 		' The dimension spans y=0 to y=D, inGap left of x=0, whatever centre was given.
-		returnValue.Lines(1) = New sDimLine2D(strD, _
+		returnValue.DimLines(1) = New sDimLine2D(strD, _
 				New sPoint2D(-inGap, 0), _
 				New sPoint2D(-inGap, D), _
 				New sPoint2D(0, 0))

@@ -24,7 +24,7 @@ Public Class cXSShapeParamI
 	''' </summary>
 	Private Sub GenPolygons()
 		Dim nPolys As Short = 1
-		Dim cp As CSINADLL.sPolygons2D
+		Dim cp As sPolygons2D
 		ReDim cp.Polygons(nPolys)
 		Dim B As Double = Me("B")
 		Dim H As Double = Me("H")
@@ -35,7 +35,7 @@ Public Class cXSShapeParamI
 		Dim bf2 As Double = BfB / 2
 		Dim bf As Double = B / 2
 		Dim cx As Double = Math.Min(B, BfB) / 2
-		cp.Polygons(1) = New CSINADLL.sPolygon2D(13)
+		cp.Polygons(1) = New sPolygon2D(13)
 		With cp.Polygons(1).Points
 			.Points(1) = New sPoint2D(-bf2, 0)
 			.Points(2) = New sPoint2D(-bf2, HfB)

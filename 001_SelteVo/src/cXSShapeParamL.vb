@@ -30,7 +30,7 @@ Public Class cXSShapeParamL
 	End Sub
 	Private Sub GenPolygons()
 		Dim nPolys As Short = 1
-		Dim cp As CSINADLL.sPolygons2D
+		Dim cp As sPolygons2D
 		ReDim cp.Polygons(nPolys)
 		Dim B As Double = Me("B")
 		Dim H As Double = Me("H")
@@ -43,7 +43,7 @@ Public Class cXSShapeParamL
 			BwB = Bw
 		End If
 		' Six corners plus a closing point.
-		cp.Polygons(1) = New CSINADLL.sPolygon2D(7)
+		cp.Polygons(1) = New sPolygon2D(7)
 		If myUpturn Then
 			With cp.Polygons(1).Points
 				.Points(1) = New sPoint2D(0, 0)

@@ -18,17 +18,17 @@ Public Class cXSShapeParamRect
 
 	Private Sub GenPolygons()
 		Dim nPolys As Short = 1
-		Dim cp As CSINADLL.sPolygons2D
+		Dim cp As sPolygons2D
 		' Upper bound 1 gives slots 0 and 1; only slot 1 is filled, matching the 1-based point
 		' indexing.
 		ReDim cp.Polygons(nPolys)
 
-		cp.Polygons(nPolys) = New CSINADLL.sPolygon2D(5)
+		cp.Polygons(nPolys) = New sPolygon2D(5)
 
 
 		Dim B As Double = Me("B")
 		Dim H As Double = Me("H")
-		cp.Polygons(nPolys) = New CSINADLL.sPolygon2D(New sRectangle2D(0, 0, B, H))
+		cp.Polygons(nPolys) = New sPolygon2D(New sRectangle2D(0, 0, B, H))
 		Polygons = cp
 
 	End Sub
@@ -41,11 +41,11 @@ Public Class cXSShapeParamRect
 		Dim strH As String = cApp.WorkUnits.ConvertUnitAndFormatNumber(H, DataTypes.XSSize)
 		' The height dimension sits inGap left of x=0; the width dimension sits inGap above the
 		' top edge.
-		returnValue.Lines(1) = New sDimLine2D(strH, _
+		returnValue.DimLines(1) = New sDimLine2D(strH, _
 				New sPoint2D(-inGap, 0), _
 				New sPoint2D(-inGap, H), _
 				New sPoint2D(0, 0))
-		returnValue.Lines(2) = New sDimLine2D(strB, _
+		returnValue.DimLines(2) = New sDimLine2D(strB, _
 				New sPoint2D(0, H + inGap), _
 				New sPoint2D(B, H + inGap), _
 				New sPoint2D(0, 0))

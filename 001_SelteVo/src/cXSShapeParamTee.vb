@@ -31,7 +31,7 @@ Public Class cXSShapeParamTee
 
 	Private Sub GenPolygons()
 		Dim nPolys As Short = 1
-		Dim cp As CSINADLL.sPolygons2D
+		Dim cp As sPolygons2D
 		ReDim cp.Polygons(nPolys)
 		Dim B As Double = Me("B")
 		Dim H As Double = Me("H")
@@ -48,7 +48,7 @@ Public Class cXSShapeParamTee
 		Dim dx As Double = (B - Bw) / 2
 		Dim dx2 As Double = (B - BwB) / 2
 		' Eight corners plus a closing point that repeats the first, traced clockwise.
-		cp.Polygons(1) = New CSINADLL.sPolygon2D(9)
+		cp.Polygons(1) = New sPolygon2D(9)
 		If myUpturn Then
 			With cp.Polygons(1).Points
 				.Points(1) = New sPoint2D(0, 0)

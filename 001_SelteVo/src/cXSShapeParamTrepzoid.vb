@@ -19,10 +19,10 @@ Public Class cXSShapeParamTrepzoid
 
 	Private Sub GenPolygons()
 		Dim nPolys As Short = 1
-		Dim cp As CSINADLL.sPolygons2D
+		Dim cp As sPolygons2D
 		ReDim cp.Polygons(nPolys)
 
-		cp.Polygons(nPolys) = New CSINADLL.sPolygon2D(5)
+		cp.Polygons(nPolys) = New sPolygon2D(5)
 
 
 		Dim B1 As Double = Me("B1")
@@ -70,11 +70,11 @@ Public Class cXSShapeParamTrepzoid
 			dx = (B2 - B1) / 2
 		End If
 
-		returnValue.Lines(1) = New sDimLine2D(strH, _
+		returnValue.DimLines(1) = New sDimLine2D(strH, _
 				New sPoint2D(-inGap, 0), _
 				New sPoint2D(-inGap, H), _
 				New sPoint2D(0, 0))
-		returnValue.Lines(2) = New sDimLine2D(strB, _
+		returnValue.DimLines(2) = New sDimLine2D(strB, _
 				New sPoint2D(dx, H + inGap), _
 				New sPoint2D(dx + B1, H + inGap), _
 				New sPoint2D(0, 0))

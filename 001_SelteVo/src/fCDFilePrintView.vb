@@ -336,7 +336,7 @@ Public Class fCDFilePrintView
 
         Dim view2D As sView2D = myView.View2D.Duplicate
 
-        Dim Tables As sTextTables = view2D.Tables()
+        Dim Tables As sTextTables = view2D.Tables
 
         Dim xCntr As Integer = Tables.Count
 

@@ -23,7 +23,7 @@ Public Class fcDInputErrorForm
         Me.HelpButton = False
         Label1.Text = Me.InputErrorMessage
         If Label1.Width > Me.Width Then
-            Me.Width = Label1.Width + 3 * dpi_ScaleX
+            Me.Width = Label1.Width + 3 * CalvoNex.cAppGR.CurrDpiScaleX
         End If
         ' Outer height minus client height is the border and caption, so the client area becomes
         ' 1.25 label heights, e.g. a 13 px label gives a 16 px client area.

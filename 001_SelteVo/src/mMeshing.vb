@@ -182,6 +182,7 @@ Partial Module mMeshing
     ''' except the start corner, which also closes the loop.
     ''' </summary>
     Public Function GenPathRectangleXY(inW As Double, inH As Double, inDivW As Integer, inDivH As Integer) As sGMPoint()
+        Dim r() As sGMPoint
 
         Dim i, j, n1, n2, NSegs As Integer
         Dim udiv(), vdiv() As Double
@@ -200,30 +201,30 @@ Partial Module mMeshing
         ' Example: inDivW = 4 and inDivH = 2 give n1 = 5, n2 = 3 and 2 * (4 + 2) + 1 = 13 points.
         NSegs = 2 * (n1 - 1 + (n2 - 1)) + 1
 
-        ReDim GenPathRectangleXY(NSegs)
+        ReDim r(NSegs)
 
         j = 0
 
         For i = 1 To n1 - 1
             j += 1
-            GenPathRectangleXY(j) = p1(i)
+            r(j) = p1(i)
         Next
 
         For i = 1 To n2 - 1
             j += 1
-            GenPathRectangleXY(j) = p2(i)
+            r(j) = p2(i)
         Next
 
         For i = 1 To n1 - 1
             j += 1
-            GenPathRectangleXY(j) = p3(i)
+            r(j) = p3(i)
         Next
 
         For i = 1 To n2
             j += 1
-            GenPathRectangleXY(j) = p4(i)
+            r(j) = p4(i)
         Next
-
+        Return r
     End Function
 
     ''' <summary>
@@ -261,12 +262,13 @@ Partial Module mMeshing
     ''' of the cut. Model.Z keeps its default.
     ''' </summary>
     Public Function PathFromCylinderCut(inR As Double, inAngle As Double, inT1 As Double, inT2 As Double, inDiv() As Double) As sGMPoint()
+        Dim r() As sGMPoint
 
         Dim i, ndiv As Long
         Dim x, y, z, t, DTheta As Double
 
         ndiv = UBound(inDiv)
-        ReDim PathFromCylinderCut(ndiv)
+        ReDim r(ndiv)
 
         DTheta = inT2 - inT1
 
@@ -278,11 +280,11 @@ Partial Module mMeshing
             ' Axial offset of the tilted plane at that drop. Example: inR = 50 and inAngle = 45
             ' give x = 100 and z = 100 at 180 degrees.
             z = x * Tan(t)
-            PathFromCylinderCut(i).Model.X = z
-            PathFromCylinderCut(i).Model.Y = y
+            r(i).Model.X = z
+            r(i).Model.Y = y
 
         Next
-
+        Return r
     End Function
 
     ''' <summary>
@@ -290,21 +292,22 @@ Partial Module mMeshing
     ''' degrees. Only X and Y are set.
     ''' </summary>
     Public Function PathFromArcUsingUnitInterval(inRx As Double, inRy As Double, inT1 As Double, inT2 As Double, inDiv() As Double) As sGMPoint()
+        Dim r() As sGMPoint
         Dim i, ndiv As Long
         Dim DTheta, angle As Double
 
         ndiv = UBound(inDiv)
-        ReDim PathFromArcUsingUnitInterval(ndiv)
+        ReDim r(ndiv)
 
         DTheta = inT2 - inT1
 
         For i = 1 To ndiv
             angle = inT1 + DTheta * inDiv(i)
             angle /= cApp.PI180
-            PathFromArcUsingUnitInterval(i).Model.X = inRx * Cos(angle)
-            PathFromArcUsingUnitInterval(i).Model.Y = inRy * Sin(angle)
+            r(i).Model.X = inRx * Cos(angle)
+            r(i).Model.Y = inRy * Sin(angle)
         Next
-
+        Return r
     End Function
 
     ''' <summary>

@@ -98,7 +98,7 @@ Public Structure sBounds2D
         Dim BoundLines As sLines2D = Me.GetLines
         With BoundLines
             For i As Integer = 1 To .Count
-                If inLin.CheckIntersectionWithLine(BoundLines(i)) = eLineLineIntersectionTypes.SegmentSegment Then
+                If inLin.CheckIntersectionWithLine(BoundLines(i)) = LineLineChecks.Intersect Then
                     Return True
                 End If
             Next i

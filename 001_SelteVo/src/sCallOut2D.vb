@@ -1147,7 +1147,7 @@ Public Structure sCallOut2D
     End Sub
 
     Public Function EntityType() As String Implements iGraphicEntity2D.EntityType
-        EntityType = CStr(ShapeTypes.CallOut)
+        EntityType = GrEntityTypes.sCallout2D.ToString
     End Function
 
 

@@ -15,7 +15,7 @@ Public Structure sEDWallObject
     Public Function ReadFromXML(ByRef inFile As cXMLFile, inEndTag As String) As Boolean
         AreaObj.ReadFromXML(inFile, inFile.TagTextEnd)
         Dim b As New sBounds3D(0)
-        AreaObj.MidPlane.UpdateBounds3D(b, Coordinates.CoordinateTypes.Model)
+        AreaObj.MidPlane.UpdateBounds3D(b, CoordinateTypes.Model)
         ZOffset = b.MinZ
         Height = b.HeightZ
         Dim ptC1(2) As sPoint2D
@@ -36,7 +36,7 @@ Public Structure sEDWallObject
 
 
     Public Sub UpdateBounds3D(ByRef inBound As sBounds3D)
-        AreaObj.MidPlane.UpdateBounds3D(inBound, Coordinates.CoordinateTypes.Model)
+        AreaObj.MidPlane.UpdateBounds3D(inBound, CoordinateTypes.Model)
     End Sub
 
     Public Property Thickness As Double

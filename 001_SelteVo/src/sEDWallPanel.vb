@@ -401,7 +401,7 @@ Public Structure sEDWallPanel
     ''' <remarks></remarks>
     Public Function GenerateDetQuadsForSpandrelSection(inSect As sEDWallSection, inDetType As WallDetQuadTypes) As FunctionResponse
         Dim nObj As Integer = WallObjects.Count()
-        Dim prepMain As sPrefMain = cAppDet.PrefMain
+        Dim prepMain As sDetailingPrefMain = cAppDet.PrefMain
         Dim barDesigBot As String = cApp.RebarSet.FindMatchingDesig("#6")   '"#6"
         Dim barDesigSide As String = cApp.RebarSet.FindMatchingDesig("#4")
         If nObj > 0 Then
@@ -558,7 +558,7 @@ Public Structure sEDWallPanel
         ' Any exception, including obj not being a panel, leaves the result at None.
         Try
             Dim nObj As sEDWallPanel = CType(obj, sEDWallPanel)
-            Dim tol As sToleranceCADBasicsDLL = cApp.Tol
+            Dim tol As sTolerances = cApp.Tol
             ' Angles are compared directly, so the same wall drawn in the opposite direction does
             ' not match.
             If IsEqual(CLine.Length(), nObj.CLine.Length()) And IsEqual(CLine.AngleDeg(), nObj.CLine.AngleDeg()) Then

@@ -63,7 +63,7 @@ Public Structure sEDXSRebarLayout
         Try
             ' A failed cast, such as obj of another type, is caught and yields None.
             Dim objDs As sEDXSRebarLayout = DirectCast(obj, sEDXSRebarLayout)
-            Dim dTol As Double = cApp.Tol
+            Dim dTol As Double = cApp.Tol.PointMerge
             If (BarPattern = objDs.BarPattern) And (TotalBars = objDs.TotalBars) And (XBarList = objDs.XBarList) And (YBarList = objDs.YBarList) And (CornerBars = objDs.CornerBars) Then
                 result = ObjectCompareResults.PartailMatch
             End If

@@ -37,13 +37,13 @@ Public Structure sGridLines2D
         '==============================================================================
         ReDim GridLines(0)
     End Sub
-    Default Property GridLine(ByVal Index As Integer) As sGridLine2D
+    Default Property Item(ByVal Index As Integer) As sGridLine2D
         Get
             '==============================================================================
             '= Purpose : Gets a grid line based on the index.
             '= CreateD : 9/7/2007
             '==============================================================================
-            If Index <= Count() And Index > 0 Then GridLine = GridLines(Index)
+            If Index <= Count() And Index > 0 Then Item = GridLines(Index)
         End Get
         Set(ByVal value As sGridLine2D)
             '==============================================================================

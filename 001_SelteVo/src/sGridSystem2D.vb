@@ -210,7 +210,7 @@ Public Structure sGridSystem2D
             If (myGLs.Item(aCtr).GridType = GridLineTypes.Plan) Then
 
                 'check intersection of line with the global gridline
-                If inLine.CheckIntersectionWithLine(myGLs.Item(aCtr).CLGlobal, aPts) = FunctionResponse.Response0 Then
+                If inLine.CheckIntersectionWithLine(myGLs.Item(aCtr).CLGlobal, aPts) = LineLineChecks.Intersect Then
 
                     Dim aDist As Double = inLine.Pt1.DistanceFromPoint(aPts(1))
                     aCt += 1

@@ -26,8 +26,8 @@ Public Structure sSDModel
     Public Footings As sSDSlabObjects
 
     ''' <summary>
-    ''' Reads child sections until inEndTag or end of file, and skips unknown tags. Rebar
-    ''' strips, tendons and groups are not read here.
+    ''' Reads child sections until inEndTag or end of file, and skips unknown tags. Tendons and
+    ''' groups are not read here.
     ''' </summary>
     Public Function ReadFromXML(ByRef inFile As cXMLFile, inEndTag As String) As Boolean
         Dim sTmp As String
@@ -43,6 +43,7 @@ Public Structure sSDModel
                 Case "SDRCBeams" : Beams.ReadFromXML(inFile, inFile.TagTextEnd)
                 Case "SDRCColumns" : Columns.ReadFromXML(inFile, inFile.TagTextEnd)
                 Case "SDRCWalls" : Walls.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "SDRebarStrips" : RebarStrips.ReadFromXML(inFile, inFile.TagTextEnd)
                 Case inEndTag : Exit Do
             End Select
 
@@ -242,7 +243,7 @@ Public Structure sSDModel
                 For k = 1 To clns.Count
                     ' Only a crossing counts, so a strip lying wholly inside the outline is
                     ' not taken.
-                    If clns.Lines(k).CheckIntersectionWithLine(lns.Lines(j)) = ZENLELIXGeometry.IntersectionResultTypes.Crossing Then
+                    If clns.Lines(k).CheckIntersectionWithLine(lns.Lines(j)) = LineLineChecks.Intersect Then
                         ic += 1
                         ret.RebarStrips.Items(ic) = Me.RebarStrips(i)
                         isInside = True

@@ -1229,7 +1229,7 @@ SkipAdd:
       ' An object that is not an sSDRCContBeam makes this conversion throw, which is caught and
       ' leaves the result at None.
       Dim icb As sSDRCContBeam = obj
-      Dim tol As cTolerances
+      Dim tol As sTolerances
       tol = cApp.Tol
 
       ' Beams of different length or design point count stay None. Equal ones are PartailMatch

@@ -27,7 +27,7 @@ Public Structure sSDXSRange
     Dim Result As ObjectCompareResults = ObjectCompareResults.None
     Try
       Dim O As sSDXSRange = CType(obj, sSDXSRange)
-      Dim aTol As Double = Tol
+      Dim aTol As Double = Tol.PointMerge
       If IsEqual(Length(), O.Length()) AndAlso
         CompareObjectsMatch(Me.XS, O.XS, False) Then
         Result = ObjectCompareResults.PartailMatch

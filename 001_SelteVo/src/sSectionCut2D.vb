@@ -742,7 +742,7 @@ Public Structure sSectionCut2D
     End Sub
 
     Public Function EntityType() As String Implements iGraphicEntity2D.EntityType
-        Return EntityList.SectionCut2D
+        Return GrEntityTypes.sSectionCut2D.ToString
     End Function
 
     Public Property IsAlive As Boolean Implements iGraphicEntity2D.IsAlive
@@ -760,10 +760,7 @@ Public Structure sSectionCut2D
     Public Sub FlipAboutLine(inLine As sLine2D) Implements iGraphicEntity2D.FlipAboutLine
     End Sub
 
-    ''' <summary>
-    ''' Private, so this member is reached only through iGraphicEntity2D.
-    ''' </summary>
-    Private Property GraphicEntityTag As String Implements iGraphicEntity2D.Tag
+    Private Property GraphicEntityTag As String
         Get
             Return Tag
         End Get

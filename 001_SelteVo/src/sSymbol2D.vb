@@ -1033,7 +1033,7 @@ Public Structure sSymbol2D
     End Sub
 
     Public Function EntityType() As String Implements iGraphicEntity2D.EntityType
-        EntityType = sGraphicEntityType.SymbolType
+        EntityType = GrEntityTypes.sSymbol2D.ToString
     End Function
 
     Public Property IsAlive() As Boolean Implements iGraphicEntity2D.IsAlive

@@ -1904,7 +1904,7 @@ ErrorHandler:
 #End Region
 
     Public Function EntityType() As String Implements iGraphicEntity2D.EntityType
-        Return GraphicEntity2DTypes.TextTable
+        Return GrEntityTypes.sTextTable.ToString
     End Function
 
     Public Property IsAlive() As Boolean Implements iGraphicEntity2D.IsAlive

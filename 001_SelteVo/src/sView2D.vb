@@ -136,7 +136,7 @@ Public Structure sView2D
             Return Me
         End Try
     End Function
-    Public Function GetClip(ByVal inBounds As sBounds2D, ByVal inRetain As CoreUtilities.ClipReturnTypes) As sView2D
+    Public Function GetClip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) As sView2D
         ' A zero or negative width or height means no clip: an unclipped duplicate is
         ' returned.
         If inBounds.Width > 0 And inBounds.Height > 0 Then
@@ -146,14 +146,14 @@ Public Structure sView2D
             Return Me.Duplicate
         End If
     End Function
-    Public Function GetClip(ByVal inRect As sRectangle2D, ByVal inRetain As CoreUtilities.ClipReturnTypes) As sView2D
+    Public Function GetClip(ByVal inRect As sRectangle2D, ByVal inRetain As ClipReturnTypes) As sView2D
         Dim Rect As New sPolygon2D(inRect)
         Return GetClip(Rect, inRetain)
     End Function
     ''' <summary>
     ''' Only Lines and Areas are clipped. Every other collection comes back as duplicated.
     ''' </summary>
-    Public Function GetClip(ByVal inPg As sPolygon2D, ByVal inRetain As CoreUtilities.ClipReturnTypes) As sView2D
+    Public Function GetClip(ByVal inPg As sPolygon2D, ByVal inRetain As ClipReturnTypes) As sView2D
         Dim NV As sView2D = Me.Duplicate
         NV.Lines.Clip(inPg, inRetain)
         NV.Areas.Clip(inPg, inRetain)
@@ -216,7 +216,7 @@ Public Structure sView2D
                 Dim C = Entities(i).Count
                 For ii = 1 To C
                     Dim Prop = Entities(i).Item(ii)
-                    Prop.DisplayTag = Prop.Tag
+                    Prop.DisplayTag = CObj(Prop).Tag
                     Entities(i).SetItem(ii, Prop)
                 Next
             End If
@@ -246,7 +246,7 @@ Public Structure sView2D
                         End If
                     Next
                     For J = 1 To R2
-                        If Entities(i).Item(ii).Tag = inLayers(J) Then
+                        If CObj(Entities(i).Item(ii)).Tag = inLayers(J) Then
                             LayerOK = True
                             Exit For
                         End If

@@ -107,7 +107,7 @@ Public Structure sViewOptions
         Dim cnt As Integer = Count()
         Dim layerCnt As Integer = Layers.Count()
         For i As Integer = 1 To cnt
-            Layers.Add(Items(i).LayerName, True, , True)
+            Layers.Add(Items(i).LayerName, True, "", True)
         Next
 
         layerCnt = Layers.Count()

@@ -1,0 +1,211 @@
+Option Compare Text
+
+''' <summary>
+''' One bar (or one bar position) of Rebar from X1 to X2 along its line, placed at Origin.
+''' </summary>
+Public Structure sRebarExtentSingle
+    Implements iRebarExtent
+
+    Public Rebar As sRebarShape
+    Public X1 As Double
+    Public X2 As Double
+
+    ''' <summary>
+    ''' A bar of inRebar starting at inX1 along its line, the line at (0, inY, inZ).
+    ''' </summary>
+    Public Sub New(ByVal inRebar As sRebarShape, ByVal inX1 As Double, ByVal inY As Double, ByVal inZ As Double)
+        Rebar = inRebar
+        X1 = inX1
+        X2 = inX1 + inRebar.TotalLength
+        XMLTag = "RebarExtentSingle"
+        ExtType = "Single"
+        Alive = True
+        SetDistances(0, inY, inZ)
+    End Sub
+
+    Public Property IDName As String Implements iRebarExtent.IDName
+    Public Property FlipX As Boolean Implements iRebarExtent.FlipX
+    Public Property FlipY As Boolean Implements iRebarExtent.FlipY
+    Public Property Alive As Boolean Implements iRebarExtent.Alive
+    Public Property HideInExtents As Boolean Implements iRebarExtent.HideInExtents
+    Public Property Origin As sOriginPoint Implements iRebarExtent.Origin
+    Public Property LevelID As Integer Implements iRebarExtent.LevelID
+    Public Property BarMark As String Implements iRebarExtent.BarMark
+    Public Property BarPlace As RebarPlacementCodes Implements iRebarExtent.BarPlace
+    Public Property BarMark2 As String Implements iRebarExtent.BarMark2
+    Public Property BarPlace2 As RebarPlacementCodes Implements iRebarExtent.BarPlace2
+    Public Property XMLTag As String Implements iRebarExtent.XMLTag
+    Public Property Tag As String Implements iRebarExtent.Tag
+    Public Property ParentTag As String Implements iRebarExtent.ParentTag
+    Public Property ExtType As String Implements iRebarExtent.ExtType
+
+    Public Property BarDesig As String Implements iRebarExtent.BarDesig
+        Get
+            Return Rebar.Desig
+        End Get
+        Set(ByVal value As String)
+            Rebar.Desig = value
+        End Set
+    End Property
+
+    Public Property BarDia As Double Implements iRebarExtent.BarDia
+        Get
+            Return Rebar.Dia
+        End Get
+        Set(ByVal value As Double)
+            Rebar.Dia = value
+        End Set
+    End Property
+
+    Public Sub SetDistances(ByVal inX As Double, ByVal inY As Double, ByVal inZ As Double) Implements iRebarExtent.SetDistances
+        Dim O As sOriginPoint = Origin
+        O.Point = New sPoint3D(inX, inY, inZ)
+        Origin = O
+    End Sub
+
+    Public Sub SetDistances(ByVal inX As Double, ByVal inY As Double) Implements iRebarExtent.SetDistances
+        SetDistances(inX, inY, Origin.Point.Z)
+    End Sub
+
+    Public Sub SetDistances(ByVal inX As Double) Implements iRebarExtent.SetDistances
+        SetDistances(inX, Origin.Point.Y, Origin.Point.Z)
+    End Sub
+
+    Public Sub SetRotations(ByVal inRx As Double, ByVal inRy As Double, ByVal inRz As Double) Implements iRebarExtent.SetRotations
+        Dim O As sOriginPoint = Origin
+        O.Rot = New sPoint3D(inRx, inRy, inRz)
+        Origin = O
+    End Sub
+
+    Public Sub Move(ByVal inDX As Double, ByVal inDY As Double, ByVal inDZ As Double) Implements iRebarExtent.Move
+        SetDistances(Origin.Point.X + inDX, Origin.Point.Y + inDY, Origin.Point.Z + inDZ)
+    End Sub
+
+    Public Sub RotateZ(ByVal inRz As Double) Implements iRebarExtent.RotateZ
+        SetRotations(Origin.Rot.X, Origin.Rot.Y, Origin.Rot.Z + inRz)
+    End Sub
+
+    Public Function Duplicate() As iRebarExtent Implements iRebarExtent.Duplicate
+        Return Me
+    End Function
+
+    Public Function LocateInGlobal() As FunctionResponse Implements iRebarExtent.LocateInGlobal
+        Return FunctionResponse.OK
+    End Function
+
+    ''' <summary>
+    ''' Enters the bar in the rebar schedule of inDetObj (inNos sets of it) and keeps the mark.
+    ''' </summary>
+    Public Function AssignBarMark(ByVal inDetObj As cDetailedObject, ByVal inNos As Integer) As String Implements iRebarExtent.AssignBarMark
+        If inDetObj Is Nothing Then Return BarMark
+        BarMark = inDetObj.RebarSchedule.AddBar(inDetObj.Caption, Rebar.Desig, BarCount() * inNos, Rebar)
+        Rebar.Mark = BarMark
+        Return BarMark
+    End Function
+
+    Public Function SynchoriseWithPrevious(ByVal inPrev As iRebarExtent) As FunctionResponse Implements iRebarExtent.SynchoriseWithPrevious
+        If inPrev Is Nothing Then Return FunctionResponse.NotOK
+        BarMark = inPrev.BarMark
+        BarMark2 = inPrev.BarMark2
+        FlipX = inPrev.FlipX
+        FlipY = inPrev.FlipY
+        HideInExtents = inPrev.HideInExtents
+        Return FunctionResponse.OK
+    End Function
+
+    Private Function CallText(ByVal inMark As String, ByVal inPlace As RebarPlacementCodes) As String
+        Return BarCount().ToString & "-" & cAppDet.GenerateRebarCall(inMark, BarDesig, inPlace)
+    End Function
+
+    Private Function MakeCall(ByVal inText As String, ByVal inX1 As Double, ByVal inX2 As Double, ByVal inY As Double, ByVal inDx As Double, ByVal inDy As Double) As sLineDotCall
+        Dim C As New sCallOut2D(inText, (inX1 + inX2) / 2, inY, inDx, inDy)
+        Dim L As New sPolyLines2D(1)
+        L.Item(1) = New sPolyLine2D(New sLine2D(inX1, inY, inX2, inY))
+        Dim R As New sLineDotCall(C, L)
+        R.ParentTag = ParentTag
+        Return R
+    End Function
+
+    Public Function GetCalloutInElevation(ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations) As sLineDotCall Implements iRebarExtent.GetCalloutInElevation
+        Dim B As sBounds3D = Bounds
+        Return MakeCall(CallText(BarMark, BarPlace), B.MinX, B.MaxX, B.MinZ, inDx, inDy)
+    End Function
+
+    Public Function GetCalloutInSection(ByVal inVPlane As sPlane, ByVal inVDepth As Double, ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double) As sLineDotCall Implements iRebarExtent.GetCalloutInSection
+        Dim B As sBounds3D = Bounds
+        Return MakeCall(CallText(BarMark, BarPlace), B.MinY, B.MaxY, B.MinZ, inDx, inDy)
+    End Function
+
+    Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements iRebarExtent.SelectAtPoint
+        Dim B As sBounds3D = Bounds
+        Return inX >= B.MinX And inX <= B.MaxX And inY >= B.MinY And inY <= B.MaxY
+    End Function
+
+    Private Function BarCount() As Integer
+        Return 1
+    End Function
+
+    Public Function AssignBarMark2(ByVal inDetObj As cDetailedObject, ByVal inNos As Integer) As String Implements iRebarExtent.AssignBarMark2
+        Return BarMark2
+    End Function
+
+    Public ReadOnly Property Bounds As sBounds3D Implements iRebarExtent.Bounds
+        Get
+            Return New sBounds3D(Origin.Point.X + X1, Origin.Point.Y, Origin.Point.Z, Origin.Point.X + X2, Origin.Point.Y, Origin.Point.Z)
+        End Get
+    End Property
+
+    Public Function GetCalloutInPlan(ByVal inCallX As Double, ByVal inBarY As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations, _
+                                     ByVal inLayerID As RebarStripLayerTypes) As sLineDotCall Implements iRebarExtent.GetCalloutInPlan
+        Return MakeCall(CallText(BarMark, BarPlace), Origin.Point.X + X1, Origin.Point.X + X2, Origin.Point.Y, 0, inDy)
+    End Function
+
+    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iRebarExtent.WriteToXML
+        inFile.WriteNodeStart("RebarExtentSingle", inTabs)
+        inFile.WriteValueLine("IDName", IDName, inTabs + 1)
+        inFile.WriteValueLine("BarMark", BarMark, inTabs + 1)
+        inFile.WriteValueLine("BarPlace", BarPlace.ToString, inTabs + 1)
+        inFile.WriteValueLine("FlipX", FlipX.ToString, inTabs + 1)
+        inFile.WriteValueLine("FlipY", FlipY.ToString, inTabs + 1)
+        inFile.WriteValueLine("ParentTag", ParentTag, inTabs + 1)
+        inFile.WriteValueLine("BarDesig", Rebar.Desig, inTabs + 1)
+        inFile.WriteValueLine("BarDia", cApp.DblToStr(Rebar.Dia), inTabs + 1)
+        inFile.WriteAttributeLine("Origin", inTabs + 1, New String() {"X", "Y", "Z", "RZ"}, New Double() {Origin.Point.X, Origin.Point.Y, Origin.Point.Z, Origin.Rot.Z})
+        inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"X1", "X2"}, New Double() {X1, X2})
+        inFile.WriteNodeEnd("RebarExtentSingle", inTabs)
+        Return True
+    End Function
+
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iRebarExtent.ReadFromXML
+        XMLTag = "RebarExtentSingle"
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "IDName" : IDName = inFile.ValString
+                Case "BarMark" : BarMark = inFile.ValString : Rebar.Mark = BarMark
+                Case "BarPlace"
+                    Try
+                        BarPlace = CType([Enum].Parse(GetType(RebarPlacementCodes), inFile.ValString), RebarPlacementCodes)
+                    Catch ex As Exception
+                    End Try
+                Case "FlipX" : FlipX = inFile.ValBool
+                Case "FlipY" : FlipY = inFile.ValBool
+                Case "ParentTag" : ParentTag = inFile.ValString
+                Case "BarDesig" : Rebar.Desig = inFile.ValString
+                Case "BarDia" : Rebar.Dia = inFile.ValDouble
+                Case "Origin"
+                    Dim L() As String = inFile.AttributesPairString(",")
+                    SetDistances(cXMLFile.FindDblAttrFromPairList(L, "X", 0), cXMLFile.FindDblAttrFromPairList(L, "Y", 0), cXMLFile.FindDblAttrFromPairList(L, "Z", 0))
+                    SetRotations(0, 0, cXMLFile.FindDblAttrFromPairList(L, "RZ", 0))
+                Case "Dims"
+                    Dim L() As String = inFile.AttributesPairString(",")
+                    X1 = cXMLFile.FindDblAttrFromPairList(L, "X1", 0)
+                    X2 = cXMLFile.FindDblAttrFromPairList(L, "X2", 0)
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Alive = True
+        Return True
+    End Function
+End Structure
