@@ -105,8 +105,9 @@ Public Module mVectors
     End Function
 
     ''' <summary>
-    ''' Row-vector matrix (p * M) that turns global Z onto the direction of inV by the smallest
-    ''' rotation.
+    ''' Row-vector matrix (p * M) that turns global Z onto the direction of inV, global X onto the
+    ''' level direction Z x inV and global Y onto inV x (Z x inV): a face whose normal is inV, turned
+    ''' back by GetMatrixForVectorToGlobalZ, keeps its level edges along X and its upright ones in Y.
     ''' </summary>
     Public Function GetMatrixForGlobalZToVector(ByVal inV As sVector3) As sMatrix
         Dim x As Double = inV.X, y As Double = inV.Y, z As Double = inV.Z
@@ -119,15 +120,12 @@ Public Module mVectors
             If z < 0 Then M.M22 = -1 : M.M33 = -1 ' half turn about X
             Return M
         End If
-        ' Axis k = Z x v / s = (-y, x, 0) / s; Rodrigues, then transposed for row vectors.
-        Dim kx As Double = -y / s, ky As Double = x / s, c As Double = z, v As Double = 1 - c
-        Dim R(2, 2) As Double
-        R(0, 0) = c + kx * kx * v : R(0, 1) = kx * ky * v : R(0, 2) = ky * s
-        R(1, 0) = kx * ky * v : R(1, 1) = c + ky * ky * v : R(1, 2) = -kx * s
-        R(2, 0) = -ky * s : R(2, 1) = kx * s : R(2, 2) = c
-        M.M11 = R(0, 0) : M.M12 = R(1, 0) : M.M13 = R(2, 0)
-        M.M21 = R(0, 1) : M.M22 = R(1, 1) : M.M23 = R(2, 1)
-        M.M31 = R(0, 2) : M.M32 = R(1, 2) : M.M33 = R(2, 2)
+        ' Rows are the images of global X, Y, Z: X to k = Z x v / s = (-y, x, 0) / s (level),
+        ' Y to v x k (up when v is level), Z to v.
+        Dim kx As Double = -y / s, ky As Double = x / s
+        M.M11 = kx : M.M12 = ky : M.M13 = 0
+        M.M21 = -z * ky : M.M22 = z * kx : M.M23 = s
+        M.M31 = x : M.M32 = y : M.M33 = z
         Return M
     End Function
 

@@ -160,7 +160,7 @@ Public Structure sPolygons2D
     Private Function NetArea() As PathsD
         Dim holes As PathsD = Nothing
         Dim solid As PathsD = SolidAndHoles(holes)
-        Dim u As PathsD = Clipper.Union(solid, FillRule.NonZero)
+        Dim u As PathsD = Clipper.Union(solid, Nothing, FillRule.NonZero, ClipPrecision)
         If holes.Count = 0 Then Return u
         Return Clipper.Difference(u, holes, FillRule.NonZero, ClipPrecision)
     End Function
