@@ -20,6 +20,7 @@ Public Class GraphExampleForm1
         ' Graph must be assigned before InitializeSpecialGraphClassItems runs, since that method
         ' calls members of Me.Graph and would throw on Nothing.
         Graph = New cGraph(Me, picBox, "Moment Curvature Graph Properties")
+        Graph.Container = xApplication.ObjectModel
 
 
         'Start Adding Data Points To PlotFunctions.

@@ -21,19 +21,23 @@ Public Class GraphExampleForm2
         Next
 
         Graph1 = New cGraph(Me, picBox1)
+        Graph1.Container = xApplication.ObjectModel
         Call Me.SetGraphPlotFunctions(Graph1, x, y1, y2, y3)
 
         Graph2 = New cGraph(Me, picBox2)
+        Graph2.Container = xApplication.ObjectModel
         Call Me.SetGraphPlotFunctions(Graph2, x, y1, y2, y3)
         ' Every series starts at (0, 0), and zero has no logarithm, so the log axes here and below
         ' also receive that point.
         Graph2.XAxis.AxisType = cGraphAxis.eAxisType.Log
 
         Graph3 = New cGraph(Me, picBox3)
+        Graph3.Container = xApplication.ObjectModel
         Call Me.SetGraphPlotFunctions(Graph3, x, y1, y2, y3)
         Graph3.YAxis.AxisType = cGraphAxis.eAxisType.Log
 
         Graph4 = New cGraph(Me, picBox4)
+        Graph4.Container = xApplication.ObjectModel
         Call Me.SetGraphPlotFunctions(Graph4, x, y1, y2, y3)
         ' Must follow SetGraphPlotFunctions, which assigns lblCoordinates to every graph; placed
         ' earlier, that call would overwrite Nothing.

@@ -76,6 +76,7 @@ Public Class GraphExampleForm5
       "", _
       cGraphAxis.eAxisType.Linear, _
       cGraphAxis.eAxisType.Linear)
+    Graph1.Container = xApplication.ObjectModel
     ' Insert plot functions from array points
     '
     ' Graph1
@@ -179,6 +180,7 @@ Public Class GraphExampleForm5
       "", _
       cGraphAxis.eAxisType.Linear, _
       cGraphAxis.eAxisType.Linear)
+    Graph2.Container = xApplication.ObjectModel
     ' Insert plot functions from array points
     '
     ' Graph2

@@ -87,7 +87,7 @@ Public MustInherit Class cModelBaseCollection(Of T As cModelBase)
           End If
           Me.m_Data = New List(Of T)
           Me.m_Data.Capacity = other.m_Data.Capacity
-          For Each item In other.m_Data
+          For Each item As T In other.m_Data
             ' Each item is cloned rather than shared, so the two collections never hold the same
             ' object. The copy is then re-parented to this collection.
             Dim newItem As T = DirectCast(item.Clone(), T)
@@ -142,7 +142,7 @@ Public MustInherit Class cModelBaseCollection(Of T As cModelBase)
 #End Region 'Initialization
 
 #Region "Properties and Methods"
-  Public Overrides ReadOnly Property Model As cModel
+  Public Overrides ReadOnly Property Model As cModel Implements IBaseCollection.Model
     <DebuggerStepThrough>
     Get
       Return MyBase.Model
@@ -151,7 +151,7 @@ Public MustInherit Class cModelBaseCollection(Of T As cModelBase)
 
   ''' <summary>Return data type name in collection</summary>
   <System.ComponentModel.Browsable(False)>
-  Public ReadOnly Property ItemType() As String
+  Public ReadOnly Property ItemType() As String Implements IBaseCollection.ItemType
     Get
       Return GetType(T).FullName
     End Get
@@ -202,7 +202,7 @@ End Property
   ''' <summary>Index property to access object in collection </summary>
   ''' <param name="obj">Object to find index of</param>
   ''' <remarks>Returns -1 if not in collection</remarks>
-  Public ReadOnly Property Index(ByVal obj As cModelBase) As Integer
+  Public ReadOnly Property Index(ByVal obj As cModelBase) As Integer Implements IBaseCollection.Index, IBaseCollection.Item
     Get
       If obj Is Nothing Then
         Return -1
@@ -227,7 +227,7 @@ End Property
 
   ''' <summary>Returns the current number of data items</summary>
   <System.ComponentModel.Browsable(False)>
-Public ReadOnly Property Count() As Integer
+Public ReadOnly Property Count() As Integer Implements IBaseCollection.Count
   Get
     Return m_Data.Count
   End Get
@@ -235,7 +235,7 @@ End Property
 
   ''' <summary>Returns the current number of living data objects</summary>
   <System.ComponentModel.Browsable(False)>
-  Public ReadOnly Property CountAlive As Integer
+  Public ReadOnly Property CountAlive As Integer Implements IBaseCollection.CountAlive
     Get
       ' Dead items stay in the list until Clean, so this can be less than Count.
       Dim i As Integer = 0
@@ -316,7 +316,7 @@ End Property
     If value Is Nothing Then Throw New cException(cException.eType.NullPointer)
     Dim n As Integer
     For Each obj As cModelBase In value
-      n = AddModelBase(obj)
+      n = IBaseCollection_Add(obj)
     Next
     Return n
   End Function
@@ -358,7 +358,7 @@ End Property
   End Function
 
   ''' <summary>Flip two items in a collection. Used when sorting a list item on key criteria</summary>
-  Overridable Overloads Sub Flip(index1 As Integer, index2 As Integer)
+  Overridable Overloads Sub Flip(index1 As Integer, index2 As Integer) Implements IBaseCollection.Flip
     ' Both indexes are checked before any swap, so a failure leaves the list unchanged.
     If InRange(index1) = False Then Throw New cException(cException.eType.ArgumentOutofRange, "Index1 is not in collection")
     If InRange(index2) = False Then Throw New cException(cException.eType.ArgumentOutofRange, "Index2 is not in collection")
@@ -425,7 +425,7 @@ End Property
       .Write("m_Data.Count", m_Data.Count)
       .Write("m_IncrementCapacity", Me.m_IncrementCapacity)
       .Write("m_FormCaption", Me.m_FormCaption)
-      For Each item In m_Data
+      For Each item As T In m_Data
         .Write("item", item)
       Next
       .WriteEnd()
@@ -548,7 +548,7 @@ End Property
 
   ''' <summary>Clear collection of all data WITHOUT disposing the items in the collection</summary>
   ''' <remarks>Collection may be the owner of the object in the collection</remarks>
-  Overridable Overloads Sub Clear()
+  Overridable Overloads Sub Clear() Implements IBaseCollection.Clear
     ' Items keep their container and alive state. The collection only forgets them, and no
     ' notice or event is sent.
     m_Data.Clear()
@@ -631,7 +631,7 @@ End Property
   ''' If a default object does not exist in the list, use GetFirstAlive instead</param>
   ''' <returns>Index of desired objects. -1 means no object was found</returns>
   ''' <remarks></remarks>
-  Public Overloads Function GetAddFirstAlive(Optional ByVal mytype As Type = Nothing, Optional ByVal objectToSkip As Integer = -1) As Integer
+  Public Overloads Function GetAddFirstAlive(Optional ByVal mytype As Type = Nothing, Optional ByVal objectToSkip As Integer = -1) As Integer Implements IBaseCollection.GetAddFirstAlive
     Dim desiredtype As Type = mytype
     If desiredtype Is Nothing Then desiredtype = GetType(T)
     ' Falling back to T accepts any alive item. objectToSkip excludes one index from the match.
@@ -681,7 +681,7 @@ End Property
   ''' <remarks>This returns the first item in the list that is alive and that can be cast to the
   ''' type mytype. For example:  MyShapeTypes.GetFirstAlive (GetType(intPolygonShape)
   ''' could return any shape derived from intpolygonshape</remarks>
-  Public Overloads Function GetFirstAlive(Optional ByVal mytype As Type = Nothing, Optional ByVal objectToSkip As Integer = -1) As Integer
+  Public Overloads Function GetFirstAlive(Optional ByVal mytype As Type = Nothing, Optional ByVal objectToSkip As Integer = -1) As Integer Implements IBaseCollection.GetFirstAlive
     If mytype IsNot Nothing Then
       ' A type unrelated to T throws. A type that merely matches nothing returns -1.
       If GetType(T).IsAssignableFrom(mytype) = False Then Throw New cException(cException.eType.ArgumentOutofRange, "Type cannot be stored in collection")
@@ -707,7 +707,7 @@ End Property
   ''' <summary>Check to see if index is in collection and its object is alive</summary>
   ''' <param name="index">Zero based index in collection</param>
   ''' <remarks></remarks>
-  Public Function InRangeAndAlive(ByVal index As Integer) As Boolean
+  Public Function InRangeAndAlive(ByVal index As Integer) As Boolean Implements IBaseCollection.InRangeAndAlive
     If InRange(index) Then
       Dim obj As T = Me.Item(index)
       ' Reading Alive assumes the slot is not Nothing.
@@ -719,7 +719,7 @@ End Property
   ''' <summary>Is index in collection?</summary>
   ''' <param name="index">Zero based index in collection</param>
   ''' <remarks>Does not check alive status</remarks>
-  Public Function InRange(ByVal index As Integer) As Boolean
+  Public Function InRange(ByVal index As Integer) As Boolean Implements IBaseCollection.InRange
 
     If index >= 0 Then
       ' Example: with Count 3, only 0, 1 and 2 are in range. With Count 0, nothing is.
@@ -801,14 +801,14 @@ End Property
     Return ""
   End Function
 
-  Overridable Function UserCanChangeItemWhenModelIsLocked() As Boolean
+  Overridable Function UserCanChangeItemWhenModelIsLocked() As Boolean Implements IBaseCollection.UserCanChangeItemWhenModelIsLocked
     Return False
   End Function
 
   ''' <summary>Find desired object in parent models</summary>
   ''' <returns>Found or nothing</returns>
   ''' <remarks></remarks>
-  Private Function IBaseCollection_ContainerOfType(Of K)() As K Implements IBaseCollection.ContainerOfType
+  Private Function IBaseCollection_ContainerOfType(Of K As cModelBase)() As K Implements IBaseCollection.ContainerOfType
     Return ContainerOfType(Of K)()
   End Function
 
@@ -827,7 +827,7 @@ End Property
   End Sub
 
   ' This event is raised when collection is cleared
-  Public Sub RaiseEvent_DeleteCollection(ByVal a As cModelBase)
+  Public Sub RaiseEvent_DeleteCollection(ByVal a As cModelBase) Implements IBaseCollection.RaiseEvent_DeleteCollection
     RaiseEvent OnDeletion_Event(a, a.Container)
   End Sub
 #End Region 'Events

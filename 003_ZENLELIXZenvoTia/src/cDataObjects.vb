@@ -200,7 +200,7 @@ Public Class cDataTable
   ''' <summary>
   ''' The cast throws if index is out of range. It assumes every row is a cDataRow.
   ''' </summary>
-  Default Public ReadOnly Property RowsExtended(ByVal index As Integer) As cDataRow
+  Default Public ReadOnly Property Item(ByVal index As Integer) As cDataRow
     Get
       Return CType(Rows(index), cDataRow)
     End Get

@@ -27,11 +27,11 @@ Public MustInherit Class cDesignValue
 #Region "Properties"
 
 
-	Public MustOverride Property SpecifiedValue As Object Implements IDesignValue.SpecifiedValue
+	Public MustOverride Property IDesignValue_SpecifiedValue As Object Implements IDesignValue.SpecifiedValue
 
-	Public MustOverride Property OriginalValue As Object Implements IDesignValue.OriginalValue
+	Public MustOverride Property IDesignValue_OriginalValue As Object Implements IDesignValue.OriginalValue
 
-	Public MustOverride Property ProgramDeterminedValue As Object Implements IDesignValue.ProgramDeterminedValue
+	Public MustOverride Property IDesignValue_ProgramDeterminedValue As Object Implements IDesignValue.ProgramDeterminedValue
 
 	Public Property Varies As Boolean Implements IDesignValue.Varies
 
@@ -48,11 +48,11 @@ Public MustInherit Class cDesignValue
 	''' exactly one side is Nothing.
 	''' </summary>
 	Function IsValueChanged() As Boolean Implements IDesignValue.IsValueChanged
-		Return cCompareNullableItems.CompareTo(OriginalValue, SpecifiedValue) <> 0
+		Return cCompareNullableItems.CompareTo(IDesignValue_OriginalValue, IDesignValue_SpecifiedValue) <> 0
 	End Function
 
 	Public Sub SetOriginalFromSpecified() Implements IDesignValue.SetOriginalFromSpecified
-		OriginalValue = SpecifiedValue
+		IDesignValue_OriginalValue = IDesignValue_SpecifiedValue
 	End Sub
 
 #End Region

@@ -228,8 +228,8 @@ Partial Public Class cDisplayUnit
         CheckNum = False
         ' Units messages are suppressed during evaluation, and this is switched back off on both
         ' the success and failure exits.
-        Calculator.Settings.SkipUnitsMessage = True
-        Calculator.Settings.IsCalculatedValue = False
+        xApplication.Calculator.Settings.SkipUnitsMessage = True
+        xApplication.Calculator.Settings.IsCalculatedValue = False
 
         ' A blank entry is accepted as zero.
         If Trim(Text) = "" Then Text = "0"
@@ -244,33 +244,33 @@ Partial Public Class cDisplayUnit
         Else
             ' Here we have special cases only for values to this point in interactive tabular editing
             If CheckForSpecialItems(Text) Then
-                If TextIsInteger Or Calculator.Settings.CalculatorResultToBeInteger Then
-                    lValue = SetDoubleToInt32(CDblX(Calculator.Settings.CalculatorResult))
+                If TextIsInteger Or xApplication.Calculator.Settings.CalculatorResultToBeInteger Then
+                    lValue = SetDoubleToInt32(CDblX(xApplication.Calculator.Settings.CalculatorResult))
                     Text = CStr(lValue)
                 Else
-                    Text = Calculator.Settings.CalculatorResult
+                    Text = xApplication.Calculator.Settings.CalculatorResult
                 End If
-                Calculator.Settings.IsCalculatedValue = True
+                xApplication.Calculator.Settings.IsCalculatedValue = True
                 CheckNum = True
-            ElseIf Calculator.CalculateFormula(Text, True, 0, True, dValue, Msg) Then
-                If TextIsInteger Or Calculator.Settings.CalculatorResultToBeInteger Then
+            ElseIf xApplication.Calculator.CalculateFormula(Text, True, 0, True, dValue, Msg) Then
+                If TextIsInteger Or xApplication.Calculator.Settings.CalculatorResultToBeInteger Then
                     Dim s As String = CStr(dValue)
                     lValue = CLngX(s)
                     Text = CStr(lValue)
                 Else
                     Text = CStr(dValue)
                 End If
-                Calculator.Settings.IsCalculatedValue = True
+                xApplication.Calculator.Settings.IsCalculatedValue = True
                 CheckNum = True
             Else
                 If Not SuppressMessage Then
                     Msg = Text & cI18N.GT(" is an illegal value!")
                 End If
-                Calculator.Settings.SkipUnitsMessage = False
+                xApplication.Calculator.Settings.SkipUnitsMessage = False
                 Exit Function
             End If
         End If
-        Calculator.Settings.SkipUnitsMessage = False
+        xApplication.Calculator.Settings.SkipUnitsMessage = False
     End Function
 
     ''' <summary>
@@ -295,7 +295,7 @@ Partial Public Class cDisplayUnit
         UnitString = ""
 
         CheckForSpecialItems = False
-        PreviousUnits = CType(Calculator.Settings.PreviousCalculatorUnits.Clone, cUnits)
+        PreviousUnits = CType(xApplication.Calculator.Settings.PreviousCalculatorUnits.Clone, cUnits)
         For i = 1 To Len(Trim$(Text))
             ss = Mid$(Trim$(Text), i, 1)
             If IsNumeric(ss) Then
@@ -376,13 +376,13 @@ FtIn:
             UnitString = "KPA"
             NumberString = CStr(CDblX(NumberString) * 1000)
         End If
-        If GetExcelUnits(UnitString, Calculator.Settings.CalculatorUnitType, Calculator.Settings.PreviousCalculatorUnits, Calculator.Settings.LengthUnitSpecial, True) Then
-            Calculator.Settings.CalculatorResult = NumberString
-            Calculator.Settings.UnitsBoxWasClicked = False
+        If GetExcelUnits(UnitString, xApplication.Calculator.Settings.CalculatorUnitType, xApplication.Calculator.Settings.PreviousCalculatorUnits, xApplication.Calculator.Settings.LengthUnitSpecial, True) Then
+            xApplication.Calculator.Settings.CalculatorResult = NumberString
+            xApplication.Calculator.Settings.UnitsBoxWasClicked = False
             ' The column units are kept in SpecialCalculatorUnits before being cleared for this
             ' conversion.
-            Calculator.Settings.SpecialCalculatorUnits = CType(Calculator.Settings.DBInteractiveColumnUnits.Clone, cUnits)
-            Calculator.Settings.DBInteractiveColumnUnits.Clear()
+            xApplication.Calculator.Settings.SpecialCalculatorUnits = CType(xApplication.Calculator.Settings.DBInteractiveColumnUnits.Clone, cUnits)
+            xApplication.Calculator.Settings.DBInteractiveColumnUnits.Clear()
             With New fCalculator(xApplication.ObjectModel)
                 .SetCalculatorUnits()
                 .ConvertUnits(True)
@@ -390,7 +390,7 @@ FtIn:
             End With
             ' The calculator form is only used to convert CalculatorResult, and is disposed at
             ' once.
-            Calculator.Settings.CalculatorIsRunning = False
+            xApplication.Calculator.Settings.CalculatorIsRunning = False
             CheckForSpecialItems = True
         End If
         If CheckForSpecialItems Then GoTo DoneCheckForSpecialItems
@@ -415,24 +415,24 @@ zeroth:                 NumberString = ""
         End If
         Dim dValue As Double
 
-        If Not Calculator.CalculateFormula(NumberString, True, 0, True, dValue, Msg) Then GoTo DoneCheckForSpecialItems
-        If GetExcelUnits(UnitString, Calculator.Settings.CalculatorUnitType, Calculator.Settings.CalculatorUnits, Calculator.Settings.LengthUnitSpecial, True) Then
-            Calculator.Settings.CalculatorResult = dValue.ToString
-            Calculator.Settings.UnitsBoxWasClicked = False
-            Calculator.ClearDBInteractiveColumnUnits()
+        If Not xApplication.Calculator.CalculateFormula(NumberString, True, 0, True, dValue, Msg) Then GoTo DoneCheckForSpecialItems
+        If GetExcelUnits(UnitString, xApplication.Calculator.Settings.CalculatorUnitType, xApplication.Calculator.Settings.CalculatorUnits, xApplication.Calculator.Settings.LengthUnitSpecial, True) Then
+            xApplication.Calculator.Settings.CalculatorResult = dValue.ToString
+            xApplication.Calculator.Settings.UnitsBoxWasClicked = False
+            xApplication.Calculator.ClearDBInteractiveColumnUnits()
             With New fCalculator(xApplication.ObjectModel)
                 .SetCalculatorUnits()
                 .ConvertUnits(True)
                 .Dispose()
             End With
-            Calculator.Settings.CalculatorIsRunning = False
+            xApplication.Calculator.Settings.CalculatorIsRunning = False
             CheckForSpecialItems = True
         End If
 
 DoneCheckForSpecialItems:
         ' PreviousCalculatorUnits was snapshotted on entry and is restored at every exit, so
         ' parsing leaves it as it was.
-        Calculator.Settings.PreviousCalculatorUnits = CType(PreviousUnits.Clone, cUnits)
+        xApplication.Calculator.Settings.PreviousCalculatorUnits = CType(PreviousUnits.Clone, cUnits)
     End Function
 
 #End Region

@@ -428,7 +428,7 @@ Partial Public Class cDisplayUnit
     End Sub
 
     Public Overrides Function ConvertTo(ByVal PropertyName As String, ByVal PropertyValue As Object, _
-       ByVal ConvertUnits As Boolean, ByVal ShowFormatted As Boolean, Optional ByVal MyUnitsType As eType = eType.Length) As Object
+       ByVal ConvertUnits As Boolean, ByVal ShowFormatted As Boolean, Optional ByVal MyUnitsType As eType = Nothing) As Object
         ConvertTo = MyBase.ConvertTo(PropertyName, PropertyValue, ConvertUnits, ShowFormatted, MyUnitsType)
         Dim LengthSpecial As Integer
         Dim SpecialUnitNames() As String = Nothing
@@ -452,7 +452,7 @@ Partial Public Class cDisplayUnit
         End If
     End Function
 
-    Public Overrides Function ConvertFrom(ByVal PropertyName As String, ByVal Value As Object, ByVal ConvertUnits As Boolean, Optional MyUnitsType As eType = eType.Length, _
+    Public Overrides Function ConvertFrom(ByVal PropertyName As String, ByVal Value As Object, ByVal ConvertUnits As Boolean, Optional MyUnitsType As eType = Nothing, _
                                          Optional MyEnumType As Type = Nothing) As Object
         ConvertFrom = MyBase.ConvertFrom(PropertyName, Value, ConvertUnits, MyUnitsType, MyEnumType)
         Dim LengthSpecial As Integer

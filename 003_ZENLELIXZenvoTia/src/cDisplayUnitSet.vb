@@ -183,6 +183,26 @@ Public Class cDisplayUnitSet
     End Set
   End Property
 
+  ''' <summary>Same as DisplayUnits.</summary>
+  Public Property Item(Index As eType) As cDisplayUnit
+    Get
+      Return DisplayUnits(Index)
+    End Get
+    Set(value As cDisplayUnit)
+      DisplayUnits(Index) = value
+    End Set
+  End Property
+
+  ''' <summary>Same as DisplayUnits.</summary>
+  Public Property Units(Index As eType) As cDisplayUnit
+    Get
+      Return DisplayUnits(Index)
+    End Get
+    Set(value As cDisplayUnit)
+      DisplayUnits(Index) = value
+    End Set
+  End Property
+
   ''' <summary>
   ''' Flat saved form of a set. UnitType is one-based: entries 1 to NumberUnitTypes hold units,
   ''' and entry 0 is only a placeholder.

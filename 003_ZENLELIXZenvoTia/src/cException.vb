@@ -22,6 +22,45 @@ Public Class cException : Inherits System.ApplicationException
         <cException.cDescription("Illegal argument")>               IllegalArgument
         <cException.cDescription("Out of memory")>                  OutOfMemory
         <cException.cDescription("Unknown error")>                  UnknownError
+        <cException.cDescription("Error")> None
+        <cException.cDescription("General error")> General
+        <cException.cDescription("General error")> ErrorGeneral
+        <cException.cDescription("General exception")> GeneralException
+        <cException.cDescription("General exception")> GeneralException2
+        <cException.cDescription("Error")> [Error]
+        <cException.cDescription("Error")> ERROR_EXCEPTION
+        <cException.cDescription("Error")> DefaultMessage
+        <cException.cDescription("Error")> Custom
+        <cException.cDescription("Unknown error")> Unknown
+        <cException.cDescription("Unexpected error")> Unexpected
+        <cException.cDescription("Failure")> Failure
+        <cException.cDescription("Method failed")> MethodFailed
+        <cException.cDescription("Initialization failure")> InitializationFailure
+        <cException.cDescription("Invalid argument")> InvalidArgument
+        <cException.cDescription("Bad argument")> BadArgument
+        <cException.cDescription("Bad input arguments")> BadInputArgs
+        <cException.cDescription("Invalid parameter")> InvalidParameter
+        <cException.cDescription("Invalid input")> InvalidInput
+        <cException.cDescription("Invalid value")> Invalid
+        <cException.cDescription("Input error")> InputError
+        <cException.cDescription("Argument out of range")> ArgumentOutofRange
+        <cException.cDescription("Input out of range")> OutOfRangeInputerror
+        <cException.cDescription("Object is Nothing")> ObjectIsNothing
+        <cException.cDescription("Value can not be Nothing")> CanNotBeNothing
+        <cException.cDescription("Case not found")> CaseNotFound
+        <cException.cDescription("No enumeration value has this description")> CanNotFindMatchingEnumerationDescription
+        <cException.cDescription("Unknown CommonTo change arguments")> UnknownCommonToChangeArgs
+        <cException.cDescription("Programming error")> ProgrammingError
+        <cException.cDescription("Programming error")> Programming
+        <cException.cDescription("Program bug")> ProgramBug
+        <cException.cDescription("Program error")> Program
+        <cException.cDescription("Coding error")> CodingError
+        <cException.cDescription("Internal logic error")> InternalLogicError
+        <cException.cDescription("Internal code fault")> InternalCodeFault
+        <cException.cDescription("Internal error")> Internal
+        <cException.cDescription("Internal error")> eInternalError
+        <cException.cDescription("Program bug")> IBOPBug
+        <cException.cDescription("Program customization error")> ProgramCustomization
         '---Stcode_enumend
     End Enum
 
@@ -29,6 +68,22 @@ Public Class cException : Inherits System.ApplicationException
 
     Public Sub New(ByRef msg As String)
         MyBase.New(CreateMessage(eType.GenericError, msg))
+
+        ShowMessage()
+    End Sub
+
+    Public Sub New(ByVal myType As eType)
+        MyBase.New(CreateMessage(myType, ""))
+
+        ShowMessage()
+    End Sub
+
+    ''' <summary>
+    ''' Wraps an exception caught by the caller; its message becomes this one's and it is kept as
+    ''' the inner exception.
+    ''' </summary>
+    Public Sub New(ByVal innerException As Exception)
+        MyBase.New(CreateMessage(eType.GenericError, innerException.Message), innerException)
 
         ShowMessage()
     End Sub

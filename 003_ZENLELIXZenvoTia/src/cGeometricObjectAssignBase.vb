@@ -498,7 +498,7 @@ Public MustInherit Class cGeometricObjectAssignBase
     ''' <returns>The converted value</returns>
     ''' <remarks></remarks>
     Public Overrides Function ConvertTo(ByVal PropertyName As String, ByVal PropertyValue As Object,
-                                        ByVal ConvertUnits As Boolean, ByVal ShowFormatted As Boolean, Optional ByVal MyUnitsType As cDisplayUnit.eType = cDisplayUnit.eType.Text) As Object
+                                        ByVal ConvertUnits As Boolean, ByVal ShowFormatted As Boolean, Optional ByVal MyUnitsType As cDisplayUnit.eType = Nothing) As Object
         ' call the base class to convert properties that it has first
         Dim MyValue As Object = MyBase.ConvertTo(PropertyName, PropertyValue, ConvertUnits, ShowFormatted, MyUnitsType)
 
@@ -536,7 +536,7 @@ Public MustInherit Class cGeometricObjectAssignBase
     ''' <returns>The converted value</returns>
     ''' <remarks></remarks>
     Public Overrides Function ConvertFrom(ByVal PropertyName As String, ByVal Value As Object,
-                                          ByVal ConvertUnits As Boolean, Optional ByVal MyUnitsType As cDisplayUnit.eType = cDisplayUnit.eType.Text,
+                                          ByVal ConvertUnits As Boolean, Optional ByVal MyUnitsType As cDisplayUnit.eType = Nothing,
                                           Optional ByVal MyEnumType As Type = Nothing) As Object
         ' Return converted data
         Dim MyValue As Object = MyBase.ConvertFrom(PropertyName, Value, ConvertUnits, MyUnitsType, MyEnumType)

@@ -395,7 +395,7 @@ Public Property MouseCrossHairs() As cGraphCrossHairs
     Set(ByVal Value As cGraphCrossHairs)
         ' Replaces item 0 in place and does not pass through AssignProperty, unlike the other
         ' object properties. It needs the same non-empty collection as the getter.
-        m_GraphCrossHairCollection(0) = Value
+        m_GraphCrossHairCollection.Item(0) = Value
     End Set
 End Property
 #End Region

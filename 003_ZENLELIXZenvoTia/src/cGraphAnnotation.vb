@@ -699,7 +699,7 @@ Public Class cGraphAnnotation
             ' Entries are ordered by their position in this list. Each name comes from a
             ' lambda, so renaming or removing a property breaks the build instead of silently
             ' dropping it from the order. A new browsable property should be added here too.
-            MyBase.SortOrder() = {
+            MyBase.SortOrder = {
                 GetPropertyName(Of cGraphAnnotation, String)(Function(obj) obj.Text),
                 GetPropertyName(Of cGraphAnnotation, ContentAlignment)(Function(obj) obj.AttachLineAnchorLocation),
                 GetPropertyName(Of cGraphAnnotation, Font)(Function(obj) obj.Font),

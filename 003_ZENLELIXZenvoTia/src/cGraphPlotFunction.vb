@@ -14,7 +14,7 @@ Option Infer Off
 ''' Holds one plotted curve: its points plus legend, line, marker, visibility and scale settings.
 ''' PropertyNameSorter sets the order in which its browsable properties appear in the property grid.
 ''' </summary>
-<System.ComponentModel.TypeConverter(GetType(PropertyNameSorter))>
+<System.ComponentModel.TypeConverter(GetType(cGraphPlotFunction.PropertyNameSorter))>
 Public Class cGraphPlotFunction
     Inherits cModelNamed
 

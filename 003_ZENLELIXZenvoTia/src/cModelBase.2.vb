@@ -183,7 +183,7 @@ Public MustInherit Class cValueDbl
     ''' <item>The code that calls ConvertUnits can either be performed before Value is gotten, in which case it must be assigned the return value of ConvertUnits,
     ''' or after Value is gotten, in which case its return value can be ignored (except for a dot-net convert [which returns the modified Value]).
     ''' </item></list></remarks>
-    Public Overrides Function ConvertTo(ByVal PropertyName As String, ByVal PropertyValue As Object, ByVal ConvertUnits As Boolean, ByVal ShowFormatted As Boolean, Optional ByVal MyUnitsType As cDisplayUnit.eType = cDisplayUnit.eType.Automatic) As Object
+    Public Overrides Function ConvertTo(ByVal PropertyName As String, ByVal PropertyValue As Object, ByVal ConvertUnits As Boolean, ByVal ShowFormatted As Boolean, Optional ByVal MyUnitsType As cDisplayUnit.eType = Nothing) As Object
         ConvertTo = MyBase.ConvertTo(PropertyName, PropertyValue, ConvertUnits, ShowFormatted, MyUnitsType)
     End Function
 
@@ -208,7 +208,7 @@ Public MustInherit Class cValueDbl
     ''' or after Value is gotten, in which case its return value can be ignored (except for a dot-net convert [which returns the modified Value]).
     ''' </item></list>
     ''' </remarks>
-    Public Overrides Function ConvertFrom(ByVal PropertyName As String, ByVal Value As Object, ByVal ConvertUnits As Boolean, Optional ByVal MyUnitsType As cDisplayUnit.eType = cDisplayUnit.eType.Automatic, Optional ByVal MyEnumType As System.Type = Nothing) As Object
+    Public Overrides Function ConvertFrom(ByVal PropertyName As String, ByVal Value As Object, ByVal ConvertUnits As Boolean, Optional ByVal MyUnitsType As cDisplayUnit.eType = Nothing, Optional ByVal MyEnumType As System.Type = Nothing) As Object
         ConvertFrom = MyBase.ConvertFrom(PropertyName, Value, ConvertUnits, MyUnitsType, MyEnumType)
     End Function
 #End Region 'Conversions

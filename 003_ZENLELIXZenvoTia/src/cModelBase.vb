@@ -9,7 +9,7 @@ Imports System.Windows.Forms
 ''' registration, and it changes property attributes seen by property grids and tables.
 ''' </summary>
 Public MustInherit Class cModelBase
-    Inherits ComponentModel.ExpandableObjectConverter
+    Inherits System.ComponentModel.ExpandableObjectConverter
     Implements IObserver
     Implements ICloneable
 
@@ -815,6 +815,14 @@ Public MustInherit Class cModelBase
         Return False
     End Function
     ''' <summary>
+    ''' The same with the property's type left as Object.
+    ''' </summary>
+    Public Function ModifyAttributeBrowsable(Of TObject)(ByVal p As System.Linq.Expressions.Expression( _
+            Of System.Func(Of TObject, Object)), _
+        ByVal value As Boolean) As Boolean
+        Return ModifyAttributeBrowsable(Of TObject, Object)(p, value)
+    End Function
+    ''' <summary>
     ''' Overside of the other function
     ''' </summary>
     ''' <param name="propertyName">name of property</param>
@@ -837,8 +845,8 @@ Public MustInherit Class cModelBase
         If pInfo Is Nothing Then Return False
         ' The descriptor comes from TypeDescriptor for the type, not the instance. The changed
         ' attribute object is therefore the one other instances of the type read as well.
-        Dim pDescriptor As ComponentModel.PropertyDescriptor = _
-            ComponentModel.TypeDescriptor.GetProperties( _
+        Dim pDescriptor As System.ComponentModel.PropertyDescriptor = _
+            System.ComponentModel.TypeDescriptor.GetProperties( _
             myType)(pInfo.Name)
         If pDescriptor Is Nothing Then Return False
 
@@ -878,7 +886,7 @@ Public MustInherit Class cModelBase
         If pInfo Is Nothing Then
             Return False
         End If
-        Dim pDescriptor As PropertyDescriptor = ComponentModel.TypeDescriptor.GetProperties(myType)(pInfo.Name)
+        Dim pDescriptor As PropertyDescriptor = System.ComponentModel.TypeDescriptor.GetProperties(myType)(pInfo.Name)
         If pDescriptor Is Nothing Then
             Return False
         End If
@@ -950,7 +958,7 @@ Public MustInherit Class cModelBase
         Dim pInfo As Reflection.PropertyInfo = myType.GetProperty(myPropertyName)
         If pInfo Is Nothing Then Return False
         Dim pDescriptor As PropertyDescriptor = _
-            ComponentModel.TypeDescriptor.GetProperties( _
+            System.ComponentModel.TypeDescriptor.GetProperties( _
             myType)(pInfo.Name)
         If pDescriptor Is Nothing Then Return False
 
@@ -992,7 +1000,7 @@ Public MustInherit Class cModelBase
         Dim pInfo As Reflection.PropertyInfo = myType.GetProperty(myPropertyname)
         If pInfo Is Nothing Then Return False
         Dim pDescriptor As PropertyDescriptor = _
-            ComponentModel.TypeDescriptor.GetProperties( _
+            System.ComponentModel.TypeDescriptor.GetProperties( _
             myType)(pInfo.Name)
         If pDescriptor Is Nothing Then Return False
 
@@ -1144,7 +1152,7 @@ Public MustInherit Class cModelBase
 
     Public Overridable Sub OnCommonToChange(
         ByVal changedObj As cModelBase,
-        ByVal args As cCommonToChangeArgs)
+        ByVal args As cCommonToChangeArgs) Implements IObserver.OnCommonToChange
         If changedObj Is Nothing Then Return
         If args Is Nothing Then Return
 
@@ -1171,7 +1179,7 @@ Public MustInherit Class cModelBase
 
     End Sub
 
-    Public Overridable Sub CommonToUpdateRemoveAndAdd()
+    Public Overridable Sub CommonToUpdateRemoveAndAdd() Implements IObserver.CommonToUpdateRemoveAndAdd
 
         If Me.Model Is Nothing Then Exit Sub
         If Me.Model.IsCommonToActive = False Then Exit Sub
@@ -1189,7 +1197,7 @@ Public MustInherit Class cModelBase
 
     End Sub
 
-    Public Overridable Sub CommonToUpdateRemoveOnly()
+    Public Overridable Sub CommonToUpdateRemoveOnly() Implements IObserver.CommonToUpdateRemoveOnly
 
         If Me.Model Is Nothing Then Exit Sub
         If Me.Model.IsCommonToActive = False Then Exit Sub
@@ -1204,7 +1212,7 @@ Public MustInherit Class cModelBase
 
     End Sub
 
-    Public Overridable Sub CommonToUpdateAddOnly()
+    Public Overridable Sub CommonToUpdateAddOnly() Implements IObserver.CommonToUpdateAddOnly
 
         If Me.Model Is Nothing Then Exit Sub
         If Me.Model.IsCommonToActive = False Then Exit Sub
@@ -1531,7 +1539,7 @@ Public MustInherit Class cModelBase
                              ByRef MyEnumType As Type)
         ' An unknown property name leaves both ByRef values unchanged. A property without
         ' cUnitAttribute is treated as Text.
-        Dim descriptor As ComponentModel.PropertyDescriptor = ComponentModel.TypeDescriptor.GetProperties(Me.GetType)(PropertyName)
+        Dim descriptor As System.ComponentModel.PropertyDescriptor = System.ComponentModel.TypeDescriptor.GetProperties(Me.GetType)(PropertyName)
         If descriptor IsNot Nothing Then
             'TEST:  Open file with Define Sect views or load file with losses that follow ASCE 41 and view the column information
             Dim cUnitAttributeAppdef As cUnitAttribute = TryCast(descriptor.Attributes(GetType(cUnitAttribute)), cUnitAttribute)

@@ -99,6 +99,12 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
 #Region "Properties"
 
    ' Members of INamedCollection.
+   Private ReadOnly Property INamedCollection_Index(ByVal obj As cModelBase) As Integer Implements INamedCollection.Item
+      Get
+         Return Index(obj)
+      End Get
+   End Property
+
    Private Property INamedCollection_Item(ByVal n As Integer) As cModelNamed Implements INamedCollection.Item
       Get
          Return Me.Item(n)
@@ -146,7 +152,7 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
    ''' <summary>
    ''' Immutability is tracked by position, not by item reference.
    ''' </summary>
-   Public ReadOnly Property IsImmutable(ByVal index As Integer) As Boolean
+   Public ReadOnly Property IsImmutable(ByVal index As Integer) As Boolean Implements INamedCollection.IsImmutable
       Get
          Return m_ImmutableItems.Contains(index)
       End Get
@@ -177,7 +183,7 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
       Return Add(value, value.RootName)
    End Function
 
-   Public Overloads Function Add(ByVal value As cModelNamed, ByVal rootName As String) As Integer
+   Public Overloads Function Add(ByVal value As cModelNamed, ByVal rootName As String) As Integer Implements INamedCollection.Add
       Return Add(value, rootName, True)
    End Function
 
@@ -302,19 +308,19 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
       Return Me.IsDuplicateName(name, True)
    End Function
 
-   Public Function IsDuplicateName(ByVal NewName As String) As Boolean
+   Public Function IsDuplicateName(ByVal NewName As String) As Boolean Implements INamedCollection.IsDuplicateName
       Return IsDuplicateName(NewName, -1, False)
    End Function
 
-   Public Function IsDuplicateName(ByVal NewName As String, ByVal CurrentIndex As Integer) As Boolean
+   Public Function IsDuplicateName(ByVal NewName As String, ByVal CurrentIndex As Integer) As Boolean Implements INamedCollection.IsDuplicateName
       Return IsDuplicateName(NewName, CurrentIndex, False)
    End Function
 
-   Public Function IsDuplicateName(ByVal NewName As String, ByVal SkipMessage As Boolean) As Boolean
+   Public Function IsDuplicateName(ByVal NewName As String, ByVal SkipMessage As Boolean) As Boolean Implements INamedCollection.IsDuplicateName
       Return IsDuplicateName(NewName, -1, SkipMessage)
    End Function
 
-   Public Overridable Function IsDuplicateName(ByVal newName As String, ByVal currentIndex As Integer, ByVal skipMessage As Boolean) As Boolean
+   Public Overridable Function IsDuplicateName(ByVal newName As String, ByVal currentIndex As Integer, ByVal skipMessage As Boolean) As Boolean Implements INamedCollection.IsDuplicateName
 
       ' A match at currentIndex is the item itself and is not a duplicate. For example,
       ' renaming the item at 2 from "Beam1" to "BEAM1" with currentIndex 2 returns False. Pass
@@ -341,7 +347,7 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
       End Get
    End Property
 
-   Public Function GetIndex(ByVal name As String) As Integer
+   Public Function GetIndex(ByVal name As String) As Integer Implements INamedCollection.GetIndex
       Dim n As Integer
       If Me.m_SortedData.TryGetValue(name, n) Then Return n
       Return -1
@@ -410,7 +416,7 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
       Me.CommonToRemove(commonTo)
    End Sub
 
-   Public Overrides Sub CommonToClear()
+   Public Overrides Sub CommonToClear() Implements INamedCollection.CommonToClear
       MyBase.CommonToClear()
       Dim item As cModelNamed
       For Each item In Me
@@ -435,19 +441,19 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
       Next
    End Sub
 
-   Public Sub CommonToAddItem(ByVal n As Integer, ByVal commonTo As IObserver)
+   Public Sub CommonToAddItem(ByVal n As Integer, ByVal commonTo As IObserver) Implements INamedCollection.CommonToAddItem
       If Me.InRange(n) Then
          Me.Item(n).CommonToAdd(commonTo)
       End If
    End Sub
 
-   Public Sub CommonToRemoveItem(ByVal n As Integer, ByVal commonTo As IObserver)
+   Public Sub CommonToRemoveItem(ByVal n As Integer, ByVal commonTo As IObserver) Implements INamedCollection.CommonToRemoveItem
       If Me.InRange(n) Then
          Me.Item(n).CommonToRemove(commonTo)
       End If
    End Sub
 
-   Public Function CommonToExistsItem(ByVal n As Integer, ByVal commonTo As IObserver) As Boolean
+   Public Function CommonToExistsItem(ByVal n As Integer, ByVal commonTo As IObserver) As Boolean Implements INamedCollection.CommonToExistsItem
       If Not Me.InRange(n) Then
          Return False
       End If
@@ -469,7 +475,7 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
    ''' same name. Each later check runs only while the verdict is still True, so the first
    ''' refusal wins.
    ''' </summary>
-   Public Overridable Function OKToDelete(ByVal namedObject As cModelNamed) As Boolean
+   Public Overridable Function OKToDelete(ByVal namedObject As cModelNamed) As Boolean Implements INamedCollection.OKToDelete
       If namedObject Is Nothing Then Throw New cException(cException.eType.NullPointer, "namedObject is Nothing")
       If Me.Index(namedObject) = -1 Then Throw New cException(cException.eType.NotContainedInCollection, "namedObject is not containwed in the collection")
 

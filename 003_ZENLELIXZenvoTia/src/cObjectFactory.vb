@@ -75,7 +75,7 @@ Public Class cObjectFactory
 				End If
 			Next
 			If inheritedClassesNotDefined.Count > 0 Then
-				For Each typename In inheritedClassesNotDefined
+				For Each typename As String In inheritedClassesNotDefined
 				Next
 			End If
 		Catch ex As Exception

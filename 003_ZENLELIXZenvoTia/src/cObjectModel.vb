@@ -103,7 +103,7 @@ Public Class cObjectModel
     ''' This class writes its own start, version and end block around the cModel block. The version
     ''' must equal s_ClassVersion exactly, and any other value throws UnknownVersion.
     ''' </summary>
-    Protected Overrides Sub ReadSelf(ByVal stream As ZENLELIX.ZENLELIXGlobal.IStreamRead)
+    Protected Overrides Sub ReadSelf(ByVal stream As ZENLELIX.ZenvoTia.IStreamRead)
         If stream Is Nothing Then
             Throw New cException(cException.eType.NullPointer)
         End If
@@ -124,7 +124,7 @@ Public Class cObjectModel
 
     End Sub
 
-    Protected Overrides Sub WriteSelf(ByVal stream As ZENLELIX.ZENLELIXGlobal.IStreamWrite)
+    Protected Overrides Sub WriteSelf(ByVal stream As ZENLELIX.ZenvoTia.IStreamWrite)
         If stream Is Nothing Then
             Throw New cException(cException.eType.NullPointer)
         End If

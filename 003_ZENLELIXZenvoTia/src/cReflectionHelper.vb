@@ -44,7 +44,10 @@ Public Class cReflectionHelper
         ' The lambda body must be a plain member access. A method call, an indexer, or a
         ' conversion wrapped around the member throws InvalidCastException here. A field access
         ' throws on the next line.
-        Dim body As MemberExpression = DirectCast(p.Body, MemberExpression)
+        ' A lambda typed to return Object wraps a value-type property in a conversion.
+        Dim bodyExpression As Expression = p.Body
+        If bodyExpression.NodeType = ExpressionType.Convert Then bodyExpression = DirectCast(bodyExpression, UnaryExpression).Operand
+        Dim body As MemberExpression = DirectCast(bodyExpression, MemberExpression)
         Return DirectCast(body.Member, PropertyInfo)
     End Function
 

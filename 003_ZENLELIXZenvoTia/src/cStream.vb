@@ -26,7 +26,7 @@ Public MustInherit Class cStream
     ''' Sentinel written in place of a class name for a Nothing object, font or type. Overridable so
     ''' a derived stream can use a different marker, but writer and reader must agree on it.
     ''' </summary>
-    Protected Overridable ReadOnly Property NothingObject As String
+    Protected Overridable ReadOnly Property NothingObject As String Implements IStreamBase.NothingObject
         Get
             Return "~NothingObject~"
         End Get
@@ -45,7 +45,7 @@ Public MustInherit Class cStream
     ''' Builds an item tag from its indices. For example, {2, 3} gives "Item_2_3", and Nothing gives
     ''' "Item".
     ''' </summary>
-    Public ReadOnly Property ItemText(Optional ByVal indices() As Integer = Nothing) As String
+    Public ReadOnly Property ItemText(Optional ByVal indices() As Integer = Nothing) As String Implements IStreamBase.Item
         Get
             If indices Is Nothing Then
                 Return "Item"

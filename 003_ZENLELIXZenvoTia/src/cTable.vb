@@ -931,7 +931,7 @@ Public MustInherit Class cTable
 
                         Dim myValue As Object = myMemberInfo.GetValue(myObject, Nothing)
                         If myValue IsNot Nothing Then
-                            myDataRow(column.Name) = myObject.ConvertTo(myMemberInfo.Name, myValue, ConvertUnits, ShowFormatted, eType.NotSet)
+                            myDataRow(column.Name) = myObject.ConvertTo(myMemberInfo.Name, myValue, ConvertUnits, ShowFormatted, Nothing)
                             If TypeOf (myDataRow(column.Name)) Is String Then
                                 If CType(myDataRow(column.Name), String) = "" Then
                                     myDataRow(column.Name) = Nothing 'Don't write 0 length strings to cDataRow because they take up too much memory.
@@ -1338,6 +1338,7 @@ Public MustInherit Class cTable
                 ' The shared display unit is cloned because SetConversionFactor below changes the
                 ' object it is called on.
                 myDisplayUnit = DirectCast(xApplication.ObjectModel.CurrentDisplayUnitSet.Item(MyUnitsType).Clone, cDisplayUnit)
+                myDisplayUnit.Container = xApplication.ObjectModel
             Else
                 ' When the column does not use the display unit set, its own length, force,
                 ' temperature and special length units are applied.

@@ -271,6 +271,7 @@ Public Class cTableCollection
           If MyUserTableItemCollection.TableType = UserDefinedTableType Then
             Dim MyTableType As Type = MyUserTableItemCollection.GetUserTableClassTypeForTableDisplay()
             Dim MyTable As cTable = DirectCast(cObjectFactory.NewModelObject(MyTableType.ToString()), cTable)
+            MyTable.Container = Me
             ' CanBeFilled is asked before the table gets its name or user item collection.
             If MyTable.CanBeFilled() Or createTableEvenIfBlank Then
               MyTable.TableName = MyUserTableItemCollection.TableName

@@ -48,6 +48,7 @@ Public MustInherit Class cTableConditionalFormat
   ''' </summary>
   Public Sub New(ByVal column As cColumn, ByVal ConditionalFormatItemIndex As Integer, ByRef MyForm As fTableConditionalFormatting)
     MyBase.New(False)
+    Me.Container = MyForm.Model
     ' Initialize fills the defaults first; the lines below then overwrite them.
     Initialize()
     ' The column's current units decide in GetDescriptionList whether the like operators are

@@ -12,7 +12,7 @@ Imports ZENLELIX.PropertyGridEx
 ''' This class contains methods and data for the units used to show an item in a table
 ''' </summary>
 ''' <remarks></remarks>
-<TypeConverter(GetType(PropertyNameSorter))>
+<TypeConverter(GetType(cTableUnitsChange.PropertyNameSorter))>
 Public Class cTableUnitsChange
         Inherits cDisplayUnit
 
@@ -435,5 +435,10 @@ Public Overrides Sub GetDescriptionList(PropertyName As String, ByRef Descriptio
         End Get
     End Property
     End Class
+
+    ''' <summary>ContainsProperty with the object type fixed to this class.</summary>
+    Private Overloads Function ContainsProperty(Of T)(ByVal PropertyName As String, ByVal p As Expression(Of Func(Of cTableUnitsChange, T))) As Boolean
+        Return ContainsProperty(Of cTableUnitsChange, T)(PropertyName, p)
+    End Function
 
 End Class

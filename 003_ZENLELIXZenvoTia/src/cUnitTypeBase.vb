@@ -9,7 +9,7 @@ Friend MustInherit Class cUnitTypeBase
   ''' <summary>
   ''' Decimal places that subclasses use for units they have no case for.
   ''' </summary>
-  Protected DefaultNumberDecimalPlacesElse As Integer = 2
+  Protected Shared DefaultNumberDecimalPlacesElse As Integer = 2
 
   Friend MustOverride Function DisplayUnitType() As cDisplayUnit.eType
   Friend MustOverride Function ConversionFactor(displayUnit As cDisplayUnit, units As cUnits, baseLengthUnits As cUnits.eLength, baseForceUnits As cUnits.eForce, baseTemperatureUnits As cUnits.eTemperature) As Double
@@ -31,7 +31,7 @@ Friend MustInherit Class cUnitTypeBase
   ''' Half a unit of the first undisplayed digit, divided by 100. Example: 3 decimal places give 5 *
   ''' 10^-4 / 100 = 5E-06.
   ''' </summary>
-  Protected Function GetDefaultZeroToleranceFromDecimalPlaces(displayUnit As cDisplayUnit) As Double
+  Protected Shared Function GetDefaultZeroToleranceFromDecimalPlaces(displayUnit As cDisplayUnit) As Double
     Dim i As Integer = displayUnit.NumberDecimalPlaces
     Return 5 * 10 ^ (-(i + 1)) / 100
   End Function

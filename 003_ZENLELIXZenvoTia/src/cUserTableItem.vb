@@ -254,10 +254,10 @@ Public Class cUserTableItem
         End Get
     End Property
     ''' <summary>The property name at the specified level index</summary>
-    Default Public ReadOnly Property PropertyNameByIndex(ByVal index As Integer) As String
+    Default Public ReadOnly Property Item(ByVal index As Integer) As String
         Get
             ' Valid range is 0 to PropertyNameCount - 1. Any other index throws a cException
-            ' of type NullPointer. Being the default property, item(i) reads the same value.
+            ' of type NullPointer. As the default property it is also read as item(i).
             If (index < 0) Or (index > m_PropertyName.Count - 1) Then Throw New cException(cException.eType.NullPointer)
             Return m_PropertyName.Item(index)
         End Get

@@ -326,7 +326,7 @@ Imports System.Windows.Forms
 #End Region
 
 #Region " conversion routines "
-  Public Overrides Function ConvertTo(ByVal PropertyName As String, ByVal PropertyValue As Object, ByVal ConvertUnits As Boolean, ByVal ShowFormatted As Boolean, Optional MyUnitsType As cDisplayUnit.eType = cDisplayUnit.eType.None) As Object
+  Public Overrides Function ConvertTo(ByVal PropertyName As String, ByVal PropertyValue As Object, ByVal ConvertUnits As Boolean, ByVal ShowFormatted As Boolean, Optional MyUnitsType As cDisplayUnit.eType = Nothing) As Object
 		'convert the PropertyValue for PropertyName into a value that can be displayed for it (both from it's type to Object (using CType() or a special method) and perhaps to different units and/or formatted)
 		'first recurse down to base class to convert this class's variables
 		'this class's conversion routine is also called from this class's derived class (not necessarily this routine)
@@ -339,7 +339,7 @@ Imports System.Windows.Forms
     End If
   End Function
 
-  Public Overrides Function ConvertFrom(ByVal PropertyName As String, ByVal Value As Object, ByVal ConvertUnits As Boolean, Optional MyUnitsType As cDisplayUnit.eType = cDisplayUnit.eType.None, Optional ByVal MyEnumType As System.Type = Nothing) As Object
+  Public Overrides Function ConvertFrom(ByVal PropertyName As String, ByVal Value As Object, ByVal ConvertUnits As Boolean, Optional MyUnitsType As cDisplayUnit.eType = Nothing, Optional ByVal MyEnumType As System.Type = Nothing) As Object
     'convert the Value for PropertyName into a value that can be used for it (both to it's type from Object (using CType() or a special method) and perhaps to different units - including normalized units)
     'first recurse down to base class to convert this class's variables
     'this class's conversion routine is also called from this class's derived class (not necessarily this routine)
@@ -426,6 +426,9 @@ Imports System.Windows.Forms
     ''' The numbers are not consecutive, and renumbering any of them changes how saved files are
     ''' read, since WriteSelf stores them as integers.
     ''' </summary>
+    <cUserTableItemCollection.cDescription("None")> None = 0
+    <cUserTableItemCollection.cDescription("All Tables")> AllTables = -1
+    <cUserTableItemCollection.cDescription("Program Defined")> ProgramDefined = -2
     <cUserTableItemCollection.cDescription("Frame Object Definitions")> FrameObjectDefinitions = 2
     <cUserTableItemCollection.cDescription("Load Pattern Definitions")> LoadPatternDefinitions = 11
     <cUserTableItemCollection.cDescription("Load Case Definitions")> LoadCaseDefinitions = 12

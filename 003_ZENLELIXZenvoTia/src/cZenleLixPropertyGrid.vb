@@ -166,9 +166,12 @@ Public Class cZenleLixPropertyGridBase
 	Public Sub New()
 		MyBase.New()
         Me.ToolStripRenderer = New ToolStripProfessionalRenderer
-        ' Reaches the help pane by reading PropertyGrid's private "doccomment" field through
-        ' reflection. Every use of m_snap depends on that framework field being found.
-        m_snap = TryCast(GetType(PropertyGrid).InvokeMember("doccomment", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.GetField, Nothing, Me, Nothing), System.Windows.Forms.Control)
+        ' Reaches the help pane by reading PropertyGrid's private field through reflection:
+        ' "doccomment" in the .NET Framework, "help_panel" in Mono. Every use of m_snap depends on
+        ' that framework field being found.
+        Dim helpPaneFlags As System.Reflection.BindingFlags = System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic
+        Dim helpPaneField As System.Reflection.FieldInfo = If(GetType(PropertyGrid).GetField("doccomment", helpPaneFlags), GetType(PropertyGrid).GetField("help_panel", helpPaneFlags))
+        m_snap = TryCast(helpPaneField.GetValue(Me), System.Windows.Forms.Control)
     End Sub
 #End Region
 

@@ -658,8 +658,10 @@ Partial Public Class fDefineBase
         ' is none. The current cell is sent back to that row once and the value is reset to
         ' -1.
         If m_CheckSelfErrorRow >= 0 Then
-            DataGridView1.CurrentCell = DataGridView1.Item(0, m_CheckSelfErrorRow)
+            ' Reset before moving the cell: the move raises SelectionChanged again.
+            Dim errorRow As Integer = m_CheckSelfErrorRow
             m_CheckSelfErrorRow = -1
+            DataGridView1.CurrentCell = DataGridView1.Item(0, errorRow)
         End If
         If Not FillSelectedIndices() Then
             doSomething = False

@@ -158,16 +158,16 @@ Partial Class fDisplayGraphBase
         Me.Controls.Add(Me.SplitContainer1)
         Me.Controls.Add(Me.ToolStrip1)
         Me.Controls.Add(Me.MenuStrip1)
-        Me.DockAreas = CType((((((ZENLELIX.ZenvoTia.DockAreas.Float Or ZENLELIX.ZenvoTia.DockAreas.DockLeft) _
-            Or ZENLELIX.ZenvoTia.DockAreas.DockRight) _
-            Or ZENLELIX.ZenvoTia.DockAreas.DockTop) _
-            Or ZENLELIX.ZenvoTia.DockAreas.DockBottom) _
-            Or ZENLELIX.ZenvoTia.DockAreas.Document), ZENLELIX.ZenvoTia.DockAreas)
+        Me.DockAreas = CType((((((WeifenLuo.WinFormsUI.Docking.DockAreas.Float Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockLeft) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockRight) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockTop) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockBottom) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.Document), WeifenLuo.WinFormsUI.Docking.DockAreas)
         Me.MainMenuStrip = Me.MenuStrip1
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "fDisplayGraphBase"
-        Me.ShowHint = ZENLELIX.ZenvoTia.DockState.Unknown
+        Me.ShowHint = WeifenLuo.WinFormsUI.Docking.DockState.Unknown
         Me.Text = "fDisplayGraph"
         Me.Controls.SetChildIndex(Me.MenuStrip1, 0)
         Me.Controls.SetChildIndex(Me.ToolStrip1, 0)

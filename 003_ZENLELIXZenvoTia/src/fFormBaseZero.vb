@@ -174,12 +174,11 @@ Public Partial Class fFormBaseZero
         Const DESKTOPVERTRES = 117 ' necessary for large fonts
 
         'get dpi settings
-        Dim hWnd As Integer = GetDC(0)
-        ' LOGPIXELSX and LOGPIXELSY give the logical DPI. For example, 120 dpi gives 1.25 and 144
-        ' dpi gives 1.5.
-        m_dpiScaleX = GetDeviceCaps(hWnd, LOGPIXELSX) / 96 ' (96 dpi is 100% scale)
-        m_dpiScaleY = GetDeviceCaps(hWnd, LOGPIXELSY) / 96 ' (96 dpi is 100% scale)
-        ReleaseDC(0, hWnd)
+        ' The screen's logical DPI. For example, 120 dpi gives 1.25 and 144 dpi gives 1.5.
+        Using screenDpi As Drawing.Graphics = Drawing.Graphics.FromHwnd(IntPtr.Zero)
+            m_dpiScaleX = screenDpi.DpiX / 96 ' (96 dpi is 100% scale)
+            m_dpiScaleY = screenDpi.DpiY / 96 ' (96 dpi is 100% scale)
+        End Using
 
         ' On this Windows version the DPI ratios above are kept as they are.
         Dim winProduct As String = getVersion()
@@ -300,9 +299,6 @@ Public Partial Class fFormBaseZero
 
 #End Region
 
-    Private Declare Function GetDC Lib "USER32" (ByVal hWnd As Integer) As Integer
-    Private Declare Function GetDeviceCaps Lib "gdi32" (ByVal hDC As Integer, ByVal iCapabilitiy As Integer) As Integer
-    Private Declare Function ReleaseDC Lib "USER32" (ByVal hWnd As Integer, ByVal hDC As Integer) As Integer
 
     Public Overridable ReadOnly Property IsDisabledWhenPickingPointsOnScreen() As Boolean
         Get
@@ -1917,9 +1913,15 @@ Err_Handler:
     End Sub
 
     Protected Sub SetPropertyGridFirstColumnWidthInPixels(ByVal MyPropertyGrid As PropertyGrid, ByVal WidthInPixels As Integer)
-        ' Assumes the third child control is the grid view that has MoveSplitterTo and labelWidth.
-        Dim ct As Control = MyPropertyGrid.Controls(2)
+        ' The grid view has MoveSplitterTo and labelWidth in the .NET Framework, and SplitterPercent
+        ' (of its width) in Mono.
+        Dim ct As Control = GetPropertyGridView(MyPropertyGrid)
         Dim t As Type = ct.GetType()
+        Dim splitterPercent As PropertyInfo = t.GetProperty("SplitterPercent", BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
+        If t.GetMethod("MoveSplitterTo", BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic) Is Nothing AndAlso splitterPercent IsNot Nothing Then
+            If ct.Width > 0 Then splitterPercent.SetValue(ct, Math.Min(1.0, Math.Max(0.0, WidthInPixels / ct.Width)), Nothing)
+            Return
+        End If
         RunInstanceMethod(t, "MoveSplitterTo", ct, New Object() {WidthInPixels})
     End Sub
     Protected Sub SetPropertyGridSecondColumnWidthInPixels(ByVal MyPropertyGrid As PropertyGrid, ByVal WidthInPixels As Integer)
@@ -1947,11 +1949,26 @@ Err_Handler:
         Return CInt(100 * columnWidth / myPropertyGrid.Width)
     End Function
     Private Function GetPropertyGridFirstColumnWidth(myPropertyGrid As PropertyGrid) As Integer
-        Dim ct As Control = myPropertyGrid.Controls(2)
+        Dim ct As Control = GetPropertyGridView(myPropertyGrid)
         Dim t As Type = ct.GetType()
         Dim ReturnedInformation = t.GetField("labelWidth", BindingFlags.Instance Or BindingFlags.NonPublic)
+        If ReturnedInformation Is Nothing Then
+            Return CInt(t.GetProperty("SplitterLocation", BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(ct, Nothing))
+        End If
         Dim columnWidth As Integer = ReturnedInformation.GetValue(ct)
         Return columnWidth
+    End Function
+
+    ''' <summary>
+    ''' The grid's view of the properties: its third child control in the .NET Framework, a private
+    ''' field in Mono.
+    ''' </summary>
+    Private Shared Function GetPropertyGridView(myPropertyGrid As PropertyGrid) As Control
+        Dim view As Control = myPropertyGrid.Controls(2)
+        If view.GetType().Name = "PropertyGridView" Then Return view
+        Dim viewField As FieldInfo = GetType(PropertyGrid).GetField("property_grid_view", BindingFlags.Instance Or BindingFlags.NonPublic)
+        If viewField IsNot Nothing Then Return DirectCast(viewField.GetValue(myPropertyGrid), Control)
+        Return view
     End Function
 
     Protected Function GetPropertyGridDescriptionAreaHeight(myPropertyGrid As PropertyGrid) As Integer

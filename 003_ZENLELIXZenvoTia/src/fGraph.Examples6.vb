@@ -38,6 +38,7 @@ Public Class GraphExampleForm6
 
         ' Create graph
         Me.Graph = New cGraph(Me, Me.picBox, "Snap Test")
+        Me.Graph.Container = xApplication.ObjectModel
 
         ' Set data
         Dim data1X() As Double

@@ -279,19 +279,19 @@ Partial Class fInelasticPropertyBase
 		Me.CancelButton = Me.cmdCancel
 		Me.ClientSize = New System.Drawing.Size(1100, 579)
 		Me.Controls.Add(Me.GroupBox1)
-		Me.DockAreas = CType((((((ZENLELIX.ZenvoTia.DockAreas.Float Or ZENLELIX.ZenvoTia.DockAreas.DockLeft) _
-            Or ZENLELIX.ZenvoTia.DockAreas.DockRight) _
-            Or ZENLELIX.ZenvoTia.DockAreas.DockTop) _
-            Or ZENLELIX.ZenvoTia.DockAreas.DockBottom) _
-            Or ZENLELIX.ZenvoTia.DockAreas.Document),  _
-               ZENLELIX.ZenvoTia.DockAreas)
+		Me.DockAreas = CType((((((WeifenLuo.WinFormsUI.Docking.DockAreas.Float Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockLeft) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockRight) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockTop) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockBottom) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.Document),  _
+               WeifenLuo.WinFormsUI.Docking.DockAreas)
 		Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
 		Me.HelpButton = True
 		Me.KeyPreview = True
 		Me.MaximizeBox = False
 		Me.MinimizeBox = False
 		Me.Name = "fInelasticPropertyBase"
-		Me.ShowHint = ZENLELIX.ZenvoTia.DockState.Unknown
+		Me.ShowHint = WeifenLuo.WinFormsUI.Docking.DockState.Unknown
 		Me.Text = "fInelasticPropertyBase"
 		Me.Controls.SetChildIndex(Me.GroupBox1, 0)
 		Me.GroupBox2.ResumeLayout(False)

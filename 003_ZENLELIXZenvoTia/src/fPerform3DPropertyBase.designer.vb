@@ -316,18 +316,18 @@ Partial Class fPerform3DPropertyBase
         Me.CancelButton = Me.cmdCancel
         Me.ClientSize = New System.Drawing.Size(1100, 600)
         Me.Controls.Add(Me.GroupBox1)
-        Me.DockAreas = CType((((((ZENLELIX.ZenvoTia.DockAreas.Float Or ZENLELIX.ZenvoTia.DockAreas.DockLeft) _
-            Or ZENLELIX.ZenvoTia.DockAreas.DockRight) _
-            Or ZENLELIX.ZenvoTia.DockAreas.DockTop) _
-            Or ZENLELIX.ZenvoTia.DockAreas.DockBottom) _
-            Or ZENLELIX.ZenvoTia.DockAreas.Document), ZENLELIX.ZenvoTia.DockAreas)
+        Me.DockAreas = CType((((((WeifenLuo.WinFormsUI.Docking.DockAreas.Float Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockLeft) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockRight) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockTop) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.DockBottom) _
+            Or WeifenLuo.WinFormsUI.Docking.DockAreas.Document), WeifenLuo.WinFormsUI.Docking.DockAreas)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.HelpButton = True
         Me.KeyPreview = True
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "fPerform3DPropertyBase"
-        Me.ShowHint = ZENLELIX.ZenvoTia.DockState.Unknown
+        Me.ShowHint = WeifenLuo.WinFormsUI.Docking.DockState.Unknown
         Me.Text = "fPerform3DPropertyBase"
         Me.Controls.SetChildIndex(Me.GroupBox1, 0)
         Me.GroupBox2.ResumeLayout(False)

@@ -258,7 +258,7 @@ Public Class fSelect
         tablist.Container = Me.Model
         ' Tables open only when a type is set here; otherwise the user gets a notice.
         If TableDisplayTypeProgramDefined IsNot Nothing Then
-            tablist.DisplayTables(TableDisplayTypeProgramDefined, cUserTableItemCollection.eTableType.AllTables, AddressOf UndoGroupDelegate, True)
+            tablist.DisplayTables(TableDisplayTypeProgramDefined, cUserTableItemCollection.eTableType.AllTables, UndoGroupDelegate, True)
         Else
             cPgmMsgBox.Display("Under construction!" & ControlChars.Lf _
                    & ControlChars.Lf _

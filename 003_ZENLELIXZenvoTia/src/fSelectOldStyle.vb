@@ -131,7 +131,7 @@ Partial Public Class fSelectOldStyle
             TX = TryCast(Obj, T)
             If TX IsNot Nothing Then
                 ' Dictionary.Add throws if two live items of type T share a name.
-                If TX.Alive Then DisplayList.Add(TX.Name, namedCollection.Key(TX))
+                If TX.Alive Then DisplayList.Add(TX.Name, namedCollection.Index(TX))
             End If
         Next Obj
 

@@ -353,6 +353,17 @@ Public Class fTableConditionalFormatting : Inherits fFormBase
         End If
 
     End Sub
+    ''' <summary>
+    ''' The three property grids show the conditions of the current cell's table column.
+    ''' </summary>
+    Private Sub datGrid_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If datGrid.CurrentCell Is Nothing OrElse datGrid.CurrentCell.ColumnIndex < 1 Then Exit Sub
+        Dim column As cColumn = m_Table(datGrid.Columns(datGrid.CurrentCell.ColumnIndex).Name)
+        PropertyGrid1.SelectedObject = New cTableConditionalFormat1(column, 0, Me)
+        PropertyGrid2.SelectedObject = New cTableConditionalFormat2(column, 1, Me)
+        PropertyGrid3.SelectedObject = New cTableConditionalFormat3(column, 2, Me)
+    End Sub
+
     Public Sub UpdateDataGridFromPropertyGrid(ByVal sender As Object)
         Dim idx As Integer = -1
 

@@ -150,6 +150,8 @@ Partial Public Class fTableDisplay
             ' "PFFlows" for "Flows".
             BindingSource1.DataMember = "PF" & cboTable.Text
         End If
+        datGrid.DataSource = Nothing
+        datGrid.DataSource = BindingSource1
         BindingSource1.Filter = filterString 'criteria for filtering rows
         BindingSource1.Sort = sortString
         SkipEvent = False

@@ -681,7 +681,7 @@ Partial Public Class fTableDisplay
     Private Sub FilterApplyPercentageFilter_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FilterApplyPercentageFilter.Click
         Dim IsAnyColumnNumeric As Boolean = False, NumericColumnName As String = ""
         For i As Integer = 0 To datGrid.Columns.Count - 1
-            If cDisplayUnit.UnitsTypeIsText(m_Table.Item(datGrid.Columns(i).Name).Units.CurrentUnitsType) = False Then
+            If cDisplayUnit.UnitsTypeIsText(m_Table.Column(datGrid.Columns(i).Name).Units.CurrentUnitsType) = False Then
                 NumericColumnName = datGrid.Columns(i).Name
                 IsAnyColumnNumeric = True
             End If

@@ -77,7 +77,7 @@ Partial Public Class fTableDisplay
     ''' NullReferenceException.
     ''' </summary>
     Private m_UndoGroupDelegate As System.Func(Of cUndoGroup)
-    Private m_AddedIndexList As System.Collections.Generic.List(Of Integer())
+    Private m_AddedIndexList As New System.Collections.Generic.List(Of Integer())
     Private m_PreviousTableName As String
     Private m_LblInfoToolTip As String
     Friend WithEvents cboBox As cComboBox

@@ -80,7 +80,7 @@ Partial Public Class fTableFilter
         ' themselves. This undoes the display-unit conversion made in SetInitializingData.
         m_Table.ColumnCollection.Clear()
         For Each col As cColumn In m_SaveColumnCollection
-            m_Table.ColumnCollection.Add(col.Clone)
+            m_Table.ColumnCollection.Add(DirectCast(col.Clone, cColumn))
         Next
 
         DoFormCancelled()
@@ -553,7 +553,7 @@ Partial Public Class fTableFilter
         m_SaveUseFilterHelper = m_Table.UseFilterHelper
         m_SaveColumnCollection = New cColumnCollection
         For Each col As cColumn In m_Table.ColumnCollection
-            m_SaveColumnCollection.Add(col.Clone)
+            m_SaveColumnCollection.Add(DirectCast(col.Clone, cColumn))
         Next
         ' The table keeps the filter in internal units, and the dialog edits it in display units.
         ' cmdOK_Click converts it back.

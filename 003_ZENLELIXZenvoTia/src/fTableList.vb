@@ -172,6 +172,8 @@ Public MustInherit Class fTableList
         BindingNavigator1.BindingSource = BindingSource1
         BindingSource1.DataSource = m_DataSet
         BindingSource1.DataMember = m_DataTable.TableName
+        DataGridView1.DataSource = Nothing
+        DataGridView1.DataSource = BindingSource1
 
         'define column header text
         Dim unitString() As String
@@ -427,6 +429,8 @@ Public MustInherit Class fTableList
         Next
         Me.BindingSource1.DataSource = m_DataSet
         Me.BindingSource1.DataMember = m_DataTable.TableName
+        DataGridView1.DataSource = Nothing
+        DataGridView1.DataSource = BindingSource1
 
     End Sub
 

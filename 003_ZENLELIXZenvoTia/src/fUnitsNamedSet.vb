@@ -77,6 +77,7 @@ Partial Public Class fUnitsNamedSet
             UndoGroup.Add(New cUndoAboutToModify(Model.CurrentDisplayUnitSet))
             Model.CurrentDisplayUnitSet = New cDisplayUnitSet(Model.DisplayUnitSets(Index))
             Model.CurrentDisplayUnitSet.Container = Model
+            Model.CurrentDisplayUnitSet.SetListContainers()
             Dim f As fUnitsSet = TryCast(Me.Parent, fUnitsSet)
             If f IsNot Nothing Then f.FillDataGrid()
         End If

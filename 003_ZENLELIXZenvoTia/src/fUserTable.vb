@@ -1201,7 +1201,7 @@ fRestart:
         If TypeOf propertyValue Is String Then
             DataGridView1(column.Index, rowIndex).Value = CStr(propertyValue)
         ElseIf TypeOf propertyValue Is Integer Then
-            DataGridView1(column.Index, rowIndex).Value = item.ConvertTo(boundPropertyName, propertyValue, True, True, cDisplayUnit.eType.None)
+            DataGridView1(column.Index, rowIndex).Value = item.ConvertTo(boundPropertyName, propertyValue, True, True, Nothing)
         ElseIf TypeOf propertyValue Is Color Then
             DataGridView1(column.Index, rowIndex).Style.BackColor = DirectCast(propertyValue, Color)
         ElseIf propertyValue.GetType.IsEnum Then

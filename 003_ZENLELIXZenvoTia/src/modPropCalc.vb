@@ -639,7 +639,7 @@ Module modPropCalc
                 R1 = Math.Sqrt(OneRebar.Area / Math.PI)
                 ' Inertia of a solid circle of equal area about its own centre. Example: Area = π
                 ' gives R1 = 1 and Ixx = π / 4 ≈ 0.785.
-                .Ixx = Math.PI * R1 ^ 4.0# / 4.0#
+                .Ixx = Eb * Math.PI * R1 ^ 4.0# / 4.0#
                 .Iyy = .Ixx
                 .Ixy = 0.0#
                 'AY
@@ -695,7 +695,7 @@ Module modPropCalc
                     ' The negative area and inertia make every sum in CalcPropCalculate,
                     ' CalcPropShearArea and CalcPropZ subtract the host material at the bar
                     ' position.
-                    .Ixx = -(Math.PI * R1 ^ 4.0#) / 4.0#
+                    .Ixx = -Eb * (Math.PI * R1 ^ 4.0#) / 4.0#
                     .Iyy = .Ixx
                     .Ixy = 0.0#
                     'AY
@@ -820,7 +820,7 @@ Module modPropCalc
             ' moduli below, which measure fibre distances from zero, would not hold.
             If ymin < 0.0# Or zmin < 0.0# Then Return False ' negative coordinates??
 
-            With OneCalcProp.Triangle(I)
+            With OneCalcProp
                 'get all properties here
 
                 'scale to base material

@@ -21,7 +21,7 @@ Public Class uPropGrid
     Private Sub Me_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' Loading without an object is refused with an exception.
         If SelectedObject Is Nothing Then
-            Throw New QuickAnalysis.Interfaces.cException(cException.eType.ErrorGeneral,
+            Throw New cException(cException.eType.ErrorGeneral,
                                                           "SelectedObject is not specified")
         End If
 

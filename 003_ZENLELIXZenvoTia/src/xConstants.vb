@@ -13,5 +13,6 @@ Public Class xConstants
     Public Const Space7 As String = "       "
     Public Const Space8 As String = "        "
     Public Const Space9 As String = "         "
+    Public Const EmptyString As String = ""
 
 End Class

@@ -33,9 +33,24 @@ Public MustInherit Class Vs2010ToolStripColorTable
 End Class
 
 ''' <summary>
+''' Menu colours. Implementations supply their own common colour set.
+''' </summary>
+Public MustInherit Class Vs2010MenuStripColorTable
+    Public MustOverride ReadOnly Property CommonColorTable() As Vs2010CommonColorTable
+    Public MustOverride ReadOnly Property BottomBorder() As Color
+    Public MustOverride ReadOnly Property BackgroundGradientBottom() As Color
+    Public MustOverride ReadOnly Property BackgroundGradientTop() As Color
+    Public MustOverride ReadOnly Property DropdownGradientBottom() As Color
+    Public MustOverride ReadOnly Property DropdownGradientTop() As Color
+    Public MustOverride ReadOnly Property DroppedDownItemBackground() As Color
+    Public MustOverride ReadOnly Property ImageMargin() As Color
+    Public MustOverride ReadOnly Property Separator() As Color
+End Class
+
+''' <summary>
 ''' Fixed common colours. None of them depend on a base colour.
 ''' </summary>
-Public Class MSWordDefaultCommonColorTable
+Public Class Vs2010DefaultCommonColorTable
     Inherits Vs2010CommonColorTable
     Public Overrides ReadOnly Property CheckedBackground() As Color
         Get

@@ -561,5 +561,28 @@ Module modStrRebar
             Return T
         End Function
     End Structure
+
+    ''' <summary>
+    ''' Where the ray from Ray0 through Ray1 meets the plane through PlanePoint with normal
+    ''' PlaneNormal: 1 with the point in IntersectPoint; 0 when the ray runs parallel to the plane
+    ''' off it or the plane lies behind Ray0; 2 when the ray lies in the plane (IntersectPoint = Ray0).
+    ''' </summary>
+    Private Function Intersect3D_RayPlane(ByVal Ray0 As Vector3, ByVal Ray1 As Vector3, ByVal PlaneNormal As Vector3, ByVal PlanePoint As Vector3, ByRef IntersectPoint As Vector3) As Integer
+        Dim direction As Vector3 = Ray1 - Ray0
+        Dim denom As Double = Vector3.Dot(PlaneNormal, direction)
+        Dim numer As Double = Vector3.Dot(PlaneNormal, PlanePoint - Ray0)
+        If Math.Abs(denom) < 0.0000001 Then
+            If Math.Abs(numer) < 0.0000001 Then
+                IntersectPoint = Ray0
+                Return 2
+            End If
+            Return 0
+        End If
+        Dim t As Double = numer / denom
+        If t < 0 Then Return 0
+        IntersectPoint = Ray0 + direction * CSng(t)
+        Return 1
+    End Function
+
 End Module
 End Namespace

@@ -33,14 +33,7 @@ Public NotInheritable Class Utilities
     Public Shared Function ExcelExists() As Boolean
 
         Try
-            Dim datatype As System.Type
-            'Get the type associated with the ProgID
-            datatype = System.Type.GetTypeFromProgID("Excel.Application")
-            If (datatype Is Nothing) Then
-                Return False
-            End If
-
-            Return True
+            Return TableLateBinding.ExcelExists()
         Catch ex As Exception
             Return False
         End Try

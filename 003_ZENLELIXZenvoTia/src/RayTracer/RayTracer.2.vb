@@ -645,7 +645,7 @@ Public Class PlaneQuad
         ' tu and tv come from TransformPointGlobaltoLocal with Position's coefficients and T.
         If Me.Scene.UseTexture Then
             If Me.MaterialTexture.HasTexture Then
-                TransformPointGlobaltoLocal(Me.Position.x, Me.Position.y, Me.Position.z, T, _
+                TransformPointGlobaltoLocal(Me.Position.x, Me.Position.y, Me.Position.z, Me.T, _
                 hit.x, hit.y, hit.z, tu, tv, 0)
 
                 Dim colorQuad = Me.MaterialTexture.GetColor(tu, tv)
@@ -655,7 +655,7 @@ Public Class PlaneQuad
             End If
         Else
             If Me.Material.HasTexture Then
-                TransformPointGlobaltoLocal(Me.Position.x, Me.Position.y, Me.Position.z, T, _
+                TransformPointGlobaltoLocal(Me.Position.x, Me.Position.y, Me.Position.z, Me.T, _
                 hit.x, hit.y, hit.z, tu, tv, 0)
 
                 Dim colorQuad = Me.Material.GetColor(tu, tv)

@@ -70,7 +70,7 @@ Public Class RayTracer
             Dim tp As Double = CDbl(y) / viewport.Height
             Dim elapsedmS As Double = (DateTime.Now.Subtract(timestart)).TotalMilliseconds
             Dim estimatedmS As Double = elapsedmS / tp - elapsedmS
-            RaiseEvent RenderUpdate(Math.Truncate(tp) * 100, elapsedmS, estimatedmS, y - 1, y, Nothing)
+            RaiseEvent RenderUpdate(Math.Truncate(tp * 100), elapsedmS, estimatedmS, y - 1, y, Nothing)
 
         Catch ex As Exception
 
@@ -160,7 +160,7 @@ Public Class RayTracer
             ' At y = 0, tp is 0 and Double division yields Infinity or NaN rather than throwing,
             ' so handlers must tolerate non-finite estimates.
             Dim estimatedmS As Double = elapsedmS / tp - elapsedmS
-            RaiseEvent RenderUpdate(Math.Truncate(tp) * 100, elapsedmS, estimatedmS, y - 1, y, previousScanline2)
+            RaiseEvent RenderUpdate(Math.Truncate(tp * 100), elapsedmS, estimatedmS, y - 1, y, previousScanline2)
 
         Next
     End Sub
@@ -214,7 +214,7 @@ Public Class RayTracer
             Dim tp As Double = CDbl(yr)/viewport.Height*zoomfactor
             Dim elapsedmS As Double = (DateTime.Now.Subtract(timeStart)).TotalMilliseconds
             Dim estimatedmS As Double = elapsedmS/tp - elapsedmS
-            RaiseEvent RenderUpdate(Math.Truncate(tp)*100, elapsedmS, estimatedmS, (yr - 1)*zoomfactor, yr, previousScanline2)
+            RaiseEvent RenderUpdate(Math.Truncate(tp*100), elapsedmS, estimatedmS, (yr - 1)*zoomfactor, yr, previousScanline2)
 
         Next
     End Sub
@@ -286,7 +286,7 @@ Public Class RayTracer
             Dim tp As Double = CDbl(y)/viewport.Height
             Dim elapsedmS As Double = (DateTime.Now.Subtract(timeStart)).TotalMilliseconds
             Dim estimatedmS As Double = elapsedmS/tp - elapsedmS
-            RaiseEvent RenderUpdate(Math.Truncate(tp)*100, elapsedmS, estimatedmS, y - 1, y, previousScanline2)
+            RaiseEvent RenderUpdate(Math.Truncate(tp*100), elapsedmS, estimatedmS, y - 1, y, previousScanline2)
         Next
     End Sub
 
@@ -304,10 +304,6 @@ Public Class RayTracer
         Me.tmpbmp = bmp
         Me.tmpuseParallelProcessing = useParallelProcessing
 
-        ' The worker receives a token from the source created here, not from the tokenSource
-        ' argument.
-        tokenSource = New CancellationTokenSource()
-        token = tokenSource.Token
 
         If (useParallelProcessing) Then
             Try

@@ -28,12 +28,16 @@ Public Class cNonblockingWait
 
     End Sub
 
-    Private Declare Function MsgWaitForMultipleObjects Lib "USER32" (ByVal nCount As Integer, _
-                ByRef pHandles As Integer, ByVal fWaitAll As Integer, _
-                 ByVal dwMilliseconds As Integer, _
-                 ByVal dwWakeMask As Integer) As Integer
+    ' Managed stand-ins for the Win32 calls: a short sleep that reports input (so the caller pumps messages) and the tick count.
+    Private Shared Function MsgWaitForMultipleObjects(ByVal nCount As Integer, ByRef pHandles As Integer, ByVal fWaitAll As Integer, _
+                 ByVal dwMilliseconds As Integer, ByVal dwWakeMask As Integer) As Integer
+        Thread.Sleep(Math.Max(0, Math.Min(dwMilliseconds, 10)))
+        Return nCount
+    End Function
 
-    Private Declare Function GetTickCount Lib "kernel32" () As Integer
+    Private Shared Function GetTickCount() As Integer
+        Return Environment.TickCount
+    End Function
 
     ''' <summary>
     ''' Waits for Interval milliseconds while pumping window messages, and −1 passes INFINITE.

@@ -1,0 +1,154 @@
+Imports System.IO
+Imports System.IO.Compression
+Imports System.Windows.Forms
+Imports ZENLELIX.ZenvoTia
+
+' WinForms under Mono must not run on several test threads at once (X11 crashes): one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>Starts the library as a host program does: application, program control, object model.</summary>
+Public Class CoreFixture
+    Public Shared Function NewModel() As cObjectModel
+        xGlobal.ProgramForRelease = True
+        xApplication.InitializeApplication()
+        xApplication.ProgramControl = New cProgramControl
+        xApplication.ProgramControl.SetNewObjectModel()
+        ' New models record no undo until the host turns it on.
+        xApplication.ObjectModel.ForgetUndo = False
+        Return xApplication.ObjectModel
+    End Function
+
+    ''' <summary>Adds assignment sets through the model's undo, as the define dialogs do.</summary>
+    Public Shared Function AddSet(model As cModel, notes As String) As Integer
+        Dim index As Integer
+        model.StartNextUndo("Add").Add(New cUndoAdd(model.AssignSets, New cAssignSet With {.Notes = notes}, "Set", index))
+        Return index
+    End Function
+End Class
+
+''' <summary>Message kinds a host program exposes to the type changer.</summary>
+Public Class TypeTextAttribute : Inherits cClassTypeTextAttributeBase
+    Public Sub New(text As String)
+        MyBase.New(text)
+    End Sub
+    Protected Overrides ReadOnly Property MyType As Type
+        Get
+            Return GetType(TypeTextAttribute)
+        End Get
+    End Property
+End Class
+<TypeText("Host Error")> Public Class cHostError : Inherits cMessageError
+End Class
+<TypeText("Host Warning")> Public Class cHostWarning : Inherits cMessageWarning
+End Class
+
+<Collection("ZenvoTia core")>
+Public Class CoreModelTests
+    <Fact>
+    Public Sub NamedCollectionAddRenameDeleteUndoRedo()
+        Dim model = CoreFixture.NewModel()
+        Dim sets = model.AssignSets
+        Dim i = CoreFixture.AddSet(model, "first")
+        Dim firstName = sets(i).Name
+        Assert.StartsWith("Set", firstName)
+        Assert.Equal(i, sets.GetIndex(firstName))
+
+        model.StartNextUndo("Rename").Add(New cUndoAboutToModify(sets, i))
+        sets(i).Name = "Renamed"
+        Assert.Equal(i, sets.GetIndex("Renamed"))
+        model.StartNextUndo("Delete").Add(New cUndoKill(sets, i))
+        Assert.False(sets(i).Alive)
+
+        model.Undo()
+        Assert.True(sets(i).Alive)
+        Assert.Equal("Renamed", sets(i).Name)
+        model.Undo()
+        Assert.Equal(firstName, sets(i).Name)
+        model.Undo()
+        Assert.False(sets(i).Alive)
+        model.Redo()
+        Assert.True(sets(i).Alive)
+        Dim redoName As String = ""
+        Assert.True(model.CanRedo(redoName))
+        Assert.Equal("&Redo Rename", redoName)
+    End Sub
+
+    <Fact>
+    Public Sub ResetChangesPutsBackTheEditedItem()
+        Dim model = CoreFixture.NewModel()
+        Dim sets = model.AssignSets
+        Dim i = CoreFixture.AddSet(model, "before")
+        Dim reset As New cResetChanges
+        reset.AboutToChange(sets(i))
+        sets(i).Notes = "after"
+        Assert.True(reset.AddUndoModified(sets, i))
+        Assert.True(reset(i))
+        Assert.True(reset.ResetChanges(sets, i))
+        Assert.Equal("before", sets(i).Notes)
+    End Sub
+
+    <Fact>
+    Public Sub FactoryAndTypeChangerReplaceObjectInCollection()
+        Dim model = CoreFixture.NewModel()
+        Dim made = cObjectFactory.NewModelObject(GetType(cAssignSet).FullName)
+        Assert.IsType(Of cAssignSet)(made)
+
+        ' The host registers its assembly once.
+        If Not cObjectFactory.AssemblyList.Any(Function(t) t.Assembly Is GetType(cHostError).Assembly) Then
+            cObjectFactory.InitializeAssemblyList({GetType(cHostError)})
+        End If
+        model.Messages.Add(New cHostError())
+        Dim changer As New cTypeChanger(Of cMessage)(model.Messages(0))
+        changer.AddType(Of cHostError)()
+        changer.AddType(Of cHostWarning)()
+        Assert.Equal({"Host Error", "Host Warning"}, changer.GetDescriptionList())
+        changer.SetChangeCollection(model.Messages)
+        changer.SetCurrentType("Host Warning")
+        Assert.IsType(Of cHostWarning)(model.Messages(0))
+        Assert.Same(model.Messages, model.Messages(0).Container)
+    End Sub
+End Class
+
+<Collection("ZenvoTia core")>
+Public Class CoreStreamTests
+    Private Shared Function MakeSet() As cAssignSet
+        CoreFixture.NewModel()
+        Dim s As New cAssignSet With {.Notes = "north <wall> & ""roof"""}
+        s.Name = "Set A"
+        Return s
+    End Function
+
+    <Fact>
+    Public Sub XmlStreamRoundTrip()
+        Dim original = MakeSet()
+        Dim writer As New cXMLStream.cWriter()
+        original.Write(writer)
+        writer.Close()
+        Dim copy As New cAssignSet
+        Dim reader As New cXMLStream.cReader(writer.Data)
+        copy.Read(reader)
+        Assert.Equal(original.Name, copy.Name)
+        Assert.Equal(original.Notes, copy.Notes)
+    End Sub
+
+    <Fact>
+    Public Sub ZippedStreamRoundTripOfModelCollection()
+        Dim model = CoreFixture.NewModel()
+        CoreFixture.AddSet(model, "one")
+        CoreFixture.AddSet(model, Nothing)
+        Dim writer As New cZippedStream.cWriter()
+        Dim zip = DirectCast(writer.BaseStream, GZipStream)
+        Dim memory = DirectCast(zip.BaseStream, MemoryStream)
+        model.AssignSets.Write(writer)
+        writer.Close()
+        Dim bytes = memory.ToArray()
+        Assert.Equal(&H1F, CInt(bytes(0)))  ' gzip magic
+
+        Dim copy As New cAssignSetCollection
+        copy.Read(New cZippedStream.cReader(New GZipStream(New MemoryStream(bytes), CompressionMode.Decompress)))
+        Assert.Equal(model.AssignSets.Count, copy.Count)
+        Assert.Equal(model.AssignSets(0).Name, copy(0).Name)
+        Assert.Equal("one", copy(0).Notes)
+        Assert.Null(copy(1).Notes)
+    End Sub
+End Class

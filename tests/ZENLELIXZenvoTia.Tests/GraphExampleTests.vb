@@ -1,0 +1,113 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports ZENLELIX.ZenvoTia
+
+''' <summary>The graph examples, opened from StartForm's buttons as the example program opens them.</summary>
+Public Class GraphExampleTests
+
+    Private Shared Function Find(Of T As Control)(parent As Control, name As String) As T
+        Return CType(parent.Controls.Find(name, True).Single(), T)
+    End Function
+
+    ''' <summary>Clicks StartForm's button n and runs check on the example form it shows, then closes it.</summary>
+    Private Shared Sub OpenExample(n As Integer, check As Action(Of Form))
+        If xApplication.ObjectModel Is Nothing Then
+            xApplication.InitializeApplication()
+            xApplication.ProgramControl = New cProgramControl
+            xApplication.ProgramControl.SetNewObjectModel()
+        End If
+        Using start As New StartForm()
+            start.Show()
+            Dim failure As Exception = Nothing
+            Dim seen As Boolean = False
+            Dim timer As New Timer With {.Interval = 300}
+            AddHandler timer.Tick, Sub()
+                                       Dim f = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(o) o IsNot start)
+                                       If f Is Nothing OrElse Not f.Visible Then Return
+                                       timer.Stop()
+                                       seen = True
+                                       Try
+                                           f.Refresh()
+                                           Application.DoEvents()
+                                           check(f)
+                                       Catch ex As Exception
+                                           failure = ex
+                                       End Try
+                                       f.Close()
+                                   End Sub
+            timer.Start()
+            Find(Of Button)(start, "cmdExample" & n).PerformClick()
+            timer.Dispose()
+            Assert.True(seen)
+            If failure IsNot Nothing Then Throw New Exception("Example " & n, failure)
+        End Using
+    End Sub
+
+    Private Shared Function Field(Of T)(obj As Object, name As String) As T
+        Return CType(obj.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(obj), T)
+    End Function
+
+    <Theory>
+    <InlineData(1)>
+    <InlineData(2)>
+    <InlineData(3)>
+    <InlineData(4)>
+    <InlineData(5)>
+    <InlineData(6)>
+    Public Sub EachStartFormExampleOpensAndDrawsItsGraphs(n As Integer)
+        OpenExample(n, Sub(f)
+                           Dim all = New List(Of PictureBox)
+                           Dim walk As Action(Of Control) = Nothing
+                           walk = Sub(c)
+                                      For Each k As Control In c.Controls
+                                          If TypeOf k Is PictureBox Then all.Add(CType(k, PictureBox))
+                                          walk(k)
+                                      Next
+                                  End Sub
+                           walk(f)
+                           Assert.NotEmpty(all)
+                           For Each p In all
+                               Assert.NotNull(p.BackgroundImage)
+                           Next
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SaveAndRetrieveExampleReadsTheSavedSettingsBack()
+        OpenExample(3, Sub(f)
+                           Dim graph = Field(Of cGraph)(f, "Graph")
+                           Find(Of Button)(f, "cmdSave").PerformClick()
+                           graph.Title.Text = "Changed"
+                           graph.PlotFunction(0).LineColor = Color.Green
+                           graph.XAxis.AxisType = cGraphAxis.eAxisType.Log
+                           Find(Of Button)(f, "cmdRetrieve").PerformClick()
+                           Assert.Equal("Saved Graph", graph.Title.Text)
+                           Assert.Equal(Color.Blue.ToArgb(), graph.PlotFunction(0).LineColor.ToArgb())
+                           Assert.Equal(cGraphAxis.eAxisType.Linear, graph.XAxis.AxisType)
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ConnectedGraphsShowTheCrosshairOfTheGraphUnderTheMouse()
+        OpenExample(4, Sub(f)
+                           Dim graph1 = Field(Of cGraph)(f, "Graph1")
+                           Dim graph3 = Field(Of cGraph)(f, "Graph3")
+                           Dim r1 = graph1.SavedPlotRectangle
+                           Dim mx = r1.Left + r1.Width \ 3, my = r1.Top + r1.Height \ 2
+                           ' The mouse moves in the first graph's picture box.
+                           Dim onMouseMove = GetType(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance)
+                           onMouseMove.Invoke(graph1.PicBox, {New MouseEventArgs(MouseButtons.None, 0, mx, my, 0)})
+                           Application.DoEvents()
+                           Dim x, y As Double, sx As String = "", sy As String = ""
+                           graph1.GetMouseCoordinates(mx, my, x, y, sx, sy)
+                           ' The third graph draws a black vertical line at the same time value.
+                           Dim px, py As Double
+                           graph3.SetMousePixelsFromCoordinates(x, 0, px, py)
+                           Dim r3 = graph3.SavedPlotRectangle
+                           Dim image = CType(graph3.PicBox.Image, Bitmap)
+                           Dim black = Enumerable.Range(r3.Top + 1, r3.Height - 2).Count(Function(row) image.GetPixel(CInt(px), row).ToArgb() = Color.Black.ToArgb())
+                           Assert.True(black > r3.Height * 0.8, black & " of " & r3.Height)
+                       End Sub)
+    End Sub
+End Class
