@@ -27,13 +27,10 @@ Public Class cActivity
     End Function
 
     ''' <summary>
-    ''' None marks the entry as running; any other status ends it, and when it was the log's
-    ''' current entry its parent becomes current again.
+    ''' None marks the entry as running; any other status ends it.
     ''' </summary>
     Public Sub ChangeStatus(ByVal inStatus As FunctionResponse)
         Status = inStatus
-        If inStatus = FunctionResponse.None Then Return
-        If cApp.ActivityLog IsNot Nothing AndAlso cApp.ActivityLog.CurrentActivity Is Me Then cApp.ActivityLog.CurrentActivity = Parent
     End Sub
 
 End Class

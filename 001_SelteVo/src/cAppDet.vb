@@ -47,6 +47,26 @@ Namespace Globals
         End Function
 
         ''' <summary>
+        ''' The call of a group of bars given as inSep-separated lists (one mark, designation and
+        ''' placement per bar): the count and call of each distinct bar, e.g. "|#8|#8" gives "2-#8".
+        ''' </summary>
+        Public Shared Function GenerateRebarCall(ByVal inMarks As String, ByVal inDesigs As String, ByVal inPlaces As String,
+                                                 ByVal inSep As String) As String
+            Dim ds() As String = inDesigs.Split(inSep.ToCharArray), ms() As String = inMarks.Split(inSep.ToCharArray)
+            Dim ps() As String = inPlaces.Split(inSep.ToCharArray)
+            Dim calls As New List(Of String), counts As New List(Of Integer)
+            For i As Integer = 0 To ds.GetUpperBound(0)
+                If ds(i).Trim = "" Then Continue For
+                Dim p As RebarPlacementCodes = RebarPlacementCodes.None
+                If i <= ps.GetUpperBound(0) Then [Enum].TryParse(ps(i).Trim, p)
+                Dim c As String = GenerateRebarCall(If(i <= ms.GetUpperBound(0), ms(i).Trim, ""), ds(i).Trim, p)
+                Dim k As Integer = calls.IndexOf(c)
+                If k < 0 Then calls.Add(c) : counts.Add(1) Else counts(k) += 1
+            Next
+            Return String.Join(", ", calls.Select(Function(c, k) counts(k).ToString & "-" & c))
+        End Function
+
+        ''' <summary>
         ''' Folder of the preference (.CSFD) files, ending with a separator.
         ''' </summary>
         Public Shared Function GetPathPrefixFormFile() As String

@@ -6,79 +6,16 @@ Option Compare Text
 ''' </summary>
 Public Class cBaseObject
 
-    Private myIDName As String = ""
-    Private myCaption As String = ""
-    Private myDesc As String = ""
-    Private myXMLTag As String = ""
-    Private myClassName As String = ""
-    Private myAlive As Boolean = True
-    Private myTag As Object
-
     Public Sub New()
     End Sub
 
-    Public Property IDName As String
-        Get
-            Return myIDName
-        End Get
-        Set(ByVal value As String)
-            myIDName = value
-        End Set
-    End Property
-
-    Public Property Caption As String
-        Get
-            Return myCaption
-        End Get
-        Set(ByVal value As String)
-            myCaption = value
-        End Set
-    End Property
-
-    Public Property Description As String
-        Get
-            Return myDesc
-        End Get
-        Set(ByVal value As String)
-            myDesc = value
-        End Set
-    End Property
-
-    Public Property XMLTag As String
-        Get
-            Return myXMLTag
-        End Get
-        Set(ByVal value As String)
-            myXMLTag = value
-        End Set
-    End Property
-
-    Public Property ClassName As String
-        Get
-            Return myClassName
-        End Get
-        Set(ByVal value As String)
-            myClassName = value
-        End Set
-    End Property
-
-    Public Property Alive As Boolean
-        Get
-            Return myAlive
-        End Get
-        Set(ByVal value As Boolean)
-            myAlive = value
-        End Set
-    End Property
-
+    Public Property IDName As String = ""
+    Public Property Caption As String = ""
+    Public Property Description As String = ""
+    Public Property XMLTag As String = ""
+    Public Property ClassName As String = ""
+    Public Property Alive As Boolean = True
     Public Property Tag As Object
-        Get
-            Return myTag
-        End Get
-        Set(ByVal value As Object)
-            myTag = value
-        End Set
-    End Property
 
     ''' <summary>
     ''' A shallow copy: the copy shares every referenced object with the original.

@@ -180,6 +180,8 @@ Public Class cDetObjBeamRC
         Do Until inFile.EOF
             inFile.ReadNextLine()
             Select Case inFile.TagText
+                Case "SlabID"
+                    If cAppDet.DetModel IsNot Nothing Then mySlab = cAppDet.DetModel(DetModelTypes.Slabs).DetObjects.FindByIDName(inFile.ValString)
                 Case "SDRCContBeam"
                     mySDObj.ReadFromXML(inFile, inFile.TagTextEnd)
                     myMatProps = mySDObj.MatProps

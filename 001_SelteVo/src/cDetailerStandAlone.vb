@@ -64,7 +64,7 @@ Public Class cDetailerStandAlone
         inMats(zNum) = inMat
     End Sub
     Public Overrides Function ShowDrawings() As FunctionResponse
-
+        Return fDetMain.ShowMainWindow()
     End Function
     Private Function SpecializeApplication() As Boolean
         Globals.cApp.HelpFilePath = Globals.cApp.AppPath & "SAFE2014Detailer.chm"

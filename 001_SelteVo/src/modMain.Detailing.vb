@@ -79,21 +79,46 @@ Public Class cDetailer
     End Property
 
 
+    ''' <summary>
+    ''' The session's start: preferences, the model read from the host's file, the detailing run
+    ''' (or the previous drawings), then the main window, which runs until the user closes it.
+    ''' </summary>
     Public Overridable Function StartApplication() As FunctionResponse
-
+        cAppDet.DetActivation.InitialzePreferences()
+        Dim rFn As FunctionResponse = GenerateDetailingModel()
+        If rFn = FunctionResponse.OK Then rFn = StartDetailingProcess()
+        fDetMain.ShowMainWindow()
+        Return rFn
     End Function
     Public Overridable Function StartApplicationAsDLL() As FunctionResponse
         Return FunctionResponse.OK
     End Function
 
+    ''' <summary>
+    ''' A session with no model reader of its own starts from an empty user model.
+    ''' </summary>
     Public Overridable Function GenerateDetailingModel() As FunctionResponse
-
+        cAppDet.DetModel = New cDetModelUser()
+        Return FunctionResponse.OK
     End Function
 
 #Region "Start Detailing Process"
 
+    ''' <summary>
+    ''' With no previous detailing the model is detailed anew. With one, the comparison with the
+    ''' backup is shown and the user opens the previous drawings (Yes; connected to the model only
+    ''' when it is current) or re-runs the detailing (No).
+    ''' </summary>
     Public Overridable Function StartDetailingProcess() As FunctionResponse
-
+        If Not cAppDet.DetActivation.DetAvailable Then Return StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
+        Dim zMsg As String = cAppDet.DetActivation.CompareWithPreviousDetailing()
+        If MessageBox.Show(zMsg & vbCrLf & vbCrLf & "Yes: Open and View Drawings.    No: Re-run the Detailing.", cAppDet.DetActivation.FormCaption,
+                           MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+            cAppDet.Drawings = OpenDrawingsFromFile(cAppDet.DetActivation.PreviousDetFile)
+            If cAppDet.DetActivation.DetCurrent Then Return ConnectDrawingsToModel()
+            Return FunctionResponse.OK
+        End If
+        Return StartDetailingProcess(Nothing, DetailingRunOpts.OldModelRunNew)
     End Function
     Public Overridable Function StartDetailingProcess(ByVal inPrevModel As cDetailedModel, ByVal inDetOpts As DetailingRunOpts) As FunctionResponse
 

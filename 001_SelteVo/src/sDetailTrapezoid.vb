@@ -1939,7 +1939,7 @@ Public Structure sDetailTrapezoid
                 .ReadNextLine()
                 Select Case .TagText
                     Case "IDName"
-                        IDName = .TagText
+                        IDName = .ValString
                     Case "BarOffset"
                         BarOffset = .ValDouble
                     Case "SDAstProfile"

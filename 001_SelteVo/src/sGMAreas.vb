@@ -14,11 +14,7 @@ Public Structure sGMAreas
     End Sub
 
     Public Function Count() As Integer
-        If Areas Is Nothing Then
-            ReDim Areas(0)
-            Return 0
-        End If
-        Return Areas.GetUpperBound(0)
+        Return ListCount(Areas)
     End Function
 
     Default Public Property Item(ByVal Index As Integer) As sGMArea
@@ -32,9 +28,7 @@ Public Structure sGMAreas
     End Property
 
     Public Sub AddArea(ByVal inArea As sGMArea)
-        Dim n As Integer = Count()
-        ReDim Preserve Areas(n + 1)
-        Areas(n + 1) = inArea
+        ListAdd(Areas, inArea)
     End Sub
 
     ''' <summary>
@@ -61,45 +55,31 @@ Public Structure sGMAreas
     End Function
 
     Public Sub AssignDispTag(ByVal inTag As String)
-        For i As Integer = 1 To Count()
-            Areas(i).DispTag = inTag
-        Next
+        ListEachRef(Areas, Sub(ByRef x As sGMArea) x.DispTag = inTag)
     End Sub
 
     Public Sub Move(ByVal inDx As Double, ByVal inDy As Double, ByVal inDz As Double)
-        For i As Integer = 1 To Count()
-            Areas(i).Move(inDx, inDy, inDz)
-        Next
+        ListEachRef(Areas, Sub(ByRef x As sGMArea) x.Move(inDx, inDy, inDz))
     End Sub
 
     Public Sub Scale(ByVal inSx As Double, ByVal inSy As Double, ByVal inSz As Double)
-        For i As Integer = 1 To Count()
-            Areas(i).Scale(inSx, inSy, inSz)
-        Next
+        ListEachRef(Areas, Sub(ByRef x As sGMArea) x.Scale(inSx, inSy, inSz))
     End Sub
 
     Public Sub RotateAboutZ(ByVal inCX As Double, ByVal inCY As Double)
-        For i As Integer = 1 To Count()
-            Areas(i).RotateAboutZ(inCX, inCY)
-        Next
+        ListEachRef(Areas, Sub(ByRef x As sGMArea) x.RotateAboutZ(inCX, inCY))
     End Sub
 
     Public Sub TransformByMatrix(ByVal inMat As sMatrix)
-        For i As Integer = 1 To Count()
-            Areas(i).TransformByMatrix(inMat)
-        Next
+        ListEachRef(Areas, Sub(ByRef x As sGMArea) x.TransformByMatrix(inMat))
     End Sub
 
     Public Sub ProjectByMatrix(ByVal inMat As sMatrix)
-        For i As Integer = 1 To Count()
-            Areas(i).ProjectByMatrix(inMat)
-        Next
+        ListEachRef(Areas, Sub(ByRef x As sGMArea) x.ProjectByMatrix(inMat))
     End Sub
 
     Public Sub CopyModelToProj()
-        For i As Integer = 1 To Count()
-            Areas(i).CopyModelToProj()
-        Next
+        ListEachRef(Areas, Sub(ByRef x As sGMArea) x.CopyModelToProj())
     End Sub
 
     Public Sub UpdateBounds3D(ByRef inBound As sBounds3D, Optional ByVal inCoord As CoordinateTypes = CoordinateTypes.Model)
@@ -128,15 +108,11 @@ Public Structure sGMAreas
     End Function
 
     Public Sub ClearSelection()
-        For i As Integer = 1 To Count()
-            Areas(i).Selected = False
-        Next
+        ListEachRef(Areas, Sub(ByRef x As sGMArea) x.Selected = False)
     End Sub
 
     Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI, Optional ByVal inSetDrawProps As Boolean = True, Optional ByVal inDrawInvisible As Boolean = False) As Boolean
-        For i As Integer = 1 To Count()
-            Areas(i).Draw2D(inPaper, inViewer, inSetDrawProps, inDrawInvisible)
-        Next
+        ListEachRef(Areas, Sub(ByRef x As sGMArea) x.Draw2D(inPaper, inViewer, inSetDrawProps, inDrawInvisible))
         Return True
     End Function
 End Structure

@@ -12,11 +12,7 @@ Public Structure sGMPoints
     End Sub
 
     Public Function Count() As Integer
-        If Points Is Nothing Then
-            ReDim Points(0)
-            Return 0
-        End If
-        Return Points.GetUpperBound(0)
+        Return ListCount(Points)
     End Function
 
     Default Public Property Item(ByVal Index As Integer) As sGMPoint
@@ -30,9 +26,7 @@ Public Structure sGMPoints
     End Property
 
     Public Sub Add(ByVal inPt As sGMPoint)
-        Dim n As Integer = Count()
-        ReDim Preserve Points(n + 1)
-        Points(n + 1) = inPt
+        ListAdd(Points, inPt)
     End Sub
 
     Public Function Duplicate() As sGMPoints
@@ -41,39 +35,27 @@ Public Structure sGMPoints
     End Function
 
     Public Sub Move(ByVal inDx As Double, ByVal inDy As Double, ByVal inDz As Double)
-        For i As Integer = 1 To Count()
-            Points(i).Move(inDx, inDy, inDz)
-        Next
+        ListEachRef(Points, Sub(ByRef x As sGMPoint) x.Move(inDx, inDy, inDz))
     End Sub
 
     Public Sub Scale(ByVal inSx As Double, ByVal inSy As Double, ByVal inSz As Double)
-        For i As Integer = 1 To Count()
-            Points(i).Scale(inSx, inSy, inSz)
-        Next
+        ListEachRef(Points, Sub(ByRef x As sGMPoint) x.Scale(inSx, inSy, inSz))
     End Sub
 
     Public Sub RotateAboutZ(ByVal inCX As Double, ByVal inCY As Double)
-        For i As Integer = 1 To Count()
-            Points(i).RotateAboutZ(inCX, inCY)
-        Next
+        ListEachRef(Points, Sub(ByRef x As sGMPoint) x.RotateAboutZ(inCX, inCY))
     End Sub
 
     Public Sub TransformByMatrix(ByVal inMat As sMatrix)
-        For i As Integer = 1 To Count()
-            Points(i).TransformByMatrix(inMat)
-        Next
+        ListEachRef(Points, Sub(ByRef x As sGMPoint) x.TransformByMatrix(inMat))
     End Sub
 
     Public Sub ProjectByMatrix(ByVal inMat As sMatrix)
-        For i As Integer = 1 To Count()
-            Points(i).ProjectByMatrix(inMat)
-        Next
+        ListEachRef(Points, Sub(ByRef x As sGMPoint) x.ProjectByMatrix(inMat))
     End Sub
 
     Public Sub CopyModelToProj()
-        For i As Integer = 1 To Count()
-            Points(i).CopyModelToProj()
-        Next
+        ListEachRef(Points, Sub(ByRef x As sGMPoint) x.CopyModelToProj())
     End Sub
 
     Public Sub UpdateBounds3D(ByRef inBound As sBounds3D, Optional ByVal inCoord As CoordinateTypes = CoordinateTypes.Model)

@@ -18,34 +18,24 @@ Public Structure sLineDotCalls
     End Sub
 
     Public Function Count() As Integer Implements iGraphicEntities2D.Count
-        If Items Is Nothing Then
-            ReDim Items(0)
-            Return 0
-        End If
-        Return Items.GetUpperBound(0)
+        Return ListCount(Items)
     End Function
 
     Default Public Property Item(ByVal Index As Integer) As sLineDotCall
         Get
-            If Index > 0 And Index <= Count() Then Return Items(Index)
-            Return Nothing
+            Return ListItem(Items, Index)
         End Get
         Set(ByVal value As sLineDotCall)
-            If Index > Count() Then ReDim Preserve Items(Index)
-            If Index >= 0 Then Items(Index) = value
+            ListSetItem(Items, Index, value)
         End Set
     End Property
 
     Public Sub Add(ByVal inItem As sLineDotCall)
-        Dim n As Integer = Count()
-        ReDim Preserve Items(n + 1)
-        Items(n + 1) = inItem
+        ListAdd(Items, inItem)
     End Sub
 
     Public Sub Add(ByVal inItems As sLineDotCalls)
-        For i As Integer = 1 To inItems.Count
-            Add(inItems.Items(i))
-        Next
+        ListAddAll(Items, inItems.Items)
     End Sub
 
     Public Function Duplicate() As sLineDotCalls
@@ -57,14 +47,7 @@ Public Structure sLineDotCalls
     ''' Drops the calls whose Alive is False.
     ''' </summary>
     Public Sub Purge()
-        Dim keep As New List(Of sLineDotCall)
-        For i As Integer = 1 To Count()
-            If Items(i).Alive Then keep.Add(Items(i))
-        Next
-        ReDim Items(keep.Count)
-        For i As Integer = 1 To keep.Count
-            Items(i) = keep(i - 1)
-        Next
+        ListKeep(Items, Function(x As sLineDotCall) x.Alive)
     End Sub
 
     ''' <summary>
@@ -106,53 +89,35 @@ Public Structure sLineDotCalls
     End Sub
 
     Public Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntities2D.AssignDispTag
-        For i As Integer = 1 To Count()
-            Dim e As iGraphicEntity2D = Items(i)
-            e.DisplayTag = inTag
-            Items(i) = e
-        Next
+        ListEach(Items, Sub(e) e.DisplayTag = inTag)
     End Sub
 
     Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Move
-        For i As Integer = 1 To Count()
-            Items(i).Move(inDx, inDy)
-        Next
+        ListEach(Items, Sub(e) e.Move(inDx, inDy))
     End Sub
 
     Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntities2D.Rotate
-        For i As Integer = 1 To Count()
-            Items(i).Rotate(inAngle)
-        Next
+        ListEach(Items, Sub(e) e.Rotate(inAngle))
     End Sub
 
     Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntities2D.Rotate
-        For i As Integer = 1 To Count()
-            Items(i).Rotate(inCX, inCY)
-        Next
+        ListEach(Items, Sub(e) e.Rotate(inCX, inCY))
     End Sub
 
     Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Scale
-        For i As Integer = 1 To Count()
-            Items(i).Scale(inDx, inDy)
-        Next
+        ListEach(Items, Sub(e) e.Scale(inDx, inDy))
     End Sub
 
     Public Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutAxis
-        For i As Integer = 1 To Count()
-            Items(i).FlipAboutAxis(inAxis)
-        Next
+        ListEach(Items, Sub(e) e.FlipAboutAxis(inAxis))
     End Sub
 
     Public Sub FlipAboutLine(ByVal inLine As sLine2D, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutLine
-        For i As Integer = 1 To Count()
-            Items(i).FlipAboutLine(inLine)
-        Next
+        ListEach(Items, Sub(e) e.FlipAboutLine(inLine))
     End Sub
 
     Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
-        For i As Integer = 1 To Count()
-            Items(i).UpdateBounds(inBound)
-        Next
+        ListUpdateBounds(Items, inBound)
     End Sub
 
     Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
@@ -164,31 +129,22 @@ Public Structure sLineDotCalls
     End Sub
 
     Public Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties) Implements iGraphicEntities2D.SetItemDrawProperties
-        Dim e As iGraphicEntity2D = Items(Index)
-        e.DrawProperties = inProps
-        Items(Index) = e
+        ListSetItemProps(Items, Index, Sub(e) e.DrawProperties = inProps)
     End Sub
 
     Public Sub SetItemTextProperties(ByVal Index As Integer, ByVal inProps As sTextProperties) Implements iGraphicEntities2D.SetItemTextProperties
-        Dim e As iGraphicEntity2D = Items(Index)
-        e.TextProperties = inProps
-        Items(Index) = e
+        ListSetItemProps(Items, Index, Sub(e) e.TextProperties = inProps)
     End Sub
 
     Public Sub SetItemArrowProperties(ByVal Index As Integer, ByVal inAr1 As sArrowHead, ByVal inAr2 As sArrowHead) Implements iGraphicEntities2D.SetItemArrowProperties
-        Dim e As iGraphicEntity2D = Items(Index)
-        e.ArrowStart = inAr1
-        e.ArrowEnd = inAr2
-        Items(Index) = e
+        ListSetItemArrows(Items, Index, inAr1, inAr2)
     End Sub
 
     Public Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntities2D.ScaleToFitInRectangle
     End Sub
 
     Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.CopyCurrentToPrevious
-        For i As Integer = 1 To Count()
-            Items(i).CopyCurrentToPrevious(inDx, inDy)
-        Next
+        ListEach(Items, Sub(e) e.CopyCurrentToPrevious(inDx, inDy))
     End Sub
 
     Public Sub SetItem(ByVal Index As Integer, ByVal inVal As iGraphicEntity2D) Implements iGraphicEntities2D.SetItem
@@ -200,42 +156,20 @@ Public Structure sLineDotCalls
     End Function
 
     Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iGraphicEntities2D.Draw2D
-        For i As Integer = 1 To Count()
-            Items(i).Draw2D(inPaper, inViewer)
-        Next
-        Return True
+        Return ListDraw2D(Items, inPaper, inViewer)
     End Function
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iGraphicEntities2D.WriteToXML
         If XMLTag = "" Then XMLTag = "LineDotCalls"
-        inFile.WriteNodeStart(XMLTag, inTabs)
-        For i As Integer = 1 To Count()
-            Items(i).WriteToXML(inFile, inTabs + 1)
-        Next
-        inFile.WriteNodeEnd(XMLTag, inTabs)
-        Return True
+        Return ListWriteToXML(Items, inFile, inTabs, XMLTag)
     End Function
 
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntities2D.ReadFromXML
-        ReDim Items(0)
-        While inFile.EOF = False
-            inFile.ReadNextLine()
-            Select Case inFile.TagText
-                Case "LineDotCall"
-                    Dim e As sLineDotCall = New sLineDotCall(0)
-                    e.ReadFromXML(inFile, "/LineDotCall")
-                    Add(e)
-                Case inEndTag, "/LineDotCalls" : Exit While
-            End Select
-        End While
-        Return True
+        Return ListReadFromXML(Items, inFile, inEndTag, "/LineDotCalls", "LineDotCall", Function() New sLineDotCall(0))
     End Function
 
     Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntities2D.WriteToGraphicFile
-        For i As Integer = 1 To Count()
-            Items(i).WriteToGraphicFile(inGRF)
-        Next
-        Return FunctionResponse.OK
+        Return ListWriteToGraphicFile(Items, inGRF)
     End Function
 
     Public Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As FunctionResponse Implements iGraphicEntities2D.ReadFromGraphicFile

@@ -23,21 +23,15 @@ Public Structure sLines2D
     End Sub
 
     Public Function Count() As Integer Implements iGraphicEntities2D.Count
-        If Lines Is Nothing Then
-            ReDim Lines(0)
-            Return 0
-        End If
-        Return Lines.GetUpperBound(0)
+        Return ListCount(Lines)
     End Function
 
     Default Public Property Item(ByVal Index As Integer) As sLine2D
         Get
-            If Index > 0 And Index <= Count() Then Return Lines(Index)
-            Return New sLine2D
+            Return ListItem(Lines, Index)
         End Get
         Set(ByVal value As sLine2D)
-            If Index > Count() Then ReDim Preserve Lines(Index)
-            If Index >= 0 Then Lines(Index) = value
+            ListSetItem(Lines, Index, value)
         End Set
     End Property
 
@@ -49,15 +43,11 @@ Public Structure sLines2D
     End Property
 
     Public Sub Add(ByVal inLine As sLine2D)
-        Dim n As Integer = Count()
-        ReDim Preserve Lines(n + 1)
-        Lines(n + 1) = inLine
+        ListAdd(Lines, inLine)
     End Sub
 
     Public Sub Add(ByVal inLines As sLines2D)
-        For i As Integer = 1 To inLines.Count
-            Add(inLines.Lines(i))
-        Next
+        ListAddAll(Lines, inLines.Lines)
     End Sub
 
     Public Function Duplicate() As sLines2D
@@ -69,14 +59,7 @@ Public Structure sLines2D
     ''' Drops the lines whose Alive is False.
     ''' </summary>
     Public Sub Purge()
-        Dim keep As New List(Of sLine2D)
-        For i As Integer = 1 To Count()
-            If Lines(i).Alive Then keep.Add(Lines(i))
-        Next
-        ReDim Lines(keep.Count)
-        For i As Integer = 1 To keep.Count
-            Lines(i) = keep(i - 1)
-        Next
+        ListKeep(Lines, Function(x As sLine2D) x.Alive)
     End Sub
 
     ''' <summary>
@@ -211,51 +194,35 @@ Public Structure sLines2D
     End Sub
 
     Public Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntities2D.AssignDispTag
-        For i As Integer = 1 To Count()
-            Lines(i).DispTag = inTag
-        Next
+        ListEach(Lines, Sub(e) e.DisplayTag = inTag)
     End Sub
 
     Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Move
-        For i As Integer = 1 To Count()
-            Lines(i).Move(inDx, inDy)
-        Next
+        ListEach(Lines, Sub(e) e.Move(inDx, inDy))
     End Sub
 
     Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntities2D.Rotate
-        For i As Integer = 1 To Count()
-            Lines(i).Rotate(inAngle)
-        Next
+        ListEach(Lines, Sub(e) e.Rotate(inAngle))
     End Sub
 
     Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntities2D.Rotate
-        For i As Integer = 1 To Count()
-            Lines(i).Rotate(inCX, inCY)
-        Next
+        ListEach(Lines, Sub(e) e.Rotate(inCX, inCY))
     End Sub
 
     Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Scale
-        For i As Integer = 1 To Count()
-            Lines(i).Scale(inDx, inDy)
-        Next
+        ListEach(Lines, Sub(e) e.Scale(inDx, inDy))
     End Sub
 
     Public Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutAxis
-        For i As Integer = 1 To Count()
-            Lines(i).FlipAboutAxis(inAxis)
-        Next
+        ListEach(Lines, Sub(e) e.FlipAboutAxis(inAxis))
     End Sub
 
     Public Sub FlipAboutLine(ByVal inLine As sLine2D, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutLine
-        For i As Integer = 1 To Count()
-            Lines(i).FlipAboutLine(inLine)
-        Next
+        ListEach(Lines, Sub(e) e.FlipAboutLine(inLine))
     End Sub
 
     Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
-        For i As Integer = 1 To Count()
-            Lines(i).UpdateBounds(inBound)
-        Next
+        ListUpdateBounds(Lines, inBound)
     End Sub
 
     Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
@@ -303,10 +270,7 @@ Public Structure sLines2D
     End Function
 
     Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iGraphicEntities2D.Draw2D
-        For i As Integer = 1 To Count()
-            Lines(i).Draw2D(inPaper, inViewer)
-        Next
-        Return True
+        Return ListDraw2D(Lines, inPaper, inViewer)
     End Function
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iGraphicEntities2D.WriteToXML

@@ -30,34 +30,24 @@ Public Structure sPoints2D
     End Operator
 
     Public Function Count() As Integer Implements iGraphicEntities2D.Count
-        If Points Is Nothing Then
-            ReDim Points(0)
-            Return 0
-        End If
-        Return Points.GetUpperBound(0)
+        Return ListCount(Points)
     End Function
 
     Default Public Property Item(ByVal Index As Integer) As sPoint2D
         Get
-            If Index > 0 And Index <= Count() Then Return Points(Index)
-            Return New sPoint2D
+            Return ListItem(Points, Index)
         End Get
         Set(ByVal value As sPoint2D)
-            If Index > Count() Then ReDim Preserve Points(Index)
-            If Index >= 0 Then Points(Index) = value
+            ListSetItem(Points, Index, value)
         End Set
     End Property
 
     Public Sub Add(ByVal inPt As sPoint2D)
-        Dim n As Integer = Count()
-        ReDim Preserve Points(n + 1)
-        Points(n + 1) = inPt
+        ListAdd(Points, inPt)
     End Sub
 
     Public Sub Add(ByVal inPts As sPoints2D)
-        For i As Integer = 1 To inPts.Count
-            Add(inPts.Points(i))
-        Next
+        ListAddAll(Points, inPts.Points)
     End Sub
 
     Public Function Duplicate() As sPoints2D
@@ -89,14 +79,7 @@ Public Structure sPoints2D
     ''' Drops the points whose Alive is False.
     ''' </summary>
     Public Sub Purge()
-        Dim keep As New List(Of sPoint2D)
-        For i As Integer = 1 To Count()
-            If Points(i).Alive Then keep.Add(Points(i))
-        Next
-        ReDim Points(keep.Count)
-        For i As Integer = 1 To keep.Count
-            Points(i) = keep(i - 1)
-        Next
+        ListKeep(Points, Function(x As sPoint2D) x.Alive)
     End Sub
 
     ''' <summary>
@@ -158,51 +141,35 @@ Public Structure sPoints2D
     End Sub
 
     Public Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntities2D.AssignDispTag
-        For i As Integer = 1 To Count()
-            Points(i).DispTag = inTag
-        Next
+        ListEach(Points, Sub(e) e.DisplayTag = inTag)
     End Sub
 
     Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Move
-        For i As Integer = 1 To Count()
-            Points(i).Move(inDx, inDy)
-        Next
+        ListEach(Points, Sub(e) e.Move(inDx, inDy))
     End Sub
 
     Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntities2D.Rotate
-        For i As Integer = 1 To Count()
-            Points(i).Rotate(inAngle)
-        Next
+        ListEach(Points, Sub(e) e.Rotate(inAngle))
     End Sub
 
     Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntities2D.Rotate
-        For i As Integer = 1 To Count()
-            Points(i).Rotate(inCX, inCY)
-        Next
+        ListEach(Points, Sub(e) e.Rotate(inCX, inCY))
     End Sub
 
     Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Scale
-        For i As Integer = 1 To Count()
-            Points(i).Scale(inDx, inDy)
-        Next
+        ListEach(Points, Sub(e) e.Scale(inDx, inDy))
     End Sub
 
     Public Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutAxis
-        For i As Integer = 1 To Count()
-            Points(i).FlipAboutAxis(inAxis)
-        Next
+        ListEach(Points, Sub(e) e.FlipAboutAxis(inAxis))
     End Sub
 
     Public Sub FlipAboutLine(ByVal inLine As sLine2D, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutLine
-        For i As Integer = 1 To Count()
-            Points(i).FlipAboutLine(inLine)
-        Next
+        ListEach(Points, Sub(e) e.FlipAboutLine(inLine))
     End Sub
 
     Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
-        For i As Integer = 1 To Count()
-            Points(i).UpdateBounds(inBound)
-        Next
+        ListUpdateBounds(Points, inBound)
     End Sub
 
     Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
@@ -258,12 +225,7 @@ Public Structure sPoints2D
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iGraphicEntities2D.WriteToXML
         If XMLTag = "" Then XMLTag = "Points2D"
-        inFile.WriteNodeStart(XMLTag, inTabs)
-        For i As Integer = 1 To Count()
-            Points(i).WriteToXML(inFile, inTabs + 1)
-        Next
-        inFile.WriteNodeEnd(XMLTag, inTabs)
-        Return True
+        Return ListWriteToXML(Points, inFile, inTabs, XMLTag)
     End Function
 
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntities2D.ReadFromXML

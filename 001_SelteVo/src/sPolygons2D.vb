@@ -22,11 +22,7 @@ Public Structure sPolygons2D
     End Sub
 
     Public Function Count() As Integer Implements iGraphicEntities2D.Count
-        If Polygons Is Nothing Then
-            ReDim Polygons(0)
-            Return 0
-        End If
-        Return Polygons.GetUpperBound(0)
+        Return ListCount(Polygons)
     End Function
 
     Default Public Property Item(ByVal Index As Integer) As sPolygon2D
@@ -35,21 +31,16 @@ Public Structure sPolygons2D
             Return New sPolygon2D(0)
         End Get
         Set(ByVal value As sPolygon2D)
-            If Index > Count() Then ReDim Preserve Polygons(Index)
-            If Index >= 0 Then Polygons(Index) = value
+            ListSetItem(Polygons, Index, value)
         End Set
     End Property
 
     Public Sub Add(ByVal inPg As sPolygon2D)
-        Dim n As Integer = Count()
-        ReDim Preserve Polygons(n + 1)
-        Polygons(n + 1) = inPg
+        ListAdd(Polygons, inPg)
     End Sub
 
     Public Sub Add(ByVal inPgs As sPolygons2D)
-        For i As Integer = 1 To inPgs.Count
-            Add(inPgs.Polygons(i))
-        Next
+        ListAddAll(Polygons, inPgs.Polygons)
     End Sub
 
     Public Function Duplicate() As sPolygons2D
@@ -65,16 +56,7 @@ Public Structure sPolygons2D
     ''' Drops dead polygons and those with fewer than three corners or no area.
     ''' </summary>
     Public Sub RemoveInvalid()
-        Dim keep As New List(Of sPolygon2D)
-        For i As Integer = 1 To Count()
-            With Polygons(i)
-                If .Alive AndAlso .Points.Count >= 3 AndAlso .ComputeArea > cApp.Tol.PointMerge ^ 2 Then keep.Add(Polygons(i))
-            End With
-        Next
-        ReDim Polygons(keep.Count)
-        For i As Integer = 1 To keep.Count
-            Polygons(i) = keep(i - 1)
-        Next
+        ListKeep(Polygons, Function(x As sPolygon2D) x.Alive AndAlso x.Points.Count >= 3 AndAlso x.ComputeArea > cApp.Tol.PointMerge ^ 2)
     End Sub
 
     Public Function RemoveDuplicates() As FunctionResponse Implements iGraphicEntities2D.RemoveDuplicates
@@ -252,51 +234,35 @@ Public Structure sPolygons2D
     End Function
 
     Public Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntities2D.AssignDispTag
-        For i As Integer = 1 To Count()
-            Polygons(i).DispTag = inTag
-        Next
+        ListEach(Polygons, Sub(e) e.DisplayTag = inTag)
     End Sub
 
     Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Move
-        For i As Integer = 1 To Count()
-            Polygons(i).Move(inDx, inDy)
-        Next
+        ListEach(Polygons, Sub(e) e.Move(inDx, inDy))
     End Sub
 
     Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntities2D.Rotate
-        For i As Integer = 1 To Count()
-            Polygons(i).Rotate(inAngle)
-        Next
+        ListEach(Polygons, Sub(e) e.Rotate(inAngle))
     End Sub
 
     Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntities2D.Rotate
-        For i As Integer = 1 To Count()
-            Polygons(i).Rotate(inCX, inCY)
-        Next
+        ListEach(Polygons, Sub(e) e.Rotate(inCX, inCY))
     End Sub
 
     Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Scale
-        For i As Integer = 1 To Count()
-            Polygons(i).Scale(inDx, inDy)
-        Next
+        ListEach(Polygons, Sub(e) e.Scale(inDx, inDy))
     End Sub
 
     Public Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutAxis
-        For i As Integer = 1 To Count()
-            Polygons(i).FlipAboutAxis(inAxis)
-        Next
+        ListEach(Polygons, Sub(e) e.FlipAboutAxis(inAxis))
     End Sub
 
     Public Sub FlipAboutLine(ByVal inLine As sLine2D, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutLine
-        For i As Integer = 1 To Count()
-            Polygons(i).FlipAboutLine(inLine)
-        Next
+        ListEach(Polygons, Sub(e) e.FlipAboutLine(inLine))
     End Sub
 
     Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
-        For i As Integer = 1 To Count()
-            Polygons(i).UpdateBounds(inBound)
-        Next
+        ListUpdateBounds(Polygons, inBound)
     End Sub
 
     Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
@@ -348,10 +314,7 @@ Public Structure sPolygons2D
     End Function
 
     Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iGraphicEntities2D.Draw2D
-        For i As Integer = 1 To Count()
-            Polygons(i).Draw2D(inPaper, inViewer)
-        Next
-        Return True
+        Return ListDraw2D(Polygons, inPaper, inViewer)
     End Function
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iGraphicEntities2D.WriteToXML

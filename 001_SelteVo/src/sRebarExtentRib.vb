@@ -49,9 +49,7 @@ Public Structure sRebarExtentRib
     End Property
 
     Public Sub SetDistances(ByVal inX As Double, ByVal inY As Double, ByVal inZ As Double) Implements iRebarExtent.SetDistances
-        Dim O As sOriginPoint = Origin
-        O.Point = New sPoint3D(inX, inY, inZ)
-        Origin = O
+        Origin = OriginMovedTo(Origin, inX, inY, inZ)
     End Sub
 
     Public Sub SetDistances(ByVal inX As Double, ByVal inY As Double) Implements iRebarExtent.SetDistances
@@ -63,9 +61,7 @@ Public Structure sRebarExtentRib
     End Sub
 
     Public Sub SetRotations(ByVal inRx As Double, ByVal inRy As Double, ByVal inRz As Double) Implements iRebarExtent.SetRotations
-        Dim O As sOriginPoint = Origin
-        O.Rot = New sPoint3D(inRx, inRy, inRz)
-        Origin = O
+        Origin = OriginTurnedTo(Origin, inRx, inRy, inRz)
     End Sub
 
     Public Sub Move(ByVal inDX As Double, ByVal inDY As Double, ByVal inDZ As Double) Implements iRebarExtent.Move
@@ -95,36 +91,21 @@ Public Structure sRebarExtentRib
     End Function
 
     Public Function SynchoriseWithPrevious(ByVal inPrev As iRebarExtent) As FunctionResponse Implements iRebarExtent.SynchoriseWithPrevious
-        If inPrev Is Nothing Then Return FunctionResponse.NotOK
-        BarMark = inPrev.BarMark
-        BarMark2 = inPrev.BarMark2
-        FlipX = inPrev.FlipX
-        FlipY = inPrev.FlipY
-        HideInExtents = inPrev.HideInExtents
-        Return FunctionResponse.OK
+        Return SynchoriseRebarExtent(inPrev, BarMark, BarMark2, FlipX, FlipY, HideInExtents)
     End Function
 
     Private Function CallText(ByVal inMark As String, ByVal inPlace As RebarPlacementCodes) As String
         Return BarCount().ToString & "-" & cAppDet.GenerateRebarCall(inMark, BarDesig, inPlace)
     End Function
 
-    Private Function MakeCall(ByVal inText As String, ByVal inX1 As Double, ByVal inX2 As Double, ByVal inY As Double, ByVal inDx As Double, ByVal inDy As Double) As sLineDotCall
-        Dim C As New sCallOut2D(inText, (inX1 + inX2) / 2, inY, inDx, inDy)
-        Dim L As New sPolyLines2D(1)
-        L.Item(1) = New sPolyLine2D(New sLine2D(inX1, inY, inX2, inY))
-        Dim R As New sLineDotCall(C, L)
-        R.ParentTag = ParentTag
-        Return R
-    End Function
-
     Public Function GetCalloutInElevation(ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations) As sLineDotCall Implements iRebarExtent.GetCalloutInElevation
         Dim B As sBounds3D = Bounds
-        Return MakeCall(CallText(BarMark, BarPlace), B.MinX, B.MaxX, B.MinZ, inDx, inDy)
+        Return RebarLineCall(CallText(BarMark, BarPlace), B.MinX, B.MaxX, B.MinZ, inDx, inDy, ParentTag)
     End Function
 
     Public Function GetCalloutInSection(ByVal inVPlane As sPlane, ByVal inVDepth As Double, ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double) As sLineDotCall Implements iRebarExtent.GetCalloutInSection
         Dim B As sBounds3D = Bounds
-        Return MakeCall(CallText(BarMark, BarPlace), B.MinY, B.MaxY, B.MinZ, inDx, inDy)
+        Return RebarLineCall(CallText(BarMark, BarPlace), B.MinY, B.MaxY, B.MinZ, inDx, inDy, ParentTag)
     End Function
 
     Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements iRebarExtent.SelectAtPoint
@@ -148,23 +129,14 @@ Public Structure sRebarExtentRib
 
     Public Function GetCalloutInPlan(ByVal inCallX As Double, ByVal inBarY As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations, _
                                      ByVal inLayerID As RebarStripLayerTypes) As sLineDotCall Implements iRebarExtent.GetCalloutInPlan
-        Dim R As sLineDotCall = MakeCall(CallText(BarMark, BarPlace), X1, X2, 0, 0, inDy)
+        Dim R As sLineDotCall = RebarLineCall(CallText(BarMark, BarPlace), X1, X2, 0, 0, inDy, ParentTag)
         R.Rotate(Origin.Rot.Z)
         R.Move(Origin.Point.X, Origin.Point.Y)
         Return R
     End Function
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iRebarExtent.WriteToXML
-        inFile.WriteNodeStart("RebarExtentRib", inTabs)
-        inFile.WriteValueLine("IDName", IDName, inTabs + 1)
-        inFile.WriteValueLine("BarMark", BarMark, inTabs + 1)
-        inFile.WriteValueLine("BarPlace", BarPlace.ToString, inTabs + 1)
-        inFile.WriteValueLine("FlipX", FlipX.ToString, inTabs + 1)
-        inFile.WriteValueLine("FlipY", FlipY.ToString, inTabs + 1)
-        inFile.WriteValueLine("ParentTag", ParentTag, inTabs + 1)
-        inFile.WriteValueLine("BarDesig", Rebar.Desig, inTabs + 1)
-        inFile.WriteValueLine("BarDia", cApp.DblToStr(Rebar.Dia), inTabs + 1)
-        inFile.WriteAttributeLine("Origin", inTabs + 1, New String() {"X", "Y", "Z", "RZ"}, New Double() {Origin.Point.X, Origin.Point.Y, Origin.Point.Z, Origin.Rot.Z})
+        WriteRebarExtentHead(inFile, inTabs, "RebarExtentRib", Me)
         inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"X1", "X2", "X3", "X4", "BarsTotal"}, New Double() {X1, X2, X3, X4, BarsTotal})
         inFile.WriteNodeEnd("RebarExtentRib", inTabs)
         Return True
@@ -174,23 +146,8 @@ Public Structure sRebarExtentRib
         XMLTag = "RebarExtentRib"
         Do While Not inFile.EOF
             inFile.ReadNextLine()
+            If ReadRebarExtentLine(inFile, IDName, BarMark, BarPlace, FlipX, FlipY, ParentTag, Rebar, Origin) Then Continue Do
             Select Case inFile.TagText
-                Case "IDName" : IDName = inFile.ValString
-                Case "BarMark" : BarMark = inFile.ValString : Rebar.Mark = BarMark
-                Case "BarPlace"
-                    Try
-                        BarPlace = CType([Enum].Parse(GetType(RebarPlacementCodes), inFile.ValString), RebarPlacementCodes)
-                    Catch ex As Exception
-                    End Try
-                Case "FlipX" : FlipX = inFile.ValBool
-                Case "FlipY" : FlipY = inFile.ValBool
-                Case "ParentTag" : ParentTag = inFile.ValString
-                Case "BarDesig" : Rebar.Desig = inFile.ValString
-                Case "BarDia" : Rebar.Dia = inFile.ValDouble
-                Case "Origin"
-                    Dim L() As String = inFile.AttributesPairString(",")
-                    SetDistances(cXMLFile.FindDblAttrFromPairList(L, "X", 0), cXMLFile.FindDblAttrFromPairList(L, "Y", 0), cXMLFile.FindDblAttrFromPairList(L, "Z", 0))
-                    SetRotations(0, 0, cXMLFile.FindDblAttrFromPairList(L, "RZ", 0))
                 Case "Dims"
                     Dim L() As String = inFile.AttributesPairString(",")
                     X1 = cXMLFile.FindDblAttrFromPairList(L, "X1", 0)

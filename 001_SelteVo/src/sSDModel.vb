@@ -26,8 +26,8 @@ Public Structure sSDModel
     Public Footings As sSDSlabObjects
 
     ''' <summary>
-    ''' Reads child sections until inEndTag or end of file, and skips unknown tags. Tendons and
-    ''' groups are not read here.
+    ''' Reads child sections until inEndTag or end of file, and skips unknown tags. Groups are not
+    ''' read here.
     ''' </summary>
     Public Function ReadFromXML(ByRef inFile As cXMLFile, inEndTag As String) As Boolean
         Dim sTmp As String
@@ -44,6 +44,7 @@ Public Structure sSDModel
                 Case "SDRCColumns" : Columns.ReadFromXML(inFile, inFile.TagTextEnd)
                 Case "SDRCWalls" : Walls.ReadFromXML(inFile, inFile.TagTextEnd)
                 Case "SDRebarStrips" : RebarStrips.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "SDTendons" : Tendons.ReadFromXML(inFile, inFile.TagTextEnd)
                 Case inEndTag : Exit Do
             End Select
 

@@ -264,8 +264,20 @@ Public Structure sSDTendons
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
-
-
+        Dim Cnt As Integer = 0
+        ReDim Items(0)
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "RCBeam"
+                    Cnt += 1
+                    ReDim Preserve Items(Cnt)
+                    Items(Cnt).ReadFromXML(inFile, inFile.TagTextEnd)
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
     End Function
 
     ''' <summary>

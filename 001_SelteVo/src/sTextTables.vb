@@ -18,34 +18,24 @@ Public Structure sTextTables
     End Sub
 
     Public Function Count() As Integer Implements iGraphicEntities2D.Count
-        If Tables Is Nothing Then
-            ReDim Tables(0)
-            Return 0
-        End If
-        Return Tables.GetUpperBound(0)
+        Return ListCount(Tables)
     End Function
 
     Default Public Property Item(ByVal Index As Integer) As sTextTable
         Get
-            If Index > 0 And Index <= Count() Then Return Tables(Index)
-            Return Nothing
+            Return ListItem(Tables, Index)
         End Get
         Set(ByVal value As sTextTable)
-            If Index > Count() Then ReDim Preserve Tables(Index)
-            If Index >= 0 Then Tables(Index) = value
+            ListSetItem(Tables, Index, value)
         End Set
     End Property
 
     Public Sub Add(ByVal inItem As sTextTable)
-        Dim n As Integer = Count()
-        ReDim Preserve Tables(n + 1)
-        Tables(n + 1) = inItem
+        ListAdd(Tables, inItem)
     End Sub
 
     Public Sub Add(ByVal inItems As sTextTables)
-        For i As Integer = 1 To inItems.Count
-            Add(inItems.Tables(i))
-        Next
+        ListAddAll(Tables, inItems.Tables)
     End Sub
 
     Public Function Duplicate() As sTextTables
@@ -61,53 +51,35 @@ Public Structure sTextTables
     End Function
 
     Public Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntities2D.AssignDispTag
-        For i As Integer = 1 To Count()
-            Dim e As iGraphicEntity2D = Tables(i)
-            e.DisplayTag = inTag
-            Tables(i) = e
-        Next
+        ListEach(Tables, Sub(e) e.DisplayTag = inTag)
     End Sub
 
     Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Move
-        For i As Integer = 1 To Count()
-            Tables(i).Move(inDx, inDy)
-        Next
+        ListEach(Tables, Sub(e) e.Move(inDx, inDy))
     End Sub
 
     Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntities2D.Rotate
-        For i As Integer = 1 To Count()
-            Tables(i).Rotate(inAngle)
-        Next
+        ListEach(Tables, Sub(e) e.Rotate(inAngle))
     End Sub
 
     Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntities2D.Rotate
-        For i As Integer = 1 To Count()
-            Tables(i).Rotate(inCX, inCY)
-        Next
+        ListEach(Tables, Sub(e) e.Rotate(inCX, inCY))
     End Sub
 
     Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Scale
-        For i As Integer = 1 To Count()
-            Tables(i).Scale(inDx, inDy)
-        Next
+        ListEach(Tables, Sub(e) e.Scale(inDx, inDy))
     End Sub
 
     Public Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutAxis
-        For i As Integer = 1 To Count()
-            Tables(i).FlipAboutAxis(inAxis)
-        Next
+        ListEach(Tables, Sub(e) e.FlipAboutAxis(inAxis))
     End Sub
 
     Public Sub FlipAboutLine(ByVal inLine As sLine2D, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutLine
-        For i As Integer = 1 To Count()
-            Tables(i).FlipAboutLine(inLine)
-        Next
+        ListEach(Tables, Sub(e) e.FlipAboutLine(inLine))
     End Sub
 
     Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
-        For i As Integer = 1 To Count()
-            Tables(i).UpdateBounds(inBound)
-        Next
+        ListUpdateBounds(Tables, inBound)
     End Sub
 
     Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
@@ -119,31 +91,22 @@ Public Structure sTextTables
     End Sub
 
     Public Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties) Implements iGraphicEntities2D.SetItemDrawProperties
-        Dim e As iGraphicEntity2D = Tables(Index)
-        e.DrawProperties = inProps
-        Tables(Index) = e
+        ListSetItemProps(Tables, Index, Sub(e) e.DrawProperties = inProps)
     End Sub
 
     Public Sub SetItemTextProperties(ByVal Index As Integer, ByVal inProps As sTextProperties) Implements iGraphicEntities2D.SetItemTextProperties
-        Dim e As iGraphicEntity2D = Tables(Index)
-        e.TextProperties = inProps
-        Tables(Index) = e
+        ListSetItemProps(Tables, Index, Sub(e) e.TextProperties = inProps)
     End Sub
 
     Public Sub SetItemArrowProperties(ByVal Index As Integer, ByVal inAr1 As sArrowHead, ByVal inAr2 As sArrowHead) Implements iGraphicEntities2D.SetItemArrowProperties
-        Dim e As iGraphicEntity2D = Tables(Index)
-        e.ArrowStart = inAr1
-        e.ArrowEnd = inAr2
-        Tables(Index) = e
+        ListSetItemArrows(Tables, Index, inAr1, inAr2)
     End Sub
 
     Public Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntities2D.ScaleToFitInRectangle
     End Sub
 
     Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.CopyCurrentToPrevious
-        For i As Integer = 1 To Count()
-            Tables(i).CopyCurrentToPrevious(inDx, inDy)
-        Next
+        ListEach(Tables, Sub(e) e.CopyCurrentToPrevious(inDx, inDy))
     End Sub
 
     Public Sub SetItem(ByVal Index As Integer, ByVal inVal As iGraphicEntity2D) Implements iGraphicEntities2D.SetItem
@@ -155,42 +118,20 @@ Public Structure sTextTables
     End Function
 
     Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iGraphicEntities2D.Draw2D
-        For i As Integer = 1 To Count()
-            Tables(i).Draw2D(inPaper, inViewer)
-        Next
-        Return True
+        Return ListDraw2D(Tables, inPaper, inViewer)
     End Function
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iGraphicEntities2D.WriteToXML
         If XMLTag = "" Then XMLTag = "TextTables"
-        inFile.WriteNodeStart(XMLTag, inTabs)
-        For i As Integer = 1 To Count()
-            Tables(i).WriteToXML(inFile, inTabs + 1)
-        Next
-        inFile.WriteNodeEnd(XMLTag, inTabs)
-        Return True
+        Return ListWriteToXML(Tables, inFile, inTabs, XMLTag)
     End Function
 
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntities2D.ReadFromXML
-        ReDim Tables(0)
-        While inFile.EOF = False
-            inFile.ReadNextLine()
-            Select Case inFile.TagText
-                Case "TextTable"
-                    Dim e As sTextTable = Nothing
-                    e.ReadFromXML(inFile, "/TextTable")
-                    Add(e)
-                Case inEndTag, "/TextTables" : Exit While
-            End Select
-        End While
-        Return True
+        Return ListReadFromXML(Tables, inFile, inEndTag, "/TextTables", "TextTable", Function() Nothing)
     End Function
 
     Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntities2D.WriteToGraphicFile
-        For i As Integer = 1 To Count()
-            Tables(i).WriteToGraphicFile(inGRF)
-        Next
-        Return FunctionResponse.OK
+        Return ListWriteToGraphicFile(Tables, inGRF)
     End Function
 
     Public Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As FunctionResponse Implements iGraphicEntities2D.ReadFromGraphicFile
