@@ -401,6 +401,7 @@
 	</SDRCColumns>
 	<SDRebarStrips>
 		<SDRebarStrip>
+			<ModelID>31</ModelID>
 			<IDName>CSA1</IDName>
 			<LayerID>StripA</LayerID>
 			<DesignType>ColStrip</DesignType>
@@ -408,6 +409,7 @@
 			<CoverBot>1</CoverBot>
 			<RebarFy>60</RebarFy>
 			<SDRebarStripSegment>
+				<ModelID>1</ModelID>
 				<Pt1 Dist="0" X="0" Y="45" WLeft="45" WRight="45" />
 				<Pt2 Dist="480" X="480" Y="45" WLeft="45" WRight="45" />
 				<AstPoint Dist="0" TopReq="1.6" BotReq="0.3" />
@@ -422,6 +424,7 @@
 			</SDRebarStripSegment>
 		</SDRebarStrip>
 		<SDRebarStrip>
+			<ModelID>32</ModelID>
 			<IDName>MSA1</IDName>
 			<LayerID>StripA</LayerID>
 			<DesignType>MidStrip</DesignType>
@@ -429,6 +432,7 @@
 			<CoverBot>1</CoverBot>
 			<RebarFy>60</RebarFy>
 			<SDRebarStripSegment>
+				<ModelID>1</ModelID>
 				<Pt1 Dist="0" X="0" Y="180" WLeft="90" WRight="90" />
 				<Pt2 Dist="480" X="480" Y="180" WLeft="90" WRight="90" />
 				<AstPoint Dist="0" TopReq="0.96" BotReq="0.24" />
@@ -443,6 +447,7 @@
 			</SDRebarStripSegment>
 		</SDRebarStrip>
 		<SDRebarStrip>
+			<ModelID>33</ModelID>
 			<IDName>CSA2</IDName>
 			<LayerID>StripA</LayerID>
 			<DesignType>ColStrip</DesignType>
@@ -450,6 +455,7 @@
 			<CoverBot>1</CoverBot>
 			<RebarFy>60</RebarFy>
 			<SDRebarStripSegment>
+				<ModelID>1</ModelID>
 				<Pt1 Dist="0" X="0" Y="315" WLeft="45" WRight="45" />
 				<Pt2 Dist="480" X="480" Y="315" WLeft="45" WRight="45" />
 				<AstPoint Dist="0" TopReq="1.6" BotReq="0.3" />
@@ -464,6 +470,7 @@
 			</SDRebarStripSegment>
 		</SDRebarStrip>
 		<SDRebarStrip>
+			<ModelID>34</ModelID>
 			<IDName>CSB1</IDName>
 			<LayerID>StripB</LayerID>
 			<DesignType>ColStrip</DesignType>
@@ -471,6 +478,7 @@
 			<CoverBot>1</CoverBot>
 			<RebarFy>60</RebarFy>
 			<SDRebarStripSegment>
+				<ModelID>1</ModelID>
 				<Pt1 Dist="0" X="60" Y="0" WLeft="60" WRight="60" />
 				<Pt2 Dist="360" X="60" Y="360" WLeft="60" WRight="60" />
 				<AstPoint Dist="0" TopReq="1.4" BotReq="0.3" />
@@ -481,6 +489,7 @@
 			</SDRebarStripSegment>
 		</SDRebarStrip>
 		<SDRebarStrip>
+			<ModelID>35</ModelID>
 			<IDName>MSB1</IDName>
 			<LayerID>StripB</LayerID>
 			<DesignType>MidStrip</DesignType>
@@ -488,6 +497,7 @@
 			<CoverBot>1</CoverBot>
 			<RebarFy>60</RebarFy>
 			<SDRebarStripSegment>
+				<ModelID>1</ModelID>
 				<Pt1 Dist="0" X="240" Y="0" WLeft="120" WRight="120" />
 				<Pt2 Dist="360" X="240" Y="360" WLeft="120" WRight="120" />
 				<AstPoint Dist="0" TopReq="0.84" BotReq="0.24" />
@@ -498,6 +508,7 @@
 			</SDRebarStripSegment>
 		</SDRebarStrip>
 		<SDRebarStrip>
+			<ModelID>36</ModelID>
 			<IDName>CSB2</IDName>
 			<LayerID>StripB</LayerID>
 			<DesignType>ColStrip</DesignType>
@@ -505,6 +516,7 @@
 			<CoverBot>1</CoverBot>
 			<RebarFy>60</RebarFy>
 			<SDRebarStripSegment>
+				<ModelID>1</ModelID>
 				<Pt1 Dist="0" X="420" Y="0" WLeft="60" WRight="60" />
 				<Pt2 Dist="360" X="420" Y="360" WLeft="60" WRight="60" />
 				<AstPoint Dist="0" TopReq="1.4" BotReq="0.3" />

@@ -257,7 +257,7 @@ Public Structure sDetPrefMember
     Implements iDetPrefStructure
 
     ''' <summary>
-    ''' Only Slab, BeamRC, Footing and Mat are converted, updated, saved and read below.
+    ''' Only Slab, BeamRC, Footing and Mat are saved and read below.
     ''' </summary>
     Public Slab As sDOPrefSlab
     Public BeamRC As sDOPrefBeam
@@ -309,6 +309,9 @@ Public Structure sDetPrefMember
     Public Sub ConvertToModelUnits() Implements iDetPrefStructure.ConvertToModelUnits
         Slab.ConvertToModelUnits()
         BeamRC.ConvertToModelUnits()
+        ColumnRC.ConvertToModelUnits()
+        WallGroup.ConvertToModelUnits()
+        WallStack.ConvertToModelUnits()
         Footing.ConvertToModelUnits()
         Mat.ConvertToModelUnits()
     End Sub
@@ -317,6 +320,9 @@ Public Structure sDetPrefMember
     Public Sub UpdateFromDetPrefSets() Implements iDetPrefStructure.UpdateFromDetPrefSets
         Slab.UpdateFromPrefs()
         BeamRC.UpdateFromPrefs()
+        ColumnRC.UpdateFromPrefs()
+        WallGroup.UpdateFromPrefs()
+        WallStack.UpdateFromPrefs()
         Footing.UpdateFromPrefs()
         Mat.UpdateFromPrefs()
     End Sub

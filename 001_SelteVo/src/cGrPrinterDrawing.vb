@@ -48,8 +48,8 @@ Public Class cGrPrinterDrawing
     End Sub
     ''' <summary>
     ''' Draws the model fitted and centred on a page of inPageBounds (hundredths of an inch, the
-    ''' printer's page units); the Graphics origin sits at the printable corner, inHardX/inHardY
-    ''' from the paper's edge.
+    ''' printer's page units), in points (0.72 per hundredth) so text and lines share one unit;
+    ''' the Graphics origin sits at the printable corner, inHardX/inHardY from the paper's edge.
     ''' </summary>
     Public Sub DrawPage(ByVal inPaper As Graphics, ByVal inPageBounds As Rectangle, ByVal inHardX As Double, ByVal inHardY As Double)
         If myModel Is Nothing Then Exit Sub
@@ -64,7 +64,8 @@ Public Class cGrPrinterDrawing
         cApp.OutputDevice = OutputDevices.Printer
         Try
             Dim V As New cGraphicViewerGDI With {.GraphicModel = myModel}
-            V.DrawModelTo(inPaper, S, Dx, Dy, 0.72)
+            inPaper.PageUnit = GraphicsUnit.Point
+            V.DrawModelTo(inPaper, S * 0.72, Dx * 0.72, Dy * 0.72, 1.0)
         Finally
             cApp.OutputDevice = OldDev
         End Try

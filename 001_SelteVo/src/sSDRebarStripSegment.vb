@@ -40,6 +40,7 @@ Public Structure sSDRebarStripSegment
             inFile.ReadNextLine()
             Dim L() As String = inFile.AttributesPairString(",")
             Select Case inFile.TagText
+                Case "ModelID" : ModelID = inFile.ValString
                 Case "Pt1", "Pt2"
                     Dim P As sSDRebarStripPoint
                     P.Dist = cXMLFile.FindDblAttrFromPairList(L, "Dist", 0)
@@ -59,11 +60,7 @@ Public Structure sSDRebarStripSegment
                         .BotProv = cXMLFile.FindDblAttrFromPairList(L, "BotProv", 0)
                     End With
                 Case "SupportsDist"
-                    Dim D() As Double = inFile.AttributesDouble(",")
-                    ReDim SupportsDist(D.Length)
-                    For I As Integer = 1 To D.Length
-                        SupportsDist(I) = D(I - 1)
-                    Next
+                    SupportsDist = inFile.AttributesDouble(",")
                 Case inEndTag : Exit Do
             End Select
         Loop
@@ -73,14 +70,16 @@ Public Structure sSDRebarStripSegment
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
         inFile.WriteNodeStart(inTag, inTabs)
-        inFile.WriteAttributeLine("Pt1", inTabs + 1, New String() {"Dist", "X", "Y", "WLeft", "WRight"}, New Double() {Pt1.Dist, Pt1.X, Pt1.Y, Pt1.WLeft, Pt1.WRight})
-        inFile.WriteAttributeLine("Pt2", inTabs + 1, New String() {"Dist", "X", "Y", "WLeft", "WRight"}, New Double() {Pt2.Dist, Pt2.X, Pt2.Y, Pt2.WLeft, Pt2.WRight})
+        inFile.WriteValueLine("ModelID", ModelID, inTabs + 1)
+        inFile.WriteAttributeLine("Pt1", inTabs + 1, New String() {"", "Dist", "X", "Y", "WLeft", "WRight"}, New Double() {0, Pt1.Dist, Pt1.X, Pt1.Y, Pt1.WLeft, Pt1.WRight})
+        inFile.WriteAttributeLine("Pt2", inTabs + 1, New String() {"", "Dist", "X", "Y", "WLeft", "WRight"}, New Double() {0, Pt2.Dist, Pt2.X, Pt2.Y, Pt2.WLeft, Pt2.WRight})
         For I As Integer = 1 To RebarPoints.Count
             With RebarPoints.Items(I)
-                inFile.WriteAttributeLine("AstPoint", inTabs + 1, New String() {"Dist", "TopReq", "TopProv", "BotReq", "BotProv"}, _
-                                          New Double() {.Dist, .TopReq, .TopProv, .BotReq, .BotProv})
+                inFile.WriteAttributeLine("AstPoint", inTabs + 1, New String() {"", "Dist", "TopReq", "TopProv", "BotReq", "BotProv"}, _
+                                          New Double() {0, .Dist, .TopReq, .TopProv, .BotReq, .BotProv})
             End With
         Next
+        If SupportsDist IsNot Nothing Then inFile.WriteValueLine("SupportsDist", String.Join(",", SupportsDist.Skip(1)), inTabs + 1)
         inFile.WriteNodeEnd(inTag, inTabs)
         Return True
     End Function

@@ -96,6 +96,14 @@ Public Class ModelTests
             Next
         Next
         Assert.True(cAppDet.Drawings.Count > 2)
+        ' Every view's bounds are finite; the column and wall sheets' views hold what they draw.
+        For Each D As cDrawing In Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i))
+            For Each V As cGrView2D In D.GrViews
+                Dim B As sBounds2D = V.ProjectedBounds
+                Assert.True({B.MinX, B.MinY, B.MaxX, B.MaxY}.All(Function(x) Not Double.IsNaN(x) And Not Double.IsInfinity(x)), D.Caption & " | " & V.Caption)
+                If D.Caption.StartsWith("Column") Or D.Caption.StartsWith("Wall") Then Assert.True(B.IsValid And B.Width > 0 And B.Height > 0, D.Caption & " | " & V.Caption)
+            Next
+        Next
     End Sub
 
     <Fact>
