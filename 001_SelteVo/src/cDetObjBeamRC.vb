@@ -93,7 +93,7 @@ Public Class cDetObjBeamRC
         Dim V As New sView2D(inView.Caption)
         Select Case inView.ViewType
             Case MemberDetViewTypes.Elevation
-                Dim P As sPolygons2D = mySDObj.GetPolygonsInElevation(mySDObj.CLine, 0)
+                Dim P As sPolygons2D = mySDObj.GetPolygonsInElevation(mySDObj.CLine, 24)
                 P.AssignDispTag(RCDetViewItems.BeamXS.ToString)
                 V.Areas.Add(P)
             Case MemberDetViewTypes.Section

@@ -60,7 +60,7 @@ Friend Module modRebarExtent
         inFile.WriteValueLine("BarDesig", inExt.BarDesig, inTabs + 1)
         inFile.WriteValueLine("BarDia", cApp.DblToStr(inExt.BarDia), inTabs + 1)
         With inExt.Origin
-            inFile.WriteAttributeLine("Origin", inTabs + 1, New String() {"X", "Y", "Z", "RZ"}, New Double() {.Point.X, .Point.Y, .Point.Z, .Rot.Z})
+            inFile.WriteAttributeLine("Origin", inTabs + 1, New String() {"", "X", "Y", "Z", "RZ"}, New Double() {0, .Point.X, .Point.Y, .Point.Z, .Rot.Z})
         End With
     End Sub
 

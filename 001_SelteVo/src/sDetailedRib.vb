@@ -214,8 +214,8 @@ Public Structure sDetailedRib
         If XMLTag = "" Then XMLTag = "DetailedRib"
         inFile.WriteNodeStart(XMLTag, inTabs)
         inFile.WriteValueLine("IDName", IDName, inTabs + 1)
-        inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"Direction", "Spacing", "Depth", "TopW", "BotW", "SlabZLevel", "CoverTop", "CoverBot", "CoverSide"}, _
-                                  New Double() {Direction, Spacing, Depth, TopW, BotW, SlabZLevel, CoverTop, CoverBot, CoverSide})
+        inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"", "Direction", "Spacing", "Depth", "TopW", "BotW", "SlabZLevel", "CoverTop", "CoverBot", "CoverSide"}, _
+                                  New Double() {0, Direction, Spacing, Depth, TopW, BotW, SlabZLevel, CoverTop, CoverBot, CoverSide})
         CLine.XMLTag = "CLine"
         CLine.WriteToXML(inFile, inTabs + 1)
         inFile.WriteNodeStart("TopAstProf", inTabs + 1)

@@ -143,7 +143,7 @@ Public Structure sRebarExtentSingle
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iRebarExtent.WriteToXML
         WriteRebarExtentHead(inFile, inTabs, "RebarExtentSingle", Me)
-        inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"X1", "X2"}, New Double() {X1, X2})
+        inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"", "X1", "X2"}, New Double() {0, X1, X2})
         inFile.WriteNodeEnd("RebarExtentSingle", inTabs)
         Return True
     End Function

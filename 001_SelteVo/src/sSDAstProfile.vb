@@ -215,8 +215,8 @@ Public Structure sSDAstProfile
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
         inFile.WriteNodeStart("SDAstProfile", inTabs)
         For I As Integer = 1 To Count()
-            inFile.WriteAttributeLine("AstPoint", inTabs + 1, New String() {"Dist", "Req", "Prov", "Min"}, _
-                                      New Double() {Points(I).Dist, Points(I).Req, Points(I).Prov, Points(I).Min})
+            inFile.WriteAttributeLine("AstPoint", inTabs + 1, New String() {"", "Dist", "Req", "Prov", "Min"}, _
+                                      New Double() {0, Points(I).Dist, Points(I).Req, Points(I).Prov, Points(I).Min})
         Next
         Peaks.WriteToXML(inFile, inTabs + 1)
         inFile.WriteNodeEnd("SDAstProfile", inTabs)

@@ -96,12 +96,12 @@ Public Class ModelTests
             Next
         Next
         Assert.True(cAppDet.Drawings.Count > 2)
-        ' Every view's bounds are finite; the column and wall sheets' views hold what they draw.
+        ' Every view's bounds are finite; the column, wall and beam sheets' views hold what they draw.
         For Each D As cDrawing In Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i))
             For Each V As cGrView2D In D.GrViews
                 Dim B As sBounds2D = V.ProjectedBounds
                 Assert.True({B.MinX, B.MinY, B.MaxX, B.MaxY}.All(Function(x) Not Double.IsNaN(x) And Not Double.IsInfinity(x)), D.Caption & " | " & V.Caption)
-                If D.Caption.StartsWith("Column") Or D.Caption.StartsWith("Wall") Then Assert.True(B.IsValid And B.Width > 0 And B.Height > 0, D.Caption & " | " & V.Caption)
+                If D.Caption.StartsWith("Column") Or D.Caption.StartsWith("Wall") Or D.Caption.StartsWith("Beam Re") Then Assert.True(B.IsValid And B.Width > 0 And B.Height > 0, D.Caption & " | " & V.Caption)
             Next
         Next
     End Sub
@@ -190,6 +190,9 @@ Public Class ModelTests
             Next
         Next
         Assert.Equal(M.GetBaseViews().Count, M2.GetBaseViews().Count)
+        ' The stations of a slab region's design profile (the first attribute of each AstPoint line).
+        Dim Dists = Function(X As cDetailedModel) CType(X(DetModelTypes.Slabs).DetObjects.Item(0), cDetObjectSlab).GetDetRegions()(1).TopProf.Points.Skip(1).Select(Function(P) P.Dist)
+        If inSameText Then Assert.Equal(Dists(M), Dists(M2))
         W = New cXMLFile(F2, OpenMode.Output)
         M2.WriteToXML(W, 0)
         W.CloseFile()
