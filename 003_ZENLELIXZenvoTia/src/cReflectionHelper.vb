@@ -765,9 +765,10 @@ Public Class cReflectionHelper
     Public Shared Function GetOwnerGrid(context As ITypeDescriptorContext) As System.Windows.Forms.PropertyGrid
         GetOwnerGrid = Nothing
         If context Is Nothing Then Exit Function
-        ' The context's runtime type must have a public property named OwnerGrid. It is looked up
-        ' by name on each call.
+        ' The context's runtime type has a public property named OwnerGrid (Mono's grid entry keeps
+        ' its grid in the field property_grid). It is looked up by name on each call.
         Dim prop As PropertyInfo = context.GetType().GetProperty("OwnerGrid")
+        If prop Is Nothing Then Return TryCast(context.GetType().GetField("property_grid", BindingFlags.Instance Or BindingFlags.NonPublic)?.GetValue(context), System.Windows.Forms.PropertyGrid)
         ' TryCast returns Nothing when the value is not a PropertyGrid.
         GetOwnerGrid = TryCast(prop.GetValue(context, Nothing), System.Windows.Forms.PropertyGrid)
     End Function

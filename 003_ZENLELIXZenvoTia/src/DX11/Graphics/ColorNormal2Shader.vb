@@ -186,8 +186,8 @@ Namespace DX11.Graphics
 
 		Private Function InitializeShader(ByVal device As SharpDX.Direct3D11.Device, ByVal windowHandler As IntPtr, ByVal vsFileName As String, ByVal psFileName As String) As Boolean
 			Try
-				vsFileName = "C:\DevelTFS\ZenvoTia.root\Main\ZenvoTia\ZenvoTia\Resources\colorNvs2.txt"
-				psFileName = "C:\DevelTFS\ZenvoTia.root\Main\ZenvoTia\ZenvoTia\Resources\colorNps2.txt"
+				vsFileName = ZENLELIX.ZenvoTia.DX11.System.SystemConfiguration.ShadersFilePath & "colorNvs2.txt"
+				psFileName = ZENLELIX.ZenvoTia.DX11.System.SystemConfiguration.ShadersFilePath & "colorNps2.txt"
 
 				' The entry point names must match the shader source, and the 4_0 profiles need
 				' feature level 10.0 or higher.
@@ -201,10 +201,10 @@ Namespace DX11.Graphics
 
 				'MUST BE IN SAME ORDER THAT THEY ARE DECLARED IN THE SHADER
 				Dim inputElements = New InputElement() {
-								New InputElement() With {.SemanticName = "POSITION", .Format = Format.R32G32B32_Float, .SemanticIndex = 0, .AlignedByteOffset = 0, .InputSlot = 0, .InputSlotClass = InputClassification.PerVertexData, .InstanceDataStepRate = 0},
-								New InputElement() With {.SemanticName = "NORMAL", .Format = Format.R32G32B32_Float, .SemanticIndex = 0, .AlignedByteOffset = ColorNormal2Shader.Vertex.AppendAlignedElement, .InputSlot = 0, .InputSlotClass = InputClassification.PerVertexData, .InstanceDataStepRate = 0},
-								New InputElement() With {.SemanticName = "COLOR", .Format = Format.R32G32B32A32_Float, .SemanticIndex = 0, .AlignedByteOffset = ColorNormal2Shader.Vertex.AppendAlignedElement2, .InputSlot = 0, .InputSlotClass = InputClassification.PerVertexData, .InstanceDataStepRate = 0},
-								New InputElement() With {.SemanticName = "TEXCOORD", .Format = Format.R32G32B32A32_Float, .SemanticIndex = 0, .AlignedByteOffset = ColorNormal2Shader.Vertex.AppendAlignedElement3, .InputSlot = 0, .InputSlotClass = InputClassification.PerVertexData, .InstanceDataStepRate = 0}
+								New InputElement() With {.SemanticName = "POSITION", .Format = Format.R32G32B32_Float, .SemanticIndex = 0, .AlignedByteOffset = 0, .Slot = 0, .Classification = InputClassification.PerVertexData, .InstanceDataStepRate = 0},
+								New InputElement() With {.SemanticName = "NORMAL", .Format = Format.R32G32B32_Float, .SemanticIndex = 0, .AlignedByteOffset = ColorNormal2Shader.Vertex.AppendAlignedElement, .Slot = 0, .Classification = InputClassification.PerVertexData, .InstanceDataStepRate = 0},
+								New InputElement() With {.SemanticName = "COLOR", .Format = Format.R32G32B32A32_Float, .SemanticIndex = 0, .AlignedByteOffset = ColorNormal2Shader.Vertex.AppendAlignedElement2, .Slot = 0, .Classification = InputClassification.PerVertexData, .InstanceDataStepRate = 0},
+								New InputElement() With {.SemanticName = "TEXCOORD", .Format = Format.R32G32B32A32_Float, .SemanticIndex = 0, .AlignedByteOffset = ColorNormal2Shader.Vertex.AppendAlignedElement3, .Slot = 0, .Classification = InputClassification.PerVertexData, .InstanceDataStepRate = 0}
 							}
 
 				' The offsets are taken explicitly from Vertex rather than from AppendAligned, and
@@ -216,7 +216,7 @@ Namespace DX11.Graphics
 
 				Dim matrixBufferDesc = New BufferDescription() With {
 							.Usage = SharpDX.Direct3D11.ResourceUsage.Dynamic,
-							.SizeInBytes = Utilities.SizeOf(Of MatrixBuffer)(),
+							.SizeInBytes = SharpDX.Utilities.SizeOf(Of MatrixBuffer)(),
 							.BindFlags = SharpDX.Direct3D11.BindFlags.ConstantBuffer,
 							.CpuAccessFlags = SharpDX.Direct3D11.CpuAccessFlags.Write,
 							.OptionFlags = ResourceOptionFlags.None,

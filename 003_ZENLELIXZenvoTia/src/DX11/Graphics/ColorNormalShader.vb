@@ -123,6 +123,48 @@ Namespace DX11.Graphics
 		End Sub
 
 		''' <summary>
+		''' Fills the constant buffer from the matrices and the light settings of Graphics and binds it
+		''' to slot 0 of the vertex and pixel shaders. settings = (back-face colour, directional,
+		''' specular, darkness flags); settings2 = (material flag, selected, both faces, 0);
+		''' lightDarkness = (ambient factor, specular power, 0, 0).
+		''' </summary>
+		Private Function SetShaderParameters(ByVal deviceContext As SharpDX.Direct3D11.DeviceContext, ByVal worldMatrix As SharpDX.Matrix, ByVal viewMatrix As SharpDX.Matrix,
+										 ByVal projectionMatrix As SharpDX.Matrix, ByVal camera As Vector4, ByVal eye As Vector4, ByVal isSelected As Boolean) As Boolean
+			Try
+				worldMatrix.Transpose()
+				viewMatrix.Transpose()
+				projectionMatrix.Transpose()
+
+				Dim mappedResource As DataStream = Nothing
+				deviceContext.MapSubresource(ConstantMatrixBuffer, MapMode.WriteDiscard, SharpDX.Direct3D11.MapFlags.None, mappedResource)
+
+				Dim bufferData As MatrixBuffer
+				bufferData.camera = camera
+				bufferData.focus = eye
+				bufferData.world = worldMatrix
+				bufferData.view = viewMatrix
+				bufferData.projection = projectionMatrix
+				With Graphics
+					bufferData.settings = New Vector4(.UseBackFaceColor, .UseDirectionalLight, .UseSpecularLight, .UseLightDarkness)
+					bufferData.settings2 = New Vector4(.UseMaterialForLighting, If(isSelected, 1, 0), If(.BackFaceRendering, 1, 0), 0)
+					bufferData.backColor = .BackFaceColor
+					bufferData.SpecularLightDirection = PerformSpecularLightRotation()
+					bufferData.DirectionalLightDirection = PerformLightRotationVector(.DirectionalLightPlan, .DirectionalLightElevation)
+					bufferData.lightDarkness = New Vector4(.AmbientFactor, .SpecularPower, 0, 0)
+					bufferData.MaterialDiffuse = If(.Light Is Nothing, New Vector4(1, 1, 1, 1), .Light.DiffuseColor)
+				End With
+				mappedResource.Write(bufferData)
+				deviceContext.UnmapSubresource(ConstantMatrixBuffer, 0)
+
+				deviceContext.VertexShader.SetConstantBuffer(0, ConstantMatrixBuffer)
+				deviceContext.PixelShader.SetConstantBuffer(0, ConstantMatrixBuffer)
+				Return True
+			Catch ex As Exception
+				Return False
+			End Try
+		End Function
+
+		''' <summary>
 		''' Turns the camera-to-focus direction into a unit light direction, rotated by the specular
 		''' plan and elevation settings given in degrees.
 		''' </summary>
@@ -272,8 +314,8 @@ Namespace DX11.Graphics
 
 		Private Function InitializeShader(ByVal device As SharpDX.Direct3D11.Device, ByVal windowHandler As IntPtr, ByVal vsFileName As String, ByVal psFileName As String) As Boolean
 			Try
-				vsFileName = "C:\DevelTFS\ZenvoTia.root\Main\ZenvoTia\ZenvoTia\Resources\colorNvs.txt"
-				psFileName = "C:\DevelTFS\ZenvoTia.root\Main\ZenvoTia\ZenvoTia\Resources\colorNps.txt"
+				vsFileName = ZENLELIX.ZenvoTia.DX11.System.SystemConfiguration.ShadersFilePath & "colorNvs.txt"
+				psFileName = ZENLELIX.ZenvoTia.DX11.System.SystemConfiguration.ShadersFilePath & "colorNps.txt"
 
 				' Compiled at run time from embedded resource text. The entry point names must
 				' match the functions in the shader source, and the 4_0 profiles need a device at
@@ -290,9 +332,9 @@ Namespace DX11.Graphics
 
 				'MUST BE IN SAME ORDER THAT THEY ARE DECLARED IN THE SHADER
 				Dim inputElements = New InputElement() {
-								New InputElement() With {.SemanticName = "POSITION", .Format = Format.R32G32B32_Float, .SemanticIndex = 0, .AlignedByteOffset = 0, .InputSlot = 0, .InputSlotClass = InputClassification.PerVertexData, .InstanceDataStepRate = 0},
-								New InputElement() With {.SemanticName = "NORMAL", .Format = Format.R32G32B32_Float, .SemanticIndex = 0, .AlignedByteOffset = InputElement.AppendAligned, .InputSlot = 0, .InputSlotClass = InputClassification.PerVertexData, .InstanceDataStepRate = 0},
-								New InputElement() With {.SemanticName = "COLOR", .Format = Format.R32G32B32A32_Float, .SemanticIndex = 0, .AlignedByteOffset = InputElement.AppendAligned, .InputSlot = 0, .InputSlotClass = InputClassification.PerVertexData, .InstanceDataStepRate = 0}
+								New InputElement() With {.SemanticName = "POSITION", .Format = Format.R32G32B32_Float, .SemanticIndex = 0, .AlignedByteOffset = 0, .Slot = 0, .Classification = InputClassification.PerVertexData, .InstanceDataStepRate = 0},
+								New InputElement() With {.SemanticName = "NORMAL", .Format = Format.R32G32B32_Float, .SemanticIndex = 0, .AlignedByteOffset = InputElement.AppendAligned, .Slot = 0, .Classification = InputClassification.PerVertexData, .InstanceDataStepRate = 0},
+								New InputElement() With {.SemanticName = "COLOR", .Format = Format.R32G32B32A32_Float, .SemanticIndex = 0, .AlignedByteOffset = InputElement.AppendAligned, .Slot = 0, .Classification = InputClassification.PerVertexData, .InstanceDataStepRate = 0}
 							}
 
 				' Fails unless every element matches the vertex shader's input signature by
@@ -305,7 +347,7 @@ Namespace DX11.Graphics
 				' on every draw.
 				Dim matrixBufferDesc = New BufferDescription() With {
 							.Usage = SharpDX.Direct3D11.ResourceUsage.Dynamic,
-							.SizeInBytes = Utilities.SizeOf(Of MatrixBuffer)(),
+							.SizeInBytes = SharpDX.Utilities.SizeOf(Of MatrixBuffer)(),
 							.BindFlags = SharpDX.Direct3D11.BindFlags.ConstantBuffer,
 							.CpuAccessFlags = SharpDX.Direct3D11.CpuAccessFlags.Write,
 							.OptionFlags = ResourceOptionFlags.None,

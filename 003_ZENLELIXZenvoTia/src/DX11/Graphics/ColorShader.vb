@@ -205,7 +205,7 @@ Public Class ColorShader
             ' Setup the description of the dynamic matrix constant buffer that is in the vertex shader.
             Dim matrixBufferDesc = New BufferDescription()
             matrixBufferDesc.Usage = ResourceUsage.Dynamic
-            matrixBufferDesc.SizeInBytes = Utilities.SizeOf(Of MatrixBuffer)()
+            matrixBufferDesc.SizeInBytes = SharpDX.Utilities.SizeOf(Of MatrixBuffer)()
             matrixBufferDesc.BindFlags = BindFlags.ConstantBuffer
             matrixBufferDesc.CpuAccessFlags = CpuAccessFlags.Write
             matrixBufferDesc.OptionFlags = ResourceOptionFlags.None

@@ -318,7 +318,7 @@ Public Class ColorShaderW
             matrixBufferDesc.Usage = ResourceUsage.Dynamic
             ' The size is taken from ColorShader.MatrixBuffer while the writes use
             ' ColorShaderW.MatrixBuffer, so both structs must stay identical at 224 bytes.
-            matrixBufferDesc.SizeInBytes = Utilities.SizeOf(Of ColorShader.MatrixBuffer)()
+            matrixBufferDesc.SizeInBytes = SharpDX.Utilities.SizeOf(Of ColorShader.MatrixBuffer)()
             matrixBufferDesc.BindFlags = BindFlags.ConstantBuffer
             matrixBufferDesc.CpuAccessFlags = CpuAccessFlags.Write
             matrixBufferDesc.OptionFlags = ResourceOptionFlags.None

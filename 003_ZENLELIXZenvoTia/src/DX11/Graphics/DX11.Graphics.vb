@@ -18,7 +18,7 @@ Namespace DX11.Graphics
                 Dim InPos As Vector3 = New Vector3(Inx, InY, InZ)
                 ' Only the first viewport is used. If none is set, indexing throws and the method
                 ' returns False with the outputs untouched.
-                Dim ViewPort As ViewportF() = D3D.DeviceContext.Rasterizer.GetViewports()
+                Dim ViewPort As ViewportF() = D3D.DeviceContext.Rasterizer.GetViewports(Of ViewportF)()
                 ' SharpDX multiplies row vectors, so world is applied first, then view, then
                 ' projection.
                 Dim FinalMatrix As Matrix = D3D.WorldMatrix * Camera.ViewMatrix * D3D.ProjectionMatrix
@@ -47,7 +47,7 @@ Namespace DX11.Graphics
             Try
 
                 Dim InPos As Vector3 = New Vector3(Inx, InY, InZ)
-                Dim ViewPort As ViewportF() = D3D.DeviceContext.Rasterizer.GetViewports()
+                Dim ViewPort As ViewportF() = D3D.DeviceContext.Rasterizer.GetViewports(Of ViewportF)()
                 Dim FinalMatrix As Matrix = D3D.WorldMatrix * Camera.ViewMatrix * D3D.ProjectionMatrix
                 Dim outpos As Vector3 = Vector3.Project(InPos, ViewPort(0).X, ViewPort(0).Y, ViewPort(0).Width, ViewPort(0).Height, ViewPort(0).MinDepth, ViewPort(0).MaxDepth, FinalMatrix)
                 Dim TestInPos As Vector3 = Vector3.Unproject(outpos, ViewPort(0).X, ViewPort(0).Y, ViewPort(0).Width, ViewPort(0).Height, ViewPort(0).MinDepth, ViewPort(0).MaxDepth, FinalMatrix)
@@ -75,7 +75,7 @@ Namespace DX11.Graphics
                 ' and MaxDepth. It is unprojected back through the same world-view-projection
                 ' chain.
                 Dim FinalMatrix As Matrix = D3D.WorldMatrix * Camera.ViewMatrix * D3D.ProjectionMatrix
-                Dim viewport As ViewportF() = D3D.DeviceContext.Rasterizer.GetViewports()
+                Dim viewport As ViewportF() = D3D.DeviceContext.Rasterizer.GetViewports(Of ViewportF)()
                 Dim CenterPoint As Vector3 = New Vector3(Camera.FocusX, Camera.FocusY, Camera.FocusZ)
                 Dim CenterProjected As Vector3
                 Dim CenterUnProjexted As Vector3

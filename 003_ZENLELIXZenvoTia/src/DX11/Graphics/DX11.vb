@@ -329,6 +329,118 @@ Public Class DX11
         End Try
     End Function
 
+    Public Function Initialize(ByVal configuration As ZENLELIX.ZenvoTia.DX11.System.SystemConfiguration, ByVal windowHandle As IntPtr, ByRef inString() As String, ByVal inDoMultiSampling As Boolean) As Boolean
+        DoMultiSampling = inDoMultiSampling
+        Return Initialize(configuration, windowHandle, inString)
+    End Function
+
+    Public Function Initialize(ByVal configuration As ZENLELIX.ZenvoTia.DX11.System.SystemConfiguration, ByVal windowHandle As IntPtr, ByRef inString() As String, ByVal inDoAntialiasing As Boolean, ByVal inDoMultiSampling As Boolean) As Boolean
+        DoAntialisaing = inDoAntialiasing
+        DoMultiSampling = inDoMultiSampling
+        Return Initialize(configuration, windowHandle, inString)
+    End Function
+
+    ''' <summary>
+    ''' Creates the device and swap chain for the window, the back-buffer target, the depth buffer
+    ''' and its two states, the raster and blend states, the viewport and the matrices, adding a
+    ''' line to inString for the card found. When Direct3D 11 can't be had (no driver, no
+    ''' d3d11/dxgi library), the failure is added to inString, what was made is released,
+    ''' GraphicsCardFailed is raised and False returned.
+    ''' </summary>
+    Public Function Initialize(ByVal configuration As ZENLELIX.ZenvoTia.DX11.System.SystemConfiguration, ByVal windowHandle As IntPtr, ByRef inString() As String) As Boolean
+        Try
+            Dim numerator As Integer = 0
+            Dim denominator As Integer = 1
+            Using factory As New Factory1()
+                Using adapter = factory.GetAdapter1(0)
+                    VideoCardMemory = CLng(adapter.Description1.DedicatedVideoMemory) \ (1024 * 1024)
+                    VideoCardDescription = adapter.Description1.Description.Trim(ChrW(0))
+                    AddOutput("Video card: " & VideoCardDescription & " (" & VideoCardMemory & " MB)", inString)
+                    Using monitor = adapter.GetOutput(0)
+                        Dim modes() As ModeDescription = Nothing
+                        If GetDeviceModes(Format.R8G8B8A8_UNorm, monitor, modes) AndAlso modes IsNot Nothing Then
+                            For Each mode In modes
+                                If mode.Width = configuration.Width AndAlso mode.Height = configuration.Height Then
+                                    numerator = mode.RefreshRate.Numerator
+                                    denominator = mode.RefreshRate.Denominator
+                                End If
+                            Next
+                        End If
+                    End Using
+                End Using
+            End Using
+
+            Dim sampleCount As Integer = If(DoMultiSampling, 4, 1)
+            Dim swapChainDesc As New SwapChainDescription With {
+                .BufferCount = DX_BufferCount,
+                .ModeDescription = New ModeDescription(configuration.Width, configuration.Height, New Rational(numerator, denominator), Format.B8G8R8A8_UNorm),
+                .Usage = Usage.RenderTargetOutput,
+                .OutputHandle = windowHandle,
+                .SampleDescription = New SampleDescription(sampleCount, 0),
+                .IsWindowed = True,
+                .SwapEffect = SwapEffect.Discard,
+                .Flags = SwapChainFlag}
+            Dim levels() As FeatureLevel = {FeatureLevel.Level_11_0, FeatureLevel.Level_10_1, FeatureLevel.Level_10_0}
+            Dim newDevice As SharpDX.Direct3D11.Device = Nothing
+            Dim newSwapChain As SwapChain = Nothing
+            SharpDX.Direct3D11.Device.CreateWithSwapChain(DriverType.Hardware, DeviceCreationFlags.BgraSupport, levels, swapChainDesc, newDevice, newSwapChain)
+            Device = newDevice
+            SwapChain = newSwapChain
+            DeviceContext = Device.ImmediateContext
+
+            Using backBuffer = SharpDX.Direct3D11.Resource.FromSwapChain(Of Texture2D)(SwapChain, 0)
+                RenderTargetView = New RenderTargetView(Device, backBuffer)
+            End Using
+
+            DepthStencilBuffer = New Texture2D(Device, New Texture2DDescription With {
+                .Width = configuration.Width, .Height = configuration.Height, .MipLevels = 1, .ArraySize = 1,
+                .Format = Format.D24_UNorm_S8_UInt, .SampleDescription = New SampleDescription(sampleCount, 0),
+                .Usage = ResourceUsage.Default, .BindFlags = BindFlags.DepthStencil,
+                .CpuAccessFlags = CpuAccessFlags.None, .OptionFlags = ResourceOptionFlags.None})
+
+            Dim depthDesc As New DepthStencilStateDescription With {
+                .IsDepthEnabled = True, .DepthWriteMask = DepthWriteMask.All, .DepthComparison = Comparison.Less,
+                .IsStencilEnabled = True, .StencilReadMask = &HFF, .StencilWriteMask = &HFF,
+                .FrontFace = New DepthStencilOperationDescription With {.FailOperation = StencilOperation.Keep, .DepthFailOperation = StencilOperation.Increment, .PassOperation = StencilOperation.Keep, .Comparison = Comparison.Always},
+                .BackFace = New DepthStencilOperationDescription With {.FailOperation = StencilOperation.Keep, .DepthFailOperation = StencilOperation.Decrement, .PassOperation = StencilOperation.Keep, .Comparison = Comparison.Always}}
+            DepthStencilState = New DepthStencilState(Device, depthDesc)
+            depthDesc.IsDepthEnabled = False
+            depthDisabledStencilState = New DepthStencilState(Device, depthDesc)
+            TurnZBufferOn()
+
+            DepthStencilView = New DepthStencilView(Device, DepthStencilBuffer, New DepthStencilViewDescription With {
+                .Format = Format.D24_UNorm_S8_UInt,
+                .Dimension = If(DoMultiSampling, DepthStencilViewDimension.Texture2DMultisampled, DepthStencilViewDimension.Texture2D)})
+            SetBackBufferRenderTarget()
+            TurnOnDepthBias(0)
+
+            DeviceContext.Rasterizer.SetViewport(New ViewportF(0, 0, configuration.Width, configuration.Height, 0.0F, 1.0F))
+            ProjectionMatrix = SharpDX.Matrix.PerspectiveFovLH(CSng(Math.PI / 4), CSng(configuration.Width / configuration.Height), configuration.ScreenNear, configuration.ScreenDepth)
+            WorldMatrix = SharpDX.Matrix.Identity
+            OrthoMatrix = SharpDX.Matrix.OrthoLH(configuration.Width, configuration.Height, configuration.ScreenNear, configuration.ScreenDepth)
+
+            Dim blendDesc As New BlendStateDescription()
+            blendDesc.RenderTarget(0).IsBlendEnabled = True
+            blendDesc.RenderTarget(0).SourceBlend = BlendOption.SourceAlpha
+            blendDesc.RenderTarget(0).DestinationBlend = BlendOption.InverseSourceAlpha
+            blendDesc.RenderTarget(0).BlendOperation = BlendOperation.Add
+            blendDesc.RenderTarget(0).SourceAlphaBlend = BlendOption.One
+            blendDesc.RenderTarget(0).DestinationAlphaBlend = BlendOption.Zero
+            blendDesc.RenderTarget(0).AlphaBlendOperation = BlendOperation.Add
+            blendDesc.RenderTarget(0).RenderTargetWriteMask = ColorWriteMaskFlags.All
+            alphaEnableBlendingState = New BlendState(Device, blendDesc)
+            blendDesc.RenderTarget(0).IsBlendEnabled = False
+            alphaDisableBlendingState = New BlendState(Device, blendDesc)
+
+            Return True
+        Catch ex As Exception
+            AddOutput("Could not initialize Direct3D 11: " & ex.Message, inString)
+            Shutdown()
+            DXGraphics.DXSystem.RaiseGraphicsCardFailed(True, ex)
+            Return False
+        End Try
+    End Function
+
     ''' <summary>
     ''' Each resource is checked for Nothing and then cleared. This lets the method run after a
     ''' partial setup, and a second call does nothing.
@@ -522,7 +634,7 @@ Public Class DX11
     ''' Disposes every field with no Nothing check, so all ten resources must exist. Shutdown leaves
     ''' them Nothing, so this method is meant as an alternative to Shutdown, not a call after it.
     ''' </summary>
-    Public Sub Dispose() Implements System.IDisposable.Dispose
+    Public Sub Dispose() Implements Global.System.IDisposable.Dispose
         Me.m_SwapChain.Dispose()
         Me.m_Device.Dispose()
         Me.m_DeviceContext.Dispose()

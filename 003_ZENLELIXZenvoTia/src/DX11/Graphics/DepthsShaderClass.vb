@@ -177,7 +177,7 @@ Namespace DX11.Graphics
 
 				'MUST BE IN SAME ORDER THAT THEY ARE DECLARED IN THE SHADER
 				Dim inputElements = New InputElement() {
-								New InputElement() With {.SemanticName = "POSITION", .Format = Format.R32G32B32_Float, .SemanticIndex = 0, .AlignedByteOffset = 0, .InputSlot = 0, .InputSlotClass = InputClassification.PerVertexData, .InstanceDataStepRate = 0}
+								New InputElement() With {.SemanticName = "POSITION", .Format = Format.R32G32B32_Float, .SemanticIndex = 0, .AlignedByteOffset = 0, .Slot = 0, .Classification = InputClassification.PerVertexData, .InstanceDataStepRate = 0}
 							}
 
 				' Only POSITION at offset 0 is described. A buffer with wider vertices still works
@@ -190,7 +190,7 @@ Namespace DX11.Graphics
 
 				Dim matrixBufferDesc = New BufferDescription() With {
 							.Usage = SharpDX.Direct3D11.ResourceUsage.Dynamic,
-							.SizeInBytes = Utilities.SizeOf(Of MatrixBuffer)(),
+							.SizeInBytes = SharpDX.Utilities.SizeOf(Of MatrixBuffer)(),
 							.BindFlags = SharpDX.Direct3D11.BindFlags.ConstantBuffer,
 							.CpuAccessFlags = SharpDX.Direct3D11.CpuAccessFlags.Write,
 							.OptionFlags = ResourceOptionFlags.None,

@@ -10,7 +10,6 @@ Imports SharpDX.Direct3D '.FeatureLevel
 Imports Device = SharpDX.Direct3D11.Device
 Imports Buffer = SharpDX.Direct3D11.Buffer
 Imports Device1 = SharpDX.Direct3D11.Device1
-Imports ShaderAttribute = SharpDX.Direct3D11.ShaderAttribute
 
 Imports SharpDX.Toolkit.Graphics
 
@@ -20,34 +19,6 @@ Namespace DX11.Graphics
         Implements IDisposable
 
 
-        Private m_ReflectionShader As ReflectionShader
-
-        Public m_Models As List(Of ZenvoTia.DX11.Graphics.Model)
-        Public m_Lines As List(Of ZenvoTia.DX11.Graphics.Lines)
-        Public m_FrameLines As List(Of ZenvoTia.DX11.Graphics.Lines)
-        Public m_BoundingBoxLines As List(Of ZenvoTia.DX11.Graphics.Lines)
-        Public m_GridLines As List(Of ZenvoTia.DX11.Graphics.Lines)
-        Public m_TempLines As List(Of ZenvoTia.DX11.Graphics.Lines)
-        Public m_WorkingPlaneLines As List(Of ZenvoTia.DX11.Graphics.Lines)
-        Public m_LegendLines As List(Of ZenvoTia.DX11.Graphics.Lines)
-
-        Public m_UnShaddedAreas As List(Of ZenvoTia.DX11.Graphics.UnShaddedAreas)
-
-        Public m_UnShaddedNormalAreas As List(Of ZenvoTia.DX11.Graphics.UnShaddedNormalAreas)
-
-        Public ShaddedNormalAreasNames As List(Of String)
-        Public ShaddedNormalAreasSelected As List(Of Boolean)
-
-        Public m_UnShaddedFrameAreas As List(Of ZenvoTia.DX11.Graphics.UnShaddedAreas)
-        Public m_UnShaddedFrameNormalAreas As List(Of ZenvoTia.DX11.Graphics.UnShaddedNormalAreas)
-        Public m_UnShaddedLegendAreas As List(Of ZenvoTia.DX11.Graphics.UnShaddedAreas)
-        Public m_Points As List(Of ZenvoTia.DX11.Graphics.Points)
-
-        Public DXNumberTexts As Integer
-        Public DXTextString As String()
-        Public DXTextData As Single(,)
-        Public DXTextDataNames As List(Of String)
-        Public DXTextDataSelected As List(Of Boolean)
 
         ''' <summary>
         ''' Adds one area with its name and a False selection flag. The area, name and flag lists

@@ -202,7 +202,7 @@ Namespace DX11.Graphics
             Dim viewports() As ViewportF
             Dim worldMatrix As SharpDX.Matrix = D3D.WorldMatrix
             projectionMatrix = D3D.ProjectionMatrix
-            viewports = D3D.DeviceContext.Rasterizer.GetViewports()
+            viewports = D3D.DeviceContext.Rasterizer.GetViewports(Of ViewportF)()
 
             Dim wvp As SharpDX.Matrix = worldMatrix * viewMatrix * projectionMatrix
             CurrentWVP = wvp

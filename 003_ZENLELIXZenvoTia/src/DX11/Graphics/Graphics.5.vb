@@ -152,7 +152,7 @@ Namespace DX11.Graphics
                     End If
 
                     'render points
-                    For Each Points In m_Points
+                    For Each Points As ZENLELIX.ZenvoTia.DX11.Graphics.Points In m_Points
                         ' Point sets with six indices or fewer are not drawn.
                         If Points.IndexCount > 6 Then
                             Points.Render(D3D.DeviceContext)
@@ -613,7 +613,7 @@ Namespace DX11.Graphics
                 End If
 
                 'render points
-                For Each Points In m_Points
+                For Each Points As ZENLELIX.ZenvoTia.DX11.Graphics.Points In m_Points
                     If Points.IndexCount > 6 Then
                         Points.Render(D3D.DeviceContext)
 

@@ -179,7 +179,7 @@ Namespace DX11.Graphics
                 ' Viewports are copied from the context's rasterizer, so sprite positions use the
                 ' current render area. Call Resize whenever those viewports change.
                 GrapDevice = GraphicsDevice.[New](dev)
-                GrapDevice.SetViewports(devContext.Rasterizer.GetViewports())
+                GrapDevice.SetViewports(devContext.Rasterizer.GetViewports(Of ViewportF)())
                 Batch = New SpriteBatch(GrapDevice, 2048)
                 font = SpriteFont.Load(GrapDevice, filename)
             End Sub
@@ -193,7 +193,7 @@ Namespace DX11.Graphics
                 Batch.[End]()
             End Sub
             Public Sub Resize()
-                GrapDevice.SetViewports(SharpDeviceContext.Rasterizer.GetViewports())
+                GrapDevice.SetViewports(SharpDeviceContext.Rasterizer.GetViewports(Of ViewportF)())
             End Sub
             Public Sub DrawString(text As String, x As Integer, y As Integer)
                 Batch.DrawString(font, text, New Vector2(x, y), SharpDX.Color.Black)

@@ -296,6 +296,20 @@ Namespace DX11.Graphics
                 If m_Texture IsNot Nothing Then m_Texture.Dispose()
             End With
         End Sub
+
+        Private Function InitializeBuffers(ByVal device As SharpDX.Direct3D11.Device) As Boolean
+            Dim vertices(VertexCount - 1) As LightShader.Vertex
+            For i As Integer = 0 To VertexCount - 1
+                With ModelObject(i)
+                    vertices(i).position = New SharpDX.Vector3(.x, .y, .z)
+                    vertices(i).color = New SharpDX.Vector4(.r, .g, .b, .a)
+                    vertices(i).texture = New SharpDX.Vector2(.tu, .tv)
+                    vertices(i).normal = New SharpDX.Vector3(.nx, .ny, .nz)
+
+                End With
+            Next
+            Return ModelFile.CreateBuffers(device, vertices, m_VertexBuffer, m_IndexBuffer)
+        End Function
     End Class
 
 End Namespace

@@ -46,6 +46,22 @@ Namespace DX11.Graphics
         End Sub
 
         ''' <summary>
+        ''' Sets the plane through three points: Point1 is the local origin, Point2 lies on local x and
+        ''' Point3 in the local x-y plane. Builds the axes, T, the plane constants and DXPlane.
+        ''' </summary>
+        Public Sub NewX(ByVal x1 As Double, ByVal y1 As Double, ByVal z1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal z2 As Double, ByVal x3 As Double, ByVal y3 As Double, ByVal z3 As Double)
+            Point1X = x1 : Point1Y = y1 : Point1Z = z1
+            Point2X = x2 : Point2Y = y2 : Point2Z = z2
+            Point3X = x3 : Point3Y = y3 : Point3Z = z3
+            ReDim Axis1(3)
+            ReDim Axis2(3)
+            ReDim Axis3(3)
+            isValidPlane = FindPlaneEquation()
+            FindPlaneEquation(x1, y1, z1, x2, y2, z2, x3, y3, z3, ConstA, ConstB, ConstC, ConstD)
+            DXPlane = New Plane(New Vector3(CSng(x1), CSng(y1), CSng(z1)), New Vector3(CSng(x2), CSng(y2), CSng(z2)), New Vector3(CSng(x3), CSng(y3), CSng(z3)))
+        End Sub
+
+        ''' <summary>
         ''' Returns vertex pairs, one pair per line, in the local z = 0 plane starting at Point1.
         ''' With the defaults, ar = 11 + 11 = 22 lines, giving 44 vertices at indices 0 to 43. T
         ''' must already be set.
@@ -180,10 +196,10 @@ Namespace DX11.Graphics
             ' perpendicular distance. Example: A=0, B=0, C=2, D=-4 and a point at z=3 give 2 / 2 =
             ' 1.
             Dim dotproduct As Double = ConstA * inx + ConstB * iny + ConstC * inz + ConstD
-            distance = System.Math.Sqrt(System.Math.Pow(ConstA, 2) + System.Math.Pow(ConstB, 2.0) + System.Math.Pow(ConstC, 2))
+            distance = Global.System.Math.Sqrt(Global.System.Math.Pow(ConstA, 2) + Global.System.Math.Pow(ConstB, 2.0) + Global.System.Math.Pow(ConstC, 2))
             ' A zero normal, as from collinear points, never counts as in the plane.
             If distance > 0 Then
-                Dim NewDist As Double = System.Math.Abs(dotproduct / distance)
+                Dim NewDist As Double = Global.System.Math.Abs(dotproduct / distance)
                 If NewDist <= LengthTol Then
                     Return True
                 Else
@@ -200,7 +216,7 @@ Namespace DX11.Graphics
             grap.TransformScreenToReal(xs, ys, -1.0, Xn, yn, zn)
             grap.TransformScreenToReal(xs, ys, 1.0, xf, yf, zf)
             ' Joins the points at depth -1 and depth 1 under the cursor into a unit-direction ray.
-            Dim rayLength As Single = CSng(System.Math.Sqrt((xf - Xn) ^ 2 + (yf - yn) ^ 2 + (zf - zn) ^ 2))
+            Dim rayLength As Single = CSng(Global.System.Math.Sqrt((xf - Xn) ^ 2 + (yf - yn) ^ 2 + (zf - zn) ^ 2))
             Dim originVec As Vector3
 
             Dim dirVec As Vector3
@@ -248,8 +264,8 @@ Namespace DX11.Graphics
             Axis2(1) = Point3X - Point1X
             Axis2(2) = Point3Y - Point1Y
             Axis2(3) = Point3Z - Point1Z
-            l1 = System.Math.Sqrt(System.Math.Pow(Axis1(1), 2) + System.Math.Pow(Axis1(2), 2) + System.Math.Pow(Axis1(3), 2))
-            l2 = System.Math.Sqrt(System.Math.Pow(Axis2(1), 2) + System.Math.Pow(Axis2(2), 2) + System.Math.Pow(Axis2(3), 2))
+            l1 = Global.System.Math.Sqrt(Global.System.Math.Pow(Axis1(1), 2) + Global.System.Math.Pow(Axis1(2), 2) + Global.System.Math.Pow(Axis1(3), 2))
+            l2 = Global.System.Math.Sqrt(Global.System.Math.Pow(Axis2(1), 2) + Global.System.Math.Pow(Axis2(2), 2) + Global.System.Math.Pow(Axis2(3), 2))
             If (l1 > 0) And (l2 > 0) Then
                 Axis1(1) = Axis1(1) / l1
                 Axis1(2) = Axis1(2) / l1
@@ -291,7 +307,7 @@ Namespace DX11.Graphics
             c(1) = a(2) * b(3) - a(3) * b(2)
             c(2) = a(3) * b(1) - a(1) * b(3)
             c(3) = a(1) * b(2) - a(2) * b(1)
-            Ln = System.Math.Sqrt(c(1) * c(1) + c(2) * c(2) + c(3) * c(3))
+            Ln = Global.System.Math.Sqrt(c(1) * c(1) + c(2) * c(2) + c(3) * c(3))
             If Ln < CPtol Then Return False
             c(1) = c(1) / Ln
             c(2) = c(2) / Ln

@@ -42,14 +42,8 @@ Namespace DX11.Graphics
             Try
 
                 '3.Create texture resource
-                Dim imgage As Byte() = Nothing
-                Dim tmpstream As New MemoryStream
-                ' Encoded as BMP file bytes because FromMemory decodes an image file, not raw
-                ' pixels. CurrentBMP is left unchanged.
-                inBMP.Save(tmpstream, Global.System.Drawing.Imaging.ImageFormat.Bmp)
-                imgage = tmpstream.ToArray
-
-                TextureResource = ShaderResourceView.FromMemory(device, imgage)
+                ' CurrentBMP is left unchanged.
+                TextureResource = CreateView(device, inBMP)
 
                 Return True
 
@@ -71,7 +65,7 @@ Namespace DX11.Graphics
                     'Check for existance, don't want these things going off into infinity or crashing
                     If FileIO.FileSystem.FileExists(filename) Then
 
-                        TextureResource = ShaderResourceView.FromFile(device, filename)
+                        TextureResource = CreateView(device, filename)
 
                         Return True
                     End If
@@ -85,12 +79,7 @@ Namespace DX11.Graphics
                 End If
 
                 '3.Create texture resource
-                Dim imgage As Byte() = Nothing
-                Dim tmpstream As New MemoryStream
-                CurrentBMP.Save(tmpstream, Global.System.Drawing.Imaging.ImageFormat.Bmp)
-                imgage = tmpstream.ToArray
-
-                TextureResource = ShaderResourceView.FromMemory(device, imgage)
+                TextureResource = CreateView(device, CurrentBMP)
 
                 Return True
 
@@ -117,5 +106,45 @@ Namespace DX11.Graphics
             If m_TextureResource IsNot Nothing Then m_TextureResource.Dispose()
             If m_CurrentBMP IsNot Nothing Then m_CurrentBMP.Dispose()
         End Sub
+
+        ''' <summary>
+        ''' A texture file is either an uncompressed 32-bit DDS (B8G8R8A8 pixels after the 128-byte
+        ''' header) or any picture System.Drawing reads.
+        ''' </summary>
+        Private Shared Function CreateView(device As Device, filename As String) As ShaderResourceView
+            Dim bytes As Byte() = File.ReadAllBytes(filename)
+            If bytes.Length > 128 AndAlso Global.System.Text.Encoding.ASCII.GetString(bytes, 0, 4) = "DDS " Then
+                Dim height As Integer = BitConverter.ToInt32(bytes, 12)
+                Dim width As Integer = BitConverter.ToInt32(bytes, 16)
+                Dim pin = Global.System.Runtime.InteropServices.GCHandle.Alloc(bytes, Global.System.Runtime.InteropServices.GCHandleType.Pinned)
+                Try
+                    Return CreateView(device, width, height, pin.AddrOfPinnedObject() + 128, width * 4)
+                Finally
+                    pin.Free()
+                End Try
+            End If
+            Using bmp As New Bitmap(filename)
+                Return CreateView(device, bmp)
+            End Using
+        End Function
+
+        Private Shared Function CreateView(device As Device, bmp As Bitmap) As ShaderResourceView
+            Dim data = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format32bppArgb)
+            Try
+                Return CreateView(device, bmp.Width, bmp.Height, data.Scan0, data.Stride)
+            Finally
+                bmp.UnlockBits(data)
+            End Try
+        End Function
+
+        Private Shared Function CreateView(device As Device, width As Integer, height As Integer, pixels As IntPtr, stride As Integer) As ShaderResourceView
+            Dim desc As New Texture2DDescription With {
+                .Width = width, .Height = height, .MipLevels = 1, .ArraySize = 1,
+                .Format = SharpDX.DXGI.Format.B8G8R8A8_UNorm, .SampleDescription = New SharpDX.DXGI.SampleDescription(1, 0),
+                .Usage = ResourceUsage.Immutable, .BindFlags = BindFlags.ShaderResource}
+            Using tex As New Texture2D(device, desc, New SharpDX.DataRectangle(pixels, stride))
+                Return New ShaderResourceView(device, tex)
+            End Using
+        End Function
     End Class
 End Namespace

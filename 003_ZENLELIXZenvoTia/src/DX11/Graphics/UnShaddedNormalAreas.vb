@@ -114,7 +114,7 @@ Namespace DX11.Graphics
         ''' </summary>
         Private Shadows Function LoadTexture(device As Device, textureFileName As String, inBMP As Bitmap) As Boolean
 
-            textureFileName = DX11.System.SystemConfiguration.DataFilePath & textureFileName
+            textureFileName = ZENLELIX.ZenvoTia.DX11.System.SystemConfiguration.DataFilePath & textureFileName
 
             Return True
         End Function
@@ -185,5 +185,44 @@ Namespace DX11.Graphics
 
         End Sub
 
+
+        Private Function InitializeBuffers(ByVal device As SharpDX.Direct3D11.Device) As Boolean
+            Dim vertices(VertexCount - 1) As ColorNormalShader.Vertex
+            For i As Integer = 0 To VertexCount - 1
+                With ModelObject(i)
+                    vertices(i).position = New SharpDX.Vector3(.x, .y, .z)
+                    vertices(i).normal = New SharpDX.Vector3(.nx, .ny, .nz)
+                    vertices(i).color = .clr.ToVector4()
+
+                End With
+            Next
+            Return ModelFile.CreateBuffers(device, vertices, m_VertexBuffer, m_IndexBuffer)
+        End Function
+
+        ''' <summary>
+        ''' Reads ModelFilePath + the file name in the ModelFile format; positions are scaled by 100
+        ''' as in Points.LoadModel; the colour stays unset.
+        ''' </summary>
+        Private Function LoadModel(ByVal modelFormatFilename As String) As Boolean
+            Try
+                Dim rows = ModelFile.ReadVertexLines(ZENLELIX.ZenvoTia.DX11.System.SystemConfiguration.ModelFilePath & modelFormatFilename)
+                VertexCount = rows.Length
+                IndexCount = VertexCount
+                ModelObject = New ModelFormat(VertexCount - 1) {}
+                For i As Integer = 0 To VertexCount - 1
+                    With ModelObject(i)
+                        .x = rows(i)(0) * 100
+                        .y = rows(i)(1) * 100
+                        .z = rows(i)(2) * 100
+                        .nx = rows(i)(5)
+                        .ny = rows(i)(6)
+                        .nz = rows(i)(7)
+                    End With
+                Next
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
+        End Function
     End Class
 End Namespace

@@ -1998,7 +1998,7 @@ Here4:
         Dim Projection As Matrix = Me.Graphics.D3D.ProjectionMatrix
         Dim pickMat As Matrix = World * View * Projection
 
-        Dim viewport = Me.Graphics.D3D.DeviceContext.Rasterizer.GetViewports
+        Dim viewport = Me.Graphics.D3D.DeviceContext.Rasterizer.GetViewports(Of ViewportF)()
         Dim ptNear, ptFar As Vector3
         ptNear = New Vector3(CSng(nearpointx), CSng(nearpointy), CSng(nearpointz))
         ptFar = New Vector3(CSng(farpointx), CSng(farpointy), CSng(farpointz))

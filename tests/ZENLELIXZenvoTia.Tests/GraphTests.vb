@@ -1,0 +1,170 @@
+Imports System.Drawing
+Imports System.IO
+Imports System.Windows.Forms
+Imports ZENLELIX.ZenvoTia
+
+''' <summary>
+''' A cGraph in a shown form, as a host form holds it: a 600 x 400 picture box; the application is
+''' started as the example program starts it, and the graph belongs to its object model as in
+''' fDisplayGraphBase.
+''' </summary>
+Friend Class GraphHost
+    Implements IDisposable
+
+    Public ReadOnly Form As New Form
+    Public ReadOnly PicBox As New PictureBox
+    Public ReadOnly Graph As cGraph
+
+    ''' <summary>One blue function y = x over 0..10 (or the given arrays), legend on.</summary>
+    Public Sub New(Optional x() As Double = Nothing, Optional y() As Double = Nothing)
+        Form.ClientSize = New Size(600, 400)
+        PicBox.Size = New Size(600, 400)
+        PicBox.BackColor = Color.White
+        Form.Controls.Add(PicBox)
+        Form.Show()
+        If x Is Nothing Then x = {0.0, 10.0} : y = {0.0, 10.0}
+        If xApplication.ObjectModel Is Nothing Then
+            xApplication.InitializeApplication()
+            xApplication.ProgramControl = New cProgramControl
+            xApplication.ProgramControl.SetNewObjectModel()
+        End If
+        Graph = New cGraph(Form, PicBox, "", True, "Title", "X", "Y")
+        Graph.Container = xApplication.ObjectModel
+        Dim n As Integer
+        Graph.AddPlotFunction(n)
+        With Graph.PlotFunction(n)
+            .SetPoints(x, y)
+            .LegendText = "Blue"
+            .LineColor = Color.Blue
+            .LineWidth = 3
+        End With
+        Redraw()
+    End Sub
+
+    Public Sub Redraw()
+        Graph.DrawNow(True, True)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Pixel of the graph's picture at the graph coordinates (x, y).</summary>
+    Public Function PixelAt(image As Bitmap, x As Double, y As Double) As Color
+        Dim px, py As Double
+        Assert.True(Graph.SetMousePixelsFromCoordinates(x, y, px, py))
+        Return image.GetPixel(CInt(px), CInt(py))
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Form.Close()
+        Form.Dispose()
+    End Sub
+
+    ''' <summary>Runs action on the first open form of type T once it is shown (for modal dialogs).</summary>
+    Public Shared Sub WhenShown(Of T As Form)(action As Action(Of T))
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                   If f Is Nothing OrElse Not f.Visible Then Return
+                                   timer.Stop()
+                                   timer.Dispose()
+                                   action(f)
+                               End Sub
+        timer.Start()
+    End Sub
+End Class
+
+Public Class GraphTests
+
+    Private Shared Function IsBlue(c As Color) As Boolean
+        Return c.B > 200 AndAlso c.R < 80 AndAlso c.G < 80
+    End Function
+
+    <Fact>
+    Public Sub PlotFunctionFromArraysIsDrawnOnItsAxesWithTitleAndLegend()
+        Using host As New GraphHost()
+            Dim image = CType(host.Graph.GraphImage, Bitmap)
+            ' The line y = x passes through (5, 5) and not through (5, 9).
+            Assert.True(IsBlue(host.PixelAt(image, 5, 5)))
+            Assert.False(IsBlue(host.PixelAt(image, 5, 9)))
+            ' The legend (on the right) and the title (above) take room from the plot area.
+            Assert.True(host.Graph.SavedLegendRectangle.Width > 0)
+            Assert.True(host.Graph.SavedLegendRectangle.Left >= host.Graph.SavedPlotRectangle.Right)
+            Assert.True(host.Graph.SavedPlotRectangle.Top > 0)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LogAxisPlacesEachDecadeAtEqualSpacing()
+        Using host As New GraphHost({1.0, 10.0, 100.0, 1000.0}, {1.0, 2.0, 3.0, 4.0})
+            host.Graph.XAxis.AxisType = cGraphAxis.eAxisType.Log
+            host.Redraw()
+            Dim p1, p10, p100, py As Double
+            host.Graph.SetMousePixelsFromCoordinates(1, 2, p1, py)
+            host.Graph.SetMousePixelsFromCoordinates(10, 2, p10, py)
+            host.Graph.SetMousePixelsFromCoordinates(100, 2, p100, py)
+            Assert.True(p10 > p1)
+            Assert.InRange(p100 - p10, (p10 - p1) - 1.5, (p10 - p1) + 1.5)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WriteSelfAndReadSelfThroughTheXmlStreamGiveBackTheSettings()
+        Using host As New GraphHost(), other As New GraphHost({0.0, 1.0}, {0.0, 1.0})
+            Dim g = host.Graph
+            g.Title.Text = "Saved title"
+            g.XAxis.AxisType = cGraphAxis.eAxisType.Log
+            g.YAxis.Max = 42
+            g.Legend.Visible = False
+            g.BackColor = Color.Beige
+            g.SnapType = cGraph.eSnapType.ToPoints
+            Dim line As New cGraphLine
+            line.LineType = cGraph.eLineType.HorizontalAtY1Coord
+            line.Y1 = 7
+            g.GraphLine.Add(line)
+
+            Dim writer As New cXMLStream.cWriter()
+            g.Write(writer)
+            writer.Close()
+            Dim reader As New cXMLStream.cReader(writer.Data)
+            other.Graph.Read(reader)
+            reader.Close()
+
+            Dim r = other.Graph
+            Assert.Equal("Saved title", r.Title.Text)
+            Assert.Equal(cGraphAxis.eAxisType.Log, r.XAxis.AxisType)
+            Assert.Equal(42.0, r.YAxis.Max)
+            Assert.False(r.Legend.Visible)
+            Assert.Equal(Color.Beige.ToArgb(), r.BackColor.ToArgb())
+            Assert.Equal(cGraph.eSnapType.ToPoints, r.SnapType)
+            Assert.Equal(1, r.PlotFunction.Count)
+            Assert.Equal("Blue", r.PlotFunction(0).LegendText)
+            Assert.Equal(Color.Blue.ToArgb(), r.PlotFunction(0).LineColor.ToArgb())
+            Assert.Equal(10.0, r.PlotFunction(0).PlotPoints(1).Y)
+            Assert.Equal(1, r.GraphLine.Count)
+            Assert.Equal(cGraph.eLineType.HorizontalAtY1Coord, r.GraphLine(0).LineType)
+            Assert.Equal(7.0, r.GraphLine(0).Y1)
+            ' The graph read back still draws in its own picture box.
+            other.Redraw()
+            Assert.NotNull(other.Graph.GraphImage)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GraphSavedToBitmapAndDrawnToUserGraphicsHoldsTheLine()
+        Using host As New GraphHost()
+            Dim fileName = Path.Combine(Path.GetTempPath(), "GraphTests.png")
+            host.Graph.GraphImage.Save(fileName, Imaging.ImageFormat.Png)
+            Using saved As New Bitmap(fileName)
+                Assert.True(IsBlue(host.PixelAt(saved, 5, 5)))
+            End Using
+            File.Delete(fileName)
+
+            Using bmp As New Bitmap(600, 400)
+                Dim g = Graphics.FromImage(bmp)
+                g.Clear(Color.White)
+                host.Graph.DrawToUserGraphics(g, 0, 0, 600, 400)
+                g.Dispose()
+                Assert.True(IsBlue(host.PixelAt(bmp, 5, 5)))
+            End Using
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,165 @@
+Imports System.Windows.Forms
+Imports ZENLELIX.ZenvoTia
+
+<Collection("ZenvoTia core")>
+Public Class UnitsTests
+    ''' <summary>A model with database units lb, in, F (the default) and lengths shown in mm.</summary>
+    Private Shared Function ModelShowingMillimetres() As cObjectModel
+        Dim model = CoreFixture.NewModel()
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.mm
+        Return model
+    End Function
+
+    <Fact>
+    Public Sub DisplayValueIsConvertedFromDatabaseUnitsAndBack()
+        ModelShowingMillimetres()
+        ' 100 in = 2540 mm.
+        Assert.Equal("2540 mm", cDisplayUnit.GetDisplayValue(100.0, cDisplayUnit.eType.Length, True))
+        Assert.Equal(10.0, CDbl(cDisplayUnit.SetDisplayValue("254", cDisplayUnit.eType.Length)), 9)
+        ' Text is never converted.
+        Assert.Equal("254", cDisplayUnit.GetDisplayValue(" 254 ", cDisplayUnit.eType.Text))
+    End Sub
+
+    <Fact>
+    Public Sub ConvertedValueGoesBetweenUnitSystems()
+        CoreFixture.NewModel()
+        Dim us As New cUnits With {.Length = cUnits.eLength.ft, .Force = cUnits.eForce.kip}
+        Dim si As New cUnits With {.Length = cUnits.eLength.m, .Force = cUnits.eForce.kN}
+        Assert.Equal(3.048, cDisplayUnit.GetConvertedValue(10.0, cDisplayUnit.eType.Length, us, si), 9)
+        ' 1 kip/ft2 = 4.4482216 kN / 0.09290304 m2 = 47.880 kPa.
+        Assert.Equal(4.4482216152605 / 0.09290304, cDisplayUnit.GetConvertedValue(1.0, cDisplayUnit.eType.StressInput, us, si), 4)
+    End Sub
+
+    <Fact>
+    Public Sub FormatNumShowsTheDisplayValueWithTheSetsDecimals()
+        Dim model = ModelShowingMillimetres()
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).NumberDecimalPlaces = 2
+        ' 1.5 in = 38.1 mm.
+        Assert.Equal("38.10", CStr(cDisplayUnit.FormatNum(1.5, cDisplayUnit.eType.Length)).Trim())
+    End Sub
+
+    <Fact>
+    Public Sub FeetInchesAndFractionSplitsALength()
+        Dim model = CoreFixture.NewModel()
+        Dim feet, inches, numerator, denominator As Integer
+        Dim value As Double = 40.375
+        Assert.True(cDisplayUnit.GetFeetInchesAndFraction(model, value, feet, inches, numerator, denominator, False))
+        Assert.Equal({3, 4, 3, 8}, {feet, inches, numerator, denominator})
+    End Sub
+
+    <Fact>
+    Public Sub UnitsTextSetsTheUnitsAndTheConversionFactor()
+        Dim model = CoreFixture.NewModel()
+        Dim moment As New cDisplayUnit(cDisplayUnit.eType.Moment, False, model)
+        Assert.True(moment.SetUnitsFromUnitsText("kN-m"))
+        Assert.Equal(cUnits.eLength.m, moment.Length)
+        Assert.Equal(cUnits.eForce.kN, moment.Force)
+        ' 1 lb-in = 4.4482216 N x 0.0254 m = 1.1298e-4 kN-m.
+        Assert.Equal(4.4482216152605 * 0.0254 / 1000, moment.ConversionFactor, 10)
+    End Sub
+
+    ''' <summary>
+    ''' Checks typed text the way a table checks a cell (fTableDisplay.ValidateDatGridCell): the calculator
+    ''' gets the column's units first, then CheckNum parses the text into them.
+    ''' </summary>
+    Private Shared Function CheckCell(model As cModel, ByRef text As String) As Boolean
+        Dim lengths = model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length)
+        With xApplication.Calculator.Settings
+            .CalculatorUnitType = cDisplayUnit.eType.Length
+            .DBInteractiveColumnUnits.Length = lengths.Length
+            .DBInteractiveColumnUnits.Force = lengths.Force
+            .DBInteractiveColumnUnits.Temperature = lengths.Temperature
+            .LengthUnitSpecial = lengths.LengthUnitSpecial
+        End With
+        Return cDisplayUnit.CheckNum(text, False, True)
+    End Function
+
+    <Fact>
+    Public Sub TextWithUnitsIsParsedIntoTheColumnsUnits()
+        Dim model = CoreFixture.NewModel()
+        Dim text = "2ft"
+        Assert.True(CheckCell(model, text))
+        Assert.Equal(24.0, CDbl(text), 9)
+        text = "5'6"""
+        Assert.True(CheckCell(model, text))
+        Assert.Equal(66.0, CDbl(text), 9)
+        text = "2 parsecs"
+        Assert.False(CheckCell(model, text))
+    End Sub
+
+    Private Shared Sub ClickToolButton(form As Form, text As String)
+        For Each strip In TableUi.AllControls(form).OfType(Of ToolStrip)()
+            For Each item As ToolStripItem In strip.Items
+                If item.Text.Replace("&", "") = text Then
+                    item.PerformClick()
+                    Return
+                End If
+            Next
+        Next
+        Throw New Exception("no tool button " & text)
+    End Sub
+
+    <Fact>
+    Public Sub UnitsDialogQuickDefaultsChangeTheSetAndCancelRestoresIt()
+        Dim model = CoreFixture.NewModel()
+        Dim lengths = Function() model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length
+        Dim chosen As cUnits.eLength
+        Using form As New fUnitsSet(model)
+            form.Show()
+            Application.DoEvents()
+            form.cmdQuick_Click(Nothing, New ToolStripItemClickedEventArgs(New ToolStripMenuItem("Metric SI Defaults")))
+            chosen = lengths()
+            ClickToolButton(form, "Cancel")
+        End Using
+        Assert.Equal(cUnits.eLength.mm, chosen)
+        Assert.Equal(cUnits.eLength.inch, lengths())
+    End Sub
+
+    <Fact>
+    Public Sub ConsistentUnitsDialogGivesEveryLengthTheChosenUnit()
+        Dim model = CoreFixture.NewModel()
+        Using dialog = DialogScript.For(Of fConsistentUnits)(
+            Sub(f)
+                Dim grid = TableUi.AllControls(f).OfType(Of PropertyGrid)().First()
+                Dim consistent = DirectCast(grid.SelectedObject, cConsistentUnits)
+                consistent.Length = cUnits.eLength.m
+                consistent.Force = cUnits.eForce.kN
+                ClickToolButton(f, "OK")
+            End Sub)
+            Using form As New fUnitsSet(model)
+                form.Show()
+                Application.DoEvents()
+                form.cmdQuick_Click(Nothing, New ToolStripItemClickedEventArgs(New ToolStripMenuItem("Consistent Units")))
+                ClickToolButton(form, "OK")
+            End Using
+            dialog.Check()
+        End Using
+        Assert.Equal(cUnits.eLength.m, model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length)
+        Assert.Equal(cUnits.eLength.m, model.CurrentDisplayUnitSet(cDisplayUnit.eType.AbsDist).Length)
+        Assert.Equal(cUnits.eForce.kN, model.CurrentDisplayUnitSet(cDisplayUnit.eType.Force).Force)
+    End Sub
+
+    <Fact>
+    Public Sub NamedUnitsSetOpensAsTheCurrentDisplayUnits()
+        Dim model = CoreFixture.NewModel()
+        ' A named set saved while lengths were shown in metres; the current set is back in inches.
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.m
+        Dim site As New cDisplayUnitSet(model.CurrentDisplayUnitSet)
+        site.Name = "Site"
+        model.DisplayUnitSets.Add(site)
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.inch
+        Dim listed As String = ""
+        Using form As New fUnitsNamedSet(model)
+            form.Show()
+            Application.DoEvents()
+            listed = DirectCast(form.Controls.Find("ListBox1", True)(0), ListBox).SelectedItem.ToString()
+            ClickToolButton(form, "Open")
+            ClickToolButton(form, "OK")
+        End Using
+        Assert.Equal("Site", listed)
+        Assert.Equal(cUnits.eLength.m, model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length)
+        ' The current set is a copy: changing it leaves the named set as saved.
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.ft
+        Assert.Equal(cUnits.eLength.m, site(cDisplayUnit.eType.Length).Length)
+    End Sub
+End Class
