@@ -46,7 +46,7 @@ Partial Public Class fTableDisplay
     End Sub
     Private Sub cboBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cboBox.KeyDown
         ' Ctrl+C copies the text shown in the drop-down.
-        If e.Control And e.KeyValue = Keys.C Then
+        If e.Control And e.KeyCode = Keys.C Then
             Clipboard.SetText(cboBox.Text)
         End If
     End Sub
@@ -295,7 +295,7 @@ PostUnits:
 
     Private Sub datGrid_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles datGrid.KeyDown
         ' Ctrl+V pastes clipboard text into the grid.
-        If e.Control And e.KeyValue = Keys.V Then
+        If e.Control And e.KeyCode = Keys.V Then
             PasteData()
         End If
     End Sub

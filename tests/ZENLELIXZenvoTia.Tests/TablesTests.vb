@@ -212,6 +212,23 @@ Public Class TablesTests
     End Sub
 
     <Fact>
+    Public Sub UnitTextPastedIntoACellIsParsedToTheColumnUnits()
+        ' Mono's grid never raises CellParsing for typed text; Ctrl+V runs the table's own parsing.
+        Dim model = CoreFixture.NewModel()
+        Dim beams = TableUi.Beams(model, 3000, 4500)
+        TableUi.ShowBeamTable(model,
+            Sub(form)
+                Dim grid = TableUi.Grid(form)
+                grid.CurrentCell = grid.Rows(0).Cells("Span")
+                Clipboard.SetText("2ft")
+                grid.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New KeyEventArgs(Keys.Control Or Keys.V)})
+                DirectCast(form.Controls.Find("cmdCommit", True)(0), Button).PerformClick()
+            End Sub)
+        Assert.Equal(24.0, beams(0).Span, 6)
+        Assert.Equal(4500.0, beams(1).Span, 6)
+    End Sub
+
+    <Fact>
     Public Sub InvalidEntryIsRefusedWithTheTablesMessage()
         Dim model = CoreFixture.NewModel()
         Dim beams = TableUi.Beams(model, 3000, 4500)
