@@ -232,20 +232,20 @@ Public Class cColumn
     ''' <summary>The operation of conditional-format slot index; the same value as Item(index).</summary>
     Public Property ConditionalFormatItem(index As Integer) As cTable.eTableOperation
         Get
-            Return m_ConditionalFormats(index).Item
+            Return Item(index)
         End Get
         Set(value As cTable.eTableOperation)
-            m_ConditionalFormats(index).Item = value
+            Item(index) = value
         End Set
     End Property
 
     ''' <summary>The operation of conditional-format slot index; the same value as Item(index).</summary>
     Public Property ConditionalFormattingOption(index As Integer) As cTable.eTableOperation
         Get
-            Return m_ConditionalFormats(index).Item
+            Return Item(index)
         End Get
         Set(value As cTable.eTableOperation)
-            m_ConditionalFormats(index).Item = value
+            Item(index) = value
         End Set
     End Property
 
