@@ -344,7 +344,8 @@ namespace CalvoNex
         }
 
         /// <summary>
-        /// Escape, P and D all close the form; closing always keeps the cell's current entry.
+        /// Escape, P and D all close the form; P and D then put the previous or first value in the
+        /// cell, Escape keeps the cell's current entry.
         /// </summary>
         private void myForm_KeyUp(object sender, System.Windows.Forms.KeyEventArgs e)
         {
@@ -360,6 +361,7 @@ namespace CalvoNex
                         myForm.Close();
                         try
                         {
+                            UseValue(myPrevVal);
                         }
                         catch (Exception)
                         {
@@ -372,6 +374,7 @@ namespace CalvoNex
                         myForm.Close();
                         try
                         {
+                            UseValue(myDefVal);
                         }
                         catch (Exception)
                         {
@@ -400,6 +403,7 @@ namespace CalvoNex
             myForm.Close();
             try
             {
+                UseValue(myDefVal);
             }
             catch (Exception)
             {
@@ -411,10 +415,35 @@ namespace CalvoNex
             myForm.Close();
             try
             {
+                UseValue(myPrevVal);
             }
             catch (Exception)
             {
             }
+        }
+
+        /// <summary>
+        /// The popup is shown while the grid validates the typed entry, which the grid then commits
+        /// to the cell, so in edit mode the chosen value is written when that edit ends. A value
+        /// that was not given (its line not offered) leaves the cell as it is.
+        /// </summary>
+        private void UseValue(object inVal)
+        {
+            if (inVal == null)
+                return;
+            DataGridViewCell lCell = myGridCell;
+            if (!lCell.IsInEditMode)
+            {
+                lCell.Value = inVal;
+                return;
+            }
+            DataGridViewCellEventHandler lEndEdit = null;
+            lEndEdit = (s, e) =>
+            {
+                lCell.DataGridView.CellEndEdit -= lEndEdit;
+                lCell.Value = inVal;
+            };
+            lCell.DataGridView.CellEndEdit += lEndEdit;
         }
 
         private void myCancel_Click(object sender, System.EventArgs e)

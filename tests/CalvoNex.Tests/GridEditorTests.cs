@@ -38,9 +38,9 @@ namespace CalvoNex.Tests
                 .Invoke(target, new object[] { args });
         }
 
-        /// <summary>Types text into a cell and leaves it, as a user does; returns the text of
-        /// each validator popup that opened (closed with Esc, its own key).</summary>
-        List<string> Enter(ZENLELIXGridEditor grid, int row, int col, string text)
+        /// <summary>Runs <paramref name="act"/>; returns the text of each validator popup that
+        /// opened, answered by <paramref name="answer"/> (default: Esc, its own key).</summary>
+        List<string> WithPopups(Action act, Action<Form> answer = null)
         {
             var popups = new List<string>();
             EventHandler idle = (s, e) =>
@@ -48,21 +48,38 @@ namespace CalvoNex.Tests
                 foreach (var popup in Application.OpenForms.Cast<Form>().Where(f => f != form && f.Visible && f.Modal).ToList())
                 {
                     popups.Add(string.Join("|", popup.Controls.Cast<Control>().Where(c => c.Visible).Select(c => c.Text)));
-                    CallProtected(popup, "OnKeyUp", new KeyEventArgs(Keys.Escape));
+                    (answer ?? Choose(Keys.Escape, null))(popup);
                     if (popup.Visible) popup.Close();
                 }
             };
             Application.Idle += idle;
             try
             {
-                grid.CurrentCell = grid.Rows[row].Cells[col];
-                Assert.True(grid.BeginEdit(true));
-                grid.EditingControl.Text = text;
-                grid.CurrentCell = grid.Rows[row == 0 ? 1 : 0].Cells[col];
+                act();
+                Application.DoEvents();
             }
             finally { Application.Idle -= idle; }
             return popups;
         }
+
+        /// <summary>Answers a popup with a key or, when <paramref name="line"/> is given, a click
+        /// on the line starting with it.</summary>
+        static Action<Form> Choose(Keys key, string line) => popup =>
+        {
+            if (line == null)
+                CallProtected(popup, "OnKeyUp", new KeyEventArgs(key));
+            else
+                CallProtected(popup.Controls.Cast<Control>().Single(c => c.Visible && c.Text.StartsWith(line)), "OnClick", EventArgs.Empty);
+        };
+
+        /// <summary>Types text into a cell and leaves it, as a user does.</summary>
+        List<string> Enter(ZENLELIXGridEditor grid, int row, int col, string text, Action<Form> answer = null) => WithPopups(() =>
+        {
+            grid.CurrentCell = grid.Rows[row].Cells[col];
+            Assert.True(grid.BeginEdit(true));
+            grid.EditingControl.Text = text;
+            grid.CurrentCell = grid.Rows[row == 0 ? 1 : 0].Cells[col];
+        }, answer);
 
         static bool CanEdit(ZENLELIXGridEditor grid, int row, int col)
         {
@@ -128,8 +145,11 @@ namespace CalvoNex.Tests
             Assert.False(combo.Visible);
         }
 
-        [Fact]
-        public void SetColDataLimits_OutOfRangeEntryOpensValidatorAndKeepsEntry()
+        [Theory]
+        [InlineData(Keys.Escape, null, "500")]
+        [InlineData(Keys.P, null, "50")]
+        [InlineData(Keys.None, "P - ", "50")]
+        public void SetColDataLimits_OutOfRangeEntryOpensValidatorWhoseChoiceFillsTheCell(Keys key, string line, string expected)
         {
             var grid = Host();
             grid.InitializeStyle(ZENLELIXGridEditorStyles.PropertyGridSimple);
@@ -138,10 +158,29 @@ namespace CalvoNex.Tests
             grid.SetColDataLimits(1, 1, 100);
             grid[0, 1] = "50";
 
-            var popups = Enter(grid, 0, 1, "500");
+            var popups = Enter(grid, 0, 1, "500", Choose(key, line));
 
             Assert.Equal(new[] { "Value should be between '1' and '100'|P - Use Previous value (50)|Esc - Close (Keep current value)" }, popups);
-            Assert.Equal("500", grid[0, 1]);
+            Assert.Equal(expected, grid[0, 1]);
+        }
+
+        /// <summary>The grid offers only the value before the edit (its edit start keeps that
+        /// in the cell's Tag), so the First-value line is shown here for a grid cell directly,
+        /// with the arguments the grid passes.</summary>
+        [Theory]
+        [InlineData(null)]
+        [InlineData("F - ")]
+        public void ValidatorUseFirst_KeyOrClickPutsTheFirstValueInTheCell(string line)
+        {
+            var grid = Host();
+            grid.ColumnCount = 2;
+            grid.RowCount = 2;
+            grid[0, 1] = "250";
+
+            var popups = WithPopups(() => new cDataValidator().InitializeDisplay(grid.Rows[0].Cells[1], "Out of range", "30", "20", null), Choose(Keys.D, line));
+
+            Assert.Equal(new[] { "Out of range|F - Use First value (20)|P - Use Previous value (30)|Esc - Close (Keep current value)" }, popups);
+            Assert.Equal("20", grid[0, 1]);
         }
 
         [Theory]
