@@ -297,6 +297,7 @@ Public Structure sPolygons2D
     End Sub
 
     Public Sub SetItemArrowProperties(ByVal Index As Integer, ByVal inAr1 As sArrowHead, ByVal inAr2 As sArrowHead) Implements iGraphicEntities2D.SetItemArrowProperties
+        ListSetItemArrows(Polygons, Index, inAr1, inAr2)
     End Sub
 
     Public Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntities2D.ScaleToFitInRectangle
