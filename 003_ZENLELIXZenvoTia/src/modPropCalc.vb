@@ -637,8 +637,8 @@ Module modPropCalc
                 .A = Eb * OneRebar.Area
                 'Inertia
                 R1 = Math.Sqrt(OneRebar.Area / Math.PI)
-                ' Inertia of a solid circle of equal area about its own centre. Example: Area = π
-                ' gives R1 = 1 and Ixx = π / 4 ≈ 0.785.
+                ' Inertia of a solid circle of equal area about its own centre, in E like the area
+                ' above. Example: Area = π gives R1 = 1 and Ixx = Eb * π / 4.
                 .Ixx = Eb * Math.PI * R1 ^ 4.0# / 4.0#
                 .Iyy = .Ixx
                 .Ixy = 0.0#
