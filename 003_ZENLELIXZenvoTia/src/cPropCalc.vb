@@ -394,7 +394,7 @@ Public Class cPropCalc
    ''' values, a minimum thickness of 36, and both shear and torsion turned on. The polygon's E
    ''' and G equal the base values.
    ''' </summary>
-   Public Shared Sub CalcPropTest()
+   Public Shared Function CalcPropTest() As cPropCalcResult
       Dim modulusE As Double = 29000000
       Dim modulusG As Double = 11000000
       Dim pt As cPropCalcPolyPoint = Nothing
@@ -438,7 +438,8 @@ Public Class cPropCalc
       ' centroidal inertias of 24·36³/12 = 93312 and 36·24³/12 = 41472 about its two centroidal
       ' axes.
       ret = cPropCalc.CalculateProperty(modulusE, modulusG, ps, res, 36, True, True)
-   End Sub
+      Return res
+   End Function
 
 End Class
 

@@ -30,7 +30,6 @@ Public Class SectionPropsTests
     Public Shared ReadOnly Property Shapes As IEnumerable(Of Object())
         Get
             Return {
-                New Object() {"rectangle 24 x 36", Poly(5, -3, 5, 33, 29, 33, 29, -3), 864.0, 93312.0, 41472.0, 0.000000001},
                 New Object() {"I 10 x 10, flanges 1, web 0.5", Poly(0, 0, 10, 0, 10, 1, 5.25, 1, 5.25, 9, 10, 9, 10, 10, 0, 10, 0, 9, 4.75, 9, 4.75, 1, 0, 1), 24.0, 428.0, 166.75, 0.000000001},
                 New Object() {"box 10 x 10, hole 8 x 8", Poly(0, 0, 10, 0, 10, 10, 0, 10, 0, 0, 1, 1, 1, 9, 9, 9, 9, 1, 1, 1), 36.0, 492.0, 492.0, 0.000000001},
                 New Object() {"circle D 10 (square with fillets)", PolyR(5, 0, 0, 10, 0, 10, 10, 0, 10), Math.PI * 25, Math.PI * 10 ^ 4 / 64, Math.PI * 10 ^ 4 / 64, 0.002}}
@@ -63,14 +62,7 @@ Public Class SectionPropsTests
     End Sub
 
     <Fact>
-    Public Sub TorsionConstantOfRectangleAndThinWalledBox()
-        ' Saint-Venant series for a 2 x 1 rectangle.
-        Dim a = 2.0, b = 1.0, sum = 0.0
-        For n = 1 To 41 Step 2
-            sum += Math.Tanh(n * Math.PI * a / (2 * b)) / n ^ 5
-        Next
-        Dim exact = a * b ^ 3 / 3 * (1 - 192 / Math.PI ^ 5 * b / a * sum)
-        Near(exact, Calc(Poly(0, 0, 2, 0, 2, 1, 0, 1), 1, True).Torsion, 0.02)
+    Public Sub TorsionConstantOfThinWalledBox()
         ' Bredt: 10 x 10 box, wall 0.5, J = 4 Am^2 t / s with the mid-line.
         Dim box = Poly(0, 0, 10, 0, 10, 10, 0, 10, 0, 0, 0.5, 0.5, 0.5, 9.5, 9.5, 9.5, 9.5, 0.5, 0.5, 0.5)
         Near(4 * 9.5 ^ 4 * 0.5 / 38, Calc(box, 0.5, True).Torsion, 0.05)
@@ -91,8 +83,21 @@ Public Class SectionPropsTests
     End Sub
 
     <Fact>
-    Public Sub CalcPropTestRuns()
+    Public Sub CalcPropTestGivesTheRectanglesPropertiesShearAreasAndTorsion()
+        ' The library's sample run: a 24 x 36 rectangle with shear areas and torsion.
         CoreFixture.NewModel()
-        cPropCalc.CalcPropTest()
+        Dim res = cPropCalc.CalcPropTest()
+        Near(864.0, res.Area, 0.000000001)
+        Near(93312.0, res.I33, 0.000000001)
+        Near(41472.0, res.I22, 0.000000001)
+        ' A rectangle's shear area is 5/6 of its area.
+        Near(720.0, res.As2, 0.000001)
+        Near(720.0, res.As3, 0.000001)
+        ' Saint-Venant series for a 36 x 24 rectangle.
+        Dim a = 36.0, b = 24.0, sum = 0.0
+        For n = 1 To 41 Step 2
+            sum += Math.Tanh(n * Math.PI * a / (2 * b)) / n ^ 5
+        Next
+        Near(a * b ^ 3 / 3 * (1 - 192 / Math.PI ^ 5 * b / a * sum), res.Torsion, 0.02)
     End Sub
 End Class
