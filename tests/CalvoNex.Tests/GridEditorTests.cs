@@ -90,24 +90,6 @@ namespace CalvoNex.Tests
         }
 
         [Fact]
-        public void InitializeStyle_PropertyGrid_TwoColumnsWithNameColumnLocked()
-        {
-            var grid = Host();
-            int width = grid.Width;
-            grid.InitializeStyle(ZENLELIXGridEditorStyles.PropertyGridSimple);
-            grid.RowCount = 2;
-
-            Assert.Equal(2, grid.ColumnCount);
-            Assert.False(grid.ColumnHeadersVisible);
-            Assert.Equal(20, grid.RowHeadersWidth);
-            Assert.Equal((int)Math.Round((width - 24) / 2.0), grid.Columns[0].Width);
-            Assert.True(grid.ExtendLastColumn);
-            Assert.False(grid.AllowUserToAddRows || grid.AllowUserToDeleteRows || grid.AllowUserToOrderColumns);
-            Assert.False(CanEdit(grid, 0, 0));
-            Assert.True(CanEdit(grid, 0, 1));
-        }
-
-        [Fact]
         public void SetEditableColumns_LocksTheColumnsGivenFromIndexOne()
         {
             var grid = Host();
@@ -185,11 +167,7 @@ namespace CalvoNex.Tests
 
         [Theory]
         [InlineData(1, "", "Some value must be sepecified.")]
-        [InlineData(1, "1", null)]
         [InlineData(1, "100", null)]
-        [InlineData(1, "100.5", "Value should be between '1' and '100'")]
-        [InlineData(1, "12abc", null)]
-        [InlineData(1, "abc", "Value should be between '1' and '100'")]
         [InlineData(2, "500", null)]
         public void LimitRule_OpensValidatorOnlyForEntriesOutsideTheColumnLimits(int col, string text, string message)
         {

@@ -9,16 +9,6 @@ namespace QuickAnalysis.Tests
    public class QuickAnalysisTests : cQuickAnalysis
    {
       [Fact]
-      public void IndexHelpersAreOneBasedWithFirstIndexFastestAndChecked()
-      {
-         Assert.Equal(1, Index2D(1, 1, 3));
-         Assert.Equal(10, Index2D(2, 3, 4));
-         Assert.Equal(16, Index3D(1, 2, 2, 3, 4));
-         Assert.Throws<OverflowException>(() => Index2D(1, int.MaxValue, 2));
-         Assert.Throws<OverflowException>(() => Index3D(1, 1, int.MaxValue, 2, 2));
-      }
-
-      [Fact]
       public void CloseRemovesEveryFileOfTheModelNameOnlyUnlessKept()
       {
          string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());

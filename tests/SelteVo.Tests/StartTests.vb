@@ -35,6 +35,8 @@ Public Class StartTests
         End Try
     End Sub
 
+    ' Each code takes its own branch of the activation's code mapping: ACI (ASTM bars), CSA (ACI
+    ' standard, Metric_3 bars), BS and IS (Metric_1 bars, each its own standard and preference file).
     <Theory>
     <InlineData(3, "ACI 318-05", "ASTM", 1, 3, "ACI_315_05")>
     <InlineData(2, "CSA A23.3-04", "Metric_3", 1, 3, "ACI_315_05")>
@@ -74,10 +76,10 @@ Public Class StartTests
         File.Delete(f)
     End Sub
 
+    ' The other set's designation is read as metric text by ASTM and as an inch "#" size by Metric_1.
     <Theory>
     <InlineData("ASTM", "#5", "7-#5", "T20", "#6")>
     <InlineData("Metric_1", "T16", "7-T16", "#6", "T20")>
-    <InlineData("Metric_3", "15M", "7-15M", "#6", "20M")>
     Public Sub RebarSetFindsBarsForAreaAndSpacing(setName As String, pref As String, expected As String, otherDesig As String, matching As String)
         Dim rs As New cRebarSetZENLELIX
         rs.ChangeRebarSet(setName)

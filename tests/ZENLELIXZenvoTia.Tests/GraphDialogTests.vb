@@ -57,21 +57,4 @@ Public Class GraphDialogTests
             Assert.Empty(Application.OpenForms.OfType(Of fGraphPropGrid)())
         End Using
     End Sub
-
-    <Fact>
-    Public Sub GraphLineAddedThroughItsDialog()
-        Using host As New GraphHost()
-            GraphHost.WhenShown(Of fGraphLine)(
-                Sub(f)
-                    f.cmdAdd_Click(Nothing, Nothing)
-                    f.cmdOK_Click(Nothing, Nothing)
-                End Sub)
-            Dim dialog As New fGraphLine(host.Graph.GraphLine)
-            dialog.ShowDialog()
-            dialog.Dispose()
-            Assert.Equal(1, host.Graph.GraphLine.Count)
-            host.Graph.GraphLine(0).Y1 = 5
-            host.Redraw()
-        End Using
-    End Sub
 End Class

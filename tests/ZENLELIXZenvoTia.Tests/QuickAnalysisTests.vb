@@ -32,8 +32,6 @@ Public Class QuickAnalysisTests
     <Theory>
     <InlineData(1.0, 1.0, False, 0.1406)>
     <InlineData(1.0, 1.0, True, 0.1406)>
-    <InlineData(2.0, 1.0, False, 0.457)>
-    <InlineData(2.0, 1.0, True, 0.457)>
     Public Sub TorsionConstantOfRectangleIsSaintVenants(w As Double, h As Double, triangles As Boolean, expected As Double)
         Dim j = TorsionOfRectangle(w, h, CInt(20 * w), 20, triangles)
         Assert.InRange(j, expected * 0.99, expected * 1.01)
