@@ -101,4 +101,12 @@ Public Structure sSDBeamDesignPoints
         Next
         Return M
     End Function
+
+    Public Function MaxAstShear() As Double
+        Dim M As Double = 0
+        For I As Integer = 1 To Count()
+            M = Math.Max(M, Items(I).AstShear)
+        Next
+        Return M
+    End Function
 End Structure

@@ -125,14 +125,15 @@ Public Class ModelTests
         Assert.True(SteelArea(cAppDet.DetModel(DetModelTypes.Slabs).RebarSchedule) > 1.5 * A1)
 
         ' Beam: top and bottom bars, the fewest whose area covers the largest design area (1.8 top,
-        ' 1.6 bottom in the sample), in its own schedule and, once each, in the beams' BOQ.
+        ' 1.6 bottom in the sample), then the stirrups, in its own schedule and, once each, in the
+        ' beams' BOQ.
         Dim B As cDetailedObject = cAppDet.DetModel(DetModelTypes.BeamsRC).DetObjects.Item(0)
         Dim BR As List(Of Tuple(Of String, Integer)) = Rows(B.RebarSchedule)
-        Assert.Equal(2, BR.Count)
+        Assert.Equal(3, BR.Count)
         For Each P In BR.Zip({1.8, 1.6}, Function(r, a) Tuple.Create(r.Item2, cApp.RebarSet.Area(r.Item1), a))
             Assert.True(P.Item1 * P.Item2 >= P.Item3 And (P.Item1 - 1) * P.Item2 < P.Item3)
         Next
-        Assert.Equal(2 * 2, cAppDet.DetModel(DetModelTypes.BeamsRC).RebarSchedule.Count)
+        Assert.Equal(2 * 3, cAppDet.DetModel(DetModelTypes.BeamsRC).RebarSchedule.Count)
     End Sub
 
     ' Re-running against the previous detailing: the unchanged slab and beam keep their views; a

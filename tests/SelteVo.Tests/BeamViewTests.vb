@@ -1,0 +1,94 @@
+Imports SelteVo
+Imports SelteVo.Globals
+
+' The elevation and section of an RC beam (cDetObjBeamRC) after a new detailing run: they draw what
+' its GenerateRebars put in the schedule.
+Public Class BeamViewTests
+
+    Private Shared ReadOnly SampleFile As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_SelteVo", "samples", "SAFE.csx"))
+
+    ' A new detailing run on a model file, as Main starts it; the first RC beam.
+    Private Shared Function DetailFirstBeam(ByVal inFile As String) As cDetailedObject
+        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
+        Dim x As New cXMLFile(inFile, OpenMode.Input)
+        Dim act As New sDetAppActivation(0)
+        act.ReadFromXML(x, "/ZENLELIXDetAppActivation")
+        x.CloseFile()
+        act.GetFileNameModel = inFile
+        cAppDet.DetActivation = act
+        cAppDet.Detailer = New cDetailerSAFE
+        cAppDet.Detailer.InitializeViewProperties()
+        cAppDet.DetActivation.InitialzePreferences()
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
+        cAppDet.Detailer.StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
+        Return cAppDet.DetModel(DetModelTypes.BeamsRC).DetObjects.Item(0)
+    End Function
+
+    ' The beam's view of type inType as a drawing gets it.
+    Private Shared Function ViewOf(ByVal inObj As cDetailedObject, ByVal inType As MemberDetViewTypes) As sView2D
+        Dim BV As cDetBaseView = Enumerable.Range(0, inObj.BaseViews.Count).Select(Function(i) inObj.BaseViews.Item(i)).First(Function(v) v.ViewType = inType)
+        Return inObj.GetNewViewCopy(BV.IDName, BV.Caption).View2D
+    End Function
+
+    Private Shared Function Ents(ByVal inList As iGraphicEntities2D, ByVal inTag As RCDetViewItems) As List(Of iGraphicEntity2D)
+        Return Enumerable.Range(1, inList.Count).Select(Function(i) inList.Item(i)).Where(Function(e) e.DisplayTag = inTag.ToString).ToList()
+    End Function
+
+    Private Shared Function Calls(ByVal inView As sView2D) As List(Of String)
+        Return Ents(inView.Annotations, RCDetViewItems.RebarBeamCall).Select(Function(e) CType(e, sCallOut2D).TextPt.Text).ToList()
+    End Function
+
+    ' The beam's schedule rows as their calls, e.g. "5-B-1-1 #6".
+    Private Shared Function ScheduleCalls(ByVal inObj As cDetailedObject) As List(Of String)
+        Dim T As sTextTable = inObj.RebarSchedule.RebarTableView("x").Tables.Tables(1)
+        Return Enumerable.Range(2, T.NRows - 1).Select(Function(r) T.CellText(r, 4) & "-" & T.CellText(r, 2) & " " & T.CellText(r, 3)).ToList()
+    End Function
+
+    ' SAFE sample, B-1: 1.8 top and 1.6 bottom give 5 and 4 #6, and the shear steel (0.02 per inch)
+    ' #3 stirrups. The elevation shows a top and a bottom bar in the concrete, the end stirrups,
+    ' the length and depth; the section each bar as a dot and the stirrup; both call every
+    ' schedule row.
+    <Fact>
+    Public Sub ElevationAndSectionDrawTheBarsAndStirrupsOfTheScheduleWithDimensionsAndCalls()
+        Dim B As cDetailedObject = DetailFirstBeam(SampleFile)
+        Dim Sched As List(Of String) = ScheduleCalls(B)
+        Assert.Equal(3, Sched.Count)
+
+        Dim E As sView2D = ViewOf(B, MemberDetViewTypes.Elevation)
+        Dim Top As List(Of iGraphicEntity2D) = Ents(E.Plines, RCDetViewItems.RebarBeamTop), Bot As List(Of iGraphicEntity2D) = Ents(E.Plines, RCDetViewItems.RebarBeamBot)
+        Assert.Equal({1, 1, 2, 2}, {Top.Count, Bot.Count, Ents(E.Plines, RCDetViewItems.RebarBeamWeb).Count, Ents(E.DimLines, RCDetViewItems.BeamDim).Count})
+        Dim C As New sBounds2D(0)
+        E.Areas.UpdateBounds(C)
+        For Each Bar As iGraphicEntity2D In {Top(0), Bot(0)}
+            Dim BB As sBounds2D = Bar.GetBounds()
+            Assert.True(BB.MinX > C.MinX And BB.MaxX < C.MaxX And BB.MinY > C.MinY And BB.MaxY < C.MaxY)
+            Assert.True(BB.Width > 0.9 * C.Width)
+        Next
+        Assert.True(Top(0).GetBounds().MaxY > Bot(0).GetBounds().MaxY)
+        Dim EC As List(Of String) = Calls(E)
+        Assert.True(Sched.All(Function(r) EC.Any(Function(t) t.StartsWith(r))), String.Join(" | ", EC))
+
+        Dim S As sView2D = ViewOf(B, MemberDetViewTypes.Section)
+        Dim N = Function(inTag As RCDetViewItems) Ents(S.Points, inTag).Count
+        Assert.Equal({5, 4, 1}, {N(RCDetViewItems.RebarBeamTop), N(RCDetViewItems.RebarBeamBot), Ents(S.Plines, RCDetViewItems.RebarBeamWeb).Count})
+        Dim SC As List(Of String) = Calls(S)
+        Assert.True(Sched.All(Function(r) SC.Any(Function(t) t.StartsWith(r))), String.Join(" | ", SC))
+        Assert.True(Ents(S.DimLines, RCDetViewItems.BeamDimXS).Count >= 2)
+    End Sub
+
+    ' Without shear steel the beam gets no stirrups; more top steel, more top bars in the section.
+    <Fact>
+    Public Sub BeamWithoutShearSteelHasNoStirrupsAndItsTopBarsFollowTheArea()
+        Dim F As String = Path.Combine(Path.GetTempPath(), "sv_beam_" & Guid.NewGuid().ToString("N") & ".csx")
+        File.WriteAllText(F, File.ReadAllText(SampleFile).Replace("<AstShear>0.02</AstShear>", "<AstShear>0</AstShear>").Replace("<AstTop>1.8</AstTop>", "<AstTop>3.0</AstTop>"))
+        Dim B As cDetailedObject = DetailFirstBeam(F)
+        File.Delete(F)
+        Assert.Equal(2, ScheduleCalls(B).Count)
+        Dim E As sView2D = ViewOf(B, MemberDetViewTypes.Elevation), S As sView2D = ViewOf(B, MemberDetViewTypes.Section)
+        Assert.Empty(Ents(E.Plines, RCDetViewItems.RebarBeamWeb))
+        Assert.Empty(Ents(S.Plines, RCDetViewItems.RebarBeamWeb))
+        Assert.Equal(7, Ents(S.Points, RCDetViewItems.RebarBeamTop).Count)
+        Assert.Equal(2, Calls(S).Count)
+    End Sub
+
+End Class
