@@ -306,11 +306,12 @@ Public Class cDetObjSlabRC
 
     Private Function GeneratePlanView(ByVal inView As cDetBaseView) As FunctionResponse
         ' The plan geometry is built once and reused until ResetBaseViewsForUpdating. Later calls
-        ' only rescale the grids to the requesting view.
+        ' only rescale the grids to the requesting view and take its caption.
         If myHasPlanView = True Then
             For k As Integer = 1 To myPlanView.GridSystems.Count
                 myPlanView.GridSystems.GridSys(k).SetScaleFactor(inView.ScaleX)
             Next k
+            myPlanView.Caption.MainText = inView.Caption
             inView.View2D = myPlanView
             Return FunctionResponse.OK
         End If

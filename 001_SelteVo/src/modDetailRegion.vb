@@ -10,7 +10,9 @@ Friend Module modDetailRegion
     ''' <summary>
     ''' The quads of one face of a detail region (sDetailRegionMat, sDetailRegionSlab): one quad for each run
     ''' of mesh pieces at the same level along the strip, across the strip's full width; runs shorter than
-    ''' inMinW are left out. Each quad takes its part of the Ast profile with its peaks.
+    ''' inMinW are left out. Each quad takes its part of the Ast profile with its peaks; its corners 1-2 are
+    ''' at the run's start and 3-4 at its end (sDetailTrapezoid takes its centre line from them), and its
+    ''' bars sit the cover in from its face.
     ''' </summary>
     Friend Function MakeRegionQuads(ByVal inPgs As sPolygons2D, ByVal inProf As sSDAstProfile, ByVal inLoc As SurfaceLocations, _
                                     ByVal inMinW As Double, ByVal inCovT As Double, ByVal inCovB As Double, ByRef inOLine As sPolygon2D, _
@@ -45,7 +47,8 @@ Friend Module modDetailRegion
         For Each Rn As Double() In Runs
             If Rn(1) - Rn(0) >= inMinW Then
                 Q += 1
-                Dim Pg As New sPolygon2D(New sRectangle2D(Rn(0), OB.MinY, Rn(1) - Rn(0), OB.Height))
+                Dim Pg As New sPolygon2D(New sPoint2D() {New sPoint2D, New sPoint2D(Rn(0), OB.MinY), New sPoint2D(Rn(0), OB.MaxY),
+                                                         New sPoint2D(Rn(1), OB.MaxY), New sPoint2D(Rn(1), OB.MinY), New sPoint2D(Rn(0), OB.MinY)})
                 Pg.LevelZ = Rn(2)
                 Dim QB As New sBounds2D(0)
                 Pg.UpdateBounds(QB)
@@ -56,6 +59,7 @@ Friend Module modDetailRegion
                 T.DetObj = inDetObj
                 T.RegionType = inRegionType
                 T.SlabZLevel = Rn(2)
+                T.BarOffset = If(inLoc = SurfaceLocations.Top, -inCovT, inCovB)
                 T.SlabTStart = Thk
                 T.SlabTEnd = Thk
                 T.BarLines = New sRebarShapeClines(0)

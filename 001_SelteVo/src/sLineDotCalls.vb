@@ -63,19 +63,17 @@ Public Structure sLineDotCalls
     End Sub
 
     ''' <summary>
-    ''' Drops every call whose callout repeats that of an earlier one (same text and points).
+    ''' Drops every call whose callout repeats that of an earlier one (same text and points); the
+    ''' others stay, alive or not.
     ''' </summary>
     Public Function RemoveDuplicates() As FunctionResponse Implements iGraphicEntities2D.RemoveDuplicates
-        For i As Integer = 2 To Count()
-            For j As Integer = 1 To i - 1
-                If Items(j).Alive AndAlso Items(i).CallOut.TextPt.Text = Items(j).CallOut.TextPt.Text AndAlso
-                        cApp.CompareObjectsMatch(Items(i).CallOut.Points, Items(j).CallOut.Points, False) Then
-                    Items(i).Alive = False
-                    Exit For
-                End If
-            Next
+        Dim Kept As New List(Of sLineDotCall)
+        For i As Integer = 1 To Count()
+            Dim C As sCallOut2D = Items(i).CallOut
+            If Not Kept.Exists(Function(k) k.CallOut.TextPt.Text = C.TextPt.Text AndAlso cApp.CompareObjectsMatch(k.CallOut.Points, C.Points, False)) Then Kept.Add(Items(i))
         Next
-        Purge()
+        ReDim Items(Kept.Count)
+        Kept.CopyTo(Items, 1)
         Return FunctionResponse.OK
     End Function
 
@@ -160,12 +158,12 @@ Public Structure sLineDotCalls
     End Function
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iGraphicEntities2D.WriteToXML
-        If XMLTag = "" Then XMLTag = "LineDotCalls"
+        If XMLTag = "" Then XMLTag = "RebarCalls"
         Return ListWriteToXML(Items, inFile, inTabs, XMLTag)
     End Function
 
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntities2D.ReadFromXML
-        Return ListReadFromXML(Items, inFile, inEndTag, "/LineDotCalls", "LineDotCall", Function() New sLineDotCall(0))
+        Return ListReadFromXML(Items, inFile, inEndTag, "/RebarCalls", "LineDotCall", Function() New sLineDotCall(0))
     End Function
 
     Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntities2D.WriteToGraphicFile

@@ -185,7 +185,8 @@ Public Structure sRebarExtentStrip
 
     ''' <summary>
     ''' The callout in plan: the bar's extent line across the strip at the call point and the
-    ''' call text (count, mark, size, placement). Negative inputs keep the stored offsets.
+    ''' call text (count, mark, size, placement), turned and moved by Origin into plan. Negative
+    ''' inputs keep the stored offsets.
     ''' </summary>
     Public Function GetCalloutInPlan(ByVal inCallX As Double, ByVal inBarY As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations, _
                                      ByVal inLayerID As RebarStripLayerTypes) As sLineDotCall Implements iRebarExtent.GetCalloutInPlan
@@ -198,6 +199,8 @@ Public Structure sRebarExtentStrip
         L.Item(2) = New sPolyLine2D(New sLine2D(P.X, CLine.Pt1.Y - YRight, P.X, CLine.Pt1.Y + YLeft))
         Dim R As New sLineDotCall(C, L)
         R.ParentTag = ParentTag
+        R.Rotate(Origin.Rot.Z)
+        R.Move(Origin.Point.X, Origin.Point.Y)
         Return R
     End Function
 
@@ -223,7 +226,7 @@ Public Structure sRebarExtentStrip
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iRebarExtent.WriteToXML
         WriteRebarExtentHead(inFile, inTabs, "RebarExtentStrip", Me)
-        inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"Bar1X1", "Bar1X2", "Bar2X1", "Bar2X2", "Bar1Perc", "YLeft", "YRight", "CallX", "BarY", "BarDy", "NumbBarsTot"}, New Double() {Bar1X1, Bar1X2, Bar2X1, Bar2X2, Bar1Perc, YLeft, YRight, CallX, BarY, BarDy, NumbBarsTot})
+        inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"", "Bar1X1", "Bar1X2", "Bar2X1", "Bar2X2", "Bar1Perc", "YLeft", "YRight", "CallX", "BarY", "BarDy", "NumbBarsTot"}, New Double() {0, Bar1X1, Bar1X2, Bar2X1, Bar2X2, Bar1Perc, YLeft, YRight, CallX, BarY, BarDy, NumbBarsTot})
         inFile.WriteNodeEnd("RebarExtentStrip", inTabs)
         Return True
     End Function
