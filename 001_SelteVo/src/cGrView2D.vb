@@ -132,6 +132,8 @@ Public Class cGrView2D
                     If E.IsValid Then B.Update(E)
                 End If
             Next
+            ' A view with nothing in it (the drawings' "Temp" placeholder) takes no room.
+            If Not B.IsValid Then Return New sBounds2D(0, 0, 0, 0)
             Return B
         End Get
     End Property

@@ -1,0 +1,51 @@
+Imports System.Text.RegularExpressions
+Imports SelteVo
+Imports SelteVo.Globals
+
+' The drawing set of a new detailing run (GenerateRebars, DefineDefaultViews, GenerateDefaultDrawings)
+' on copies of the sample models (001_SelteVo/samples), edited where a test needs more members.
+Public Class DrawingSetTests
+
+    Private Shared ReadOnly SampleDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_SelteVo", "samples"))
+
+    ' Starts a session on a copy of the sample with inEdit applied to its text, as Main does, runs a
+    ' new detailing and returns the drawings.
+    Private Shared Function Run(ByVal inName As String, Optional ByVal inEdit As Func(Of String, String) = Nothing) As List(Of cDrawing)
+        Dim F As String = Path.Combine(Path.GetTempPath(), "sv_set_" & Guid.NewGuid().ToString("N") & ".csx")
+        Dim T As String = File.ReadAllText(Path.Combine(SampleDir, inName))
+        File.WriteAllText(F, If(inEdit Is Nothing, T, inEdit(T)))
+        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
+        Dim x As New cXMLFile(F, OpenMode.Input)
+        Dim act As New sDetAppActivation(0)
+        act.ReadFromXML(x, "/ZENLELIXDetAppActivation")
+        x.CloseFile()
+        act.GetFileNameModel = F
+        cAppDet.DetActivation = act
+        cAppDet.Detailer = If(act.ProgName = "ETABS", CType(New cDetailerETABS, cDetailer), New cDetailerSAFE)
+        cAppDet.Detailer.InitializeViewProperties()
+        cAppDet.DetActivation.InitialzePreferences()
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
+        cAppDet.Detailer.StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
+        File.Delete(F)
+        Return Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i)).ToList()
+    End Function
+
+    Private Shared Function Views(ByVal inDrgs As List(Of cDrawing), ByVal inCaption As String) As List(Of cGrView2D)
+        Return inDrgs.Single(Function(d) d.Caption = inCaption).GrViews.Cast(Of cGrView2D).ToList()
+    End Function
+
+    ' One cover sheet first, then the notes pages in the notes slot, and no blank sheet or
+    ' placeholder view anywhere.
+    <Fact>
+    Public Sub CoverSheetAndNotesPagesTakeTheirSlots()
+        Dim D As List(Of cDrawing) = Run("SAFE.csx")
+        Dim Caps As List(Of String) = D.Select(Function(x) x.Caption).ToList()
+        Dim N As Integer = Caps.Where(Function(c) c.StartsWith("General Notes")).Count()
+        Assert.Equal("Cover Sheet", Caps(0))
+        Assert.All(Caps.Skip(1).Take(N), Sub(c) Assert.StartsWith("General Notes", c))
+        Assert.Equal("List of Drawings", D(1).GrViews(0).Caption)
+        Assert.Equal("Slab Framing Plan", Caps(N + 1))
+        Assert.All(D, Sub(x) Assert.True(x.GrViews.Count > 0 AndAlso x.GrViews.Cast(Of cGrView2D).All(Function(v) v.Caption <> "Temp"), x.Caption))
+    End Sub
+
+End Class
