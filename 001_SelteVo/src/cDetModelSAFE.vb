@@ -133,6 +133,7 @@ Public Class cDetModelSAFE
             myT.Parent = Me(DetModelTypes.Tendons)
             myT.MaterialType = DetMaterialTypes.RC
             myT.SequenceID = mySDModel.Tendons(I).IDName
+            myT.StoryID = 1
             myT.SDTendonObject = mySDModel.Tendons(I)
             Me(DetModelTypes.Tendons).DetObjects.Add(myT)
         Next
@@ -143,7 +144,7 @@ Public Class cDetModelSAFE
             Dim myB As New cDetObjBeamRC(cAppDet.GenerateDetItemID(DetItemTypes.DetObject), MemberTypes.BeamCont, mySlab)
             With myB
                 .SequenceID = mySDModel.ContBeams(I).IDName
-                .StoryID = mySDModel.ContBeams(I).StoryID
+                .StoryID = 1
                 .MaterialType = DetMaterialTypes.RC
                 If cAppDet.Detailer.GroupBeams Then
                     .IsMaster = mySDModel.ContBeams(I).IsMaster
@@ -191,6 +192,13 @@ Public Class cDetModelSAFE
         mySDModel.AssignIDNameFromPrefs()
         GenerateSubModels()
         Return FunctionResponse.OK
+    End Function
+
+    ''' <summary>
+    ''' A SAFE floor is one story, "Base" at elevation 0; its beams and tendons are on story 1.
+    ''' </summary>
+    Public Overrides Function Storys() As sEDStorys
+        Return New sEDStorys With {.Items = {New sEDStory, New sEDStory(1, StoryName(1), StoryElevation(1), 0)}}
     End Function
 
     Public Overrides Function StoryElevation(ByVal inID As Integer) As Double

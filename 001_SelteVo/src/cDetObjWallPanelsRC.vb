@@ -1,7 +1,7 @@
 Option Compare Text
 
 ''' <summary>
-''' An RC wall detailed from its panels (cDetObjWallGroupRC, cDetObjWallStackRC): a plan view and the panels'
+''' An RC wall detailed from its panels (cDetObjWallGroupRC, cDetObjWallStackRC): its views and the panels'
 ''' rebar calls. TWall is the wall's design object; the subclass says where its plan, panels and default scale are.
 ''' </summary>
 Public MustInherit Class cDetObjWallPanelsRC(Of TWall)
@@ -12,6 +12,13 @@ Public MustInherit Class cDetObjWallPanelsRC(Of TWall)
     Protected MustOverride Function PlanPolygons(ByVal inWall As TWall) As sPolygons2D
     Protected MustOverride Function WallPanels(ByVal inWall As TWall) As sEDWallPanels
     Protected MustOverride Function DefaultScale() As Double
+
+    ''' <summary>
+    ''' The views the wall is drawn in; a stack's drawing asks for its elevation and section instead.
+    ''' </summary>
+    Protected Overridable Function ViewTypes() As MemberDetViewTypes()
+        Return {MemberDetViewTypes.Plan}
+    End Function
 
     Public Property SDWallObject As TWall
         Get
@@ -30,8 +37,10 @@ Public MustInherit Class cDetObjWallPanelsRC(Of TWall)
         Dim S As Double = DefaultScale()
         Dim L As sLine3D
         Dim Pt As sPoint3D
-        AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), Caption & ":Plan", MemberDetViewTypes.Plan, _
-                       S, S, New sBounds3D(0, 0, 0, 0, 0, 0), L, Pt, "")
+        For Each T As MemberDetViewTypes In ViewTypes()
+            AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), Caption & ":" & T.ToString, T, _
+                           S, S, New sBounds3D(0, 0, 0, 0, 0, 0), L, Pt, "")
+        Next
     End Sub
 
     Public Overrides Function Bounds() As sBounds3D
@@ -41,11 +50,24 @@ Public MustInherit Class cDetObjWallPanelsRC(Of TWall)
     End Function
 
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
-        If inView.ViewType <> MemberDetViewTypes.Plan Then Return FunctionResponse.NotOK
         Dim V As New sView2D(inView.Caption)
-        Dim P As sPolygons2D = PlanPolygons(mySDObj)
-        P.AssignDispTag(RCDetViewItems.WallXS.ToString)
-        V.Areas.Add(P)
+        Select Case inView.ViewType
+            Case MemberDetViewTypes.Plan, MemberDetViewTypes.Section
+                Dim P As sPolygons2D = PlanPolygons(mySDObj)
+                P.AssignDispTag(RCDetViewItems.WallXS.ToString)
+                V.Areas.Add(P)
+            Case MemberDetViewTypes.Elevation
+                ' Each panel's elevation (drawn from its base) is set at its level.
+                Dim Ps As sEDWallPanels = WallPanels(mySDObj)
+                For I As Integer = 1 To Ps.Count
+                    Dim E As sView2D = Ps.Items(I).GenerateElevationView()
+                    E.UpdateEntitiesList()
+                    E.Move(0, Ps.Items(I).ZOffset)
+                    V.Add(E)
+                Next
+            Case Else
+                Return FunctionResponse.NotOK
+        End Select
         V.Caption.MainText = inView.Caption
         V.Caption.MainDispTag = RCDetViewItems.ViewCaption.ToString
         inView.View2D = V

@@ -1,7 +1,7 @@
 Option Compare Text
 
 ''' <summary>
-''' An RC wall stack detailed from its panels: a plan view and the panels' rebar calls.
+''' An RC wall stack detailed from its panels: its elevation and section views and the panels' rebar calls.
 ''' </summary>
 Public Class cDetObjWallStackRC
     Inherits cDetObjWallPanelsRC(Of sEDWallPanelStack)
@@ -29,6 +29,10 @@ Public Class cDetObjWallStackRC
 
     Protected Overrides Function DefaultScale() As Double
         Return cAppDet.PrefMain.Memb.WallStack.DefScales.ScaleX
+    End Function
+
+    Protected Overrides Function ViewTypes() As MemberDetViewTypes()
+        Return {MemberDetViewTypes.Elevation, MemberDetViewTypes.Section}
     End Function
 
 End Class

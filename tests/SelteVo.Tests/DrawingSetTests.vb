@@ -48,4 +48,17 @@ Public Class DrawingSetTests
         Assert.All(D, Sub(x) Assert.True(x.GrViews.Count > 0 AndAlso x.GrViews.Cast(Of cGrView2D).All(Function(v) v.Caption <> "Temp"), x.Caption))
     End Sub
 
+    ' SAFE: the tendon layout plan draws both tendons and the beams get their framing plan. ETABS: the
+    ' wall stack's drawing holds its elevation over both stories (2 x 144 in) and its section.
+    <Fact>
+    Public Sub EachListedDrawingIsMadeForTheMembersOfTheModel()
+        Dim D As List(Of cDrawing) = Run("SAFE.csx")
+        Assert.Equal(2, Views(D, "Tendon Layout Plan").Single().View2D.Plines.Count)
+        Assert.Single(Views(D, "Beam Framing Plans"))
+        D = Run("ETABS.csx")
+        Dim W As List(Of cGrView2D) = Views(D, "Wall Stack Reinforcement")
+        Assert.Equal({"Elevation", "Section"}, W.Select(Function(v) v.ViewType.ToString))
+        Assert.Equal(288 / W(0).View2D.ScaleY, W(0).ProjectedBounds.Height, 6)
+    End Sub
+
 End Class
