@@ -525,6 +525,7 @@ Public Structure sEDColumnStacksHRS
                 tempArr(idx1) = True
                 tempStacks.Items(similarCount).IsMaster = True
                 tempStacks.Items(similarCount).MasterID = idx1.ToString
+                Items(idx1).MasterID = idx1.ToString
                 Items(idx1).IsMaster = True
                 Items(idx1).SimilarList = Items(idx1).IDName
                 Items(idx1).Caption = tempString & similarCount.ToString

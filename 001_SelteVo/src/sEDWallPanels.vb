@@ -136,6 +136,7 @@ Public Structure sEDWallPanels
         Dim R As New sEDWallGroups(G)
         For K As Integer = 1 To G
             R.Items(K).IDName = K.ToString
+            R.Items(K).MasterID = K.ToString
             R.Items(K).Caption = "WG" & K.ToString
             R.Items(K).IsMaster = True
             R.Items(K).Panels = New sEDWallPanels(0)

@@ -34,6 +34,16 @@ Public Class DrawingSetTests
         Return inDrgs.Single(Function(d) d.Caption = inCaption).GrViews.Cast(Of cGrView2D).ToList()
     End Function
 
+    ' Model text, one tag a line: a slab outline (SAFE) and a steel column of story 2 (ETABS).
+    Private Shared Function Outline(ByVal inType As String, ByVal inX1 As Integer, ByVal inX2 As Integer) As String
+        Return String.Join(vbLf, "<SDSlabOutline>", "<SectionType>" & inType & "</SectionType>", "<Thickness>24</Thickness>", "<MidPlane>",
+                           $"<Pt>{inX1},0</Pt>", $"<Pt>{inX2},0</Pt>", $"<Pt>{inX2},360</Pt>", $"<Pt>{inX1},360</Pt>", "</MidPlane>", "</SDSlabOutline>", "")
+    End Function
+    Private Shared Function SteelColumn(ByVal inY As Integer, ByVal inDepth As Integer) As String
+        Return String.Join(vbLf, "<EDColumnHRS>", "<StoryID>2</StoryID>", $"<Pt1>720,{inY},0</Pt1>", $"<Pt2>720,{inY},144</Pt2>", "<EDFrameXS>",
+                           "<IDName>W" & inDepth & "</IDName>", "<ShapeID>Isection</ShapeID>", $"<Depth>{inDepth}</Depth>", "<TopB>8</TopB>", "</EDFrameXS>", "</EDColumnHRS>", "")
+    End Function
+
     ' One cover sheet first, then the notes pages in the notes slot, and no blank sheet or
     ' placeholder view anywhere.
     <Fact>
@@ -59,6 +69,17 @@ Public Class DrawingSetTests
         Dim W As List(Of cGrView2D) = Views(D, "Wall Stack Reinforcement")
         Assert.Equal({"Elevation", "Section"}, W.Select(Function(v) v.ViewType.ToString))
         Assert.Equal(288 / W(0).View2D.ScaleY, W(0).ProjectedBounds.Height, 6)
+    End Sub
+
+    ' The two wall groups of the ETABS sample and three steel column stacks of different sections
+    ' each get a mark of their own.
+    <Fact>
+    Public Sub EveryWallGroupAndSteelColumnStackKeepsItsOwnMark()
+        Dim D As List(Of cDrawing) = Run("ETABS.csx", Function(t) t.Replace("</ETABSDetailingModel>",
+                                         "<EDColumnsHRS>" & vbLf & SteelColumn(0, 10) & SteelColumn(120, 12) & SteelColumn(240, 14) & "</EDColumnsHRS>" & vbLf & "</ETABSDetailingModel>"))
+        Assert.Equal({"W-1:Plan", "W-2:Plan"}, Views(D, "Wall Group Reinforcement").Select(Function(v) v.Caption))
+        Dim S As cDetailedObjects = cAppDet.DetModel(DetModelTypes.ColumnsHRS).DetObjects
+        Assert.Equal({"SC-1", "SC-2", "SC-3"}, Enumerable.Range(0, S.Count).Select(Function(i) S.Item(i).Caption))
     End Sub
 
 End Class
