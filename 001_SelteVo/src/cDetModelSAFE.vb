@@ -174,7 +174,13 @@ Public Class cDetModelSAFE
         Next
         Dim R As New sSDSlabObject
         R.Slabs = inOLs
-        R.Openings = mySDModel.Openings
+        ' An opening belongs to the slab or mat whose outline holds it.
+        R.Openings = New sSDOpeningOutlines(0)
+        For I As Integer = 1 To mySDModel.Openings.Count
+            For J As Integer = 1 To inOLs.Count
+                If inOLs(J).MidPlane.CheckPointInside(mySDModel.Openings(I).MidPlane.Centroid) Then R.Openings.Add(mySDModel.Openings(I)) : Exit For
+            Next
+        Next
         R.Waffles = mySDModel.Waffles
         R.Columns = mySDModel.GetColumns(B)
         R.Walls = mySDModel.GetWalls(B)

@@ -82,4 +82,21 @@ Public Class DrawingSetTests
         Assert.Equal({"SC-1", "SC-2", "SC-3"}, Enumerable.Range(0, S.Count).Select(Function(i) S.Item(i).Caption))
     End Sub
 
+    ' A mat beside the slab: the slab's opening changes the slab plan, and the mat plan is the same
+    ' with or without it.
+    <Fact>
+    Public Sub MatPlanHoldsNoneOfTheSlabsOpenings()
+        Dim Plans = Function(inOpening As Boolean) As List(Of cGrView2D)
+                        Dim D As List(Of cDrawing) = Run("SAFE.csx", Function(t)
+                                                                          t = t.Replace("</SDSlabOutlines>", Outline("Mat", 600, 1080) & "</SDSlabOutlines>")
+                                                                          Return If(inOpening, t, Regex.Replace(t, "<SDSlabOpenings>.*</SDSlabOpenings>", "", RegexOptions.Singleline))
+                                                                      End Function)
+                        Return {"Slab Rebar Plan - Top Bars", "Mat Rebar Plan - Top Bars"}.Select(Function(c) Views(D, c).Single()).ToList()
+                    End Function
+        Dim Size = Function(V As cGrView2D) {V.View2D.Lines.Count + V.View2D.Plines.Count + V.View2D.RebarCalls.Count, V.ProjectedBounds.Width}
+        Dim A As List(Of cGrView2D) = Plans(True), B As List(Of cGrView2D) = Plans(False)
+        Assert.NotEqual(Size(B(0)), Size(A(0)))
+        Assert.Equal(Size(B(1)), Size(A(1)))
+    End Sub
+
 End Class
