@@ -1,0 +1,102 @@
+Imports System.Text.RegularExpressions
+Imports SelteVo
+Imports SelteVo.Globals
+
+' The drawing set of a new detailing run (GenerateRebars, DefineDefaultViews, GenerateDefaultDrawings)
+' on copies of the sample models (001_SelteVo/samples), edited where a test needs more members.
+Public Class DrawingSetTests
+
+    Private Shared ReadOnly SampleDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_SelteVo", "samples"))
+
+    ' Starts a session on a copy of the sample with inEdit applied to its text, as Main does, runs a
+    ' new detailing and returns the drawings.
+    Private Shared Function Run(ByVal inName As String, Optional ByVal inEdit As Func(Of String, String) = Nothing) As List(Of cDrawing)
+        Dim F As String = Path.Combine(Path.GetTempPath(), "sv_set_" & Guid.NewGuid().ToString("N") & ".csx")
+        Dim T As String = File.ReadAllText(Path.Combine(SampleDir, inName))
+        File.WriteAllText(F, If(inEdit Is Nothing, T, inEdit(T)))
+        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
+        Dim x As New cXMLFile(F, OpenMode.Input)
+        Dim act As New sDetAppActivation(0)
+        act.ReadFromXML(x, "/ZENLELIXDetAppActivation")
+        x.CloseFile()
+        act.GetFileNameModel = F
+        cAppDet.DetActivation = act
+        cAppDet.Detailer = If(act.ProgName = "ETABS", CType(New cDetailerETABS, cDetailer), New cDetailerSAFE)
+        cAppDet.Detailer.InitializeViewProperties()
+        cAppDet.DetActivation.InitialzePreferences()
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
+        cAppDet.Detailer.StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
+        File.Delete(F)
+        Return Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i)).ToList()
+    End Function
+
+    Private Shared Function Views(ByVal inDrgs As List(Of cDrawing), ByVal inCaption As String) As List(Of cGrView2D)
+        Return inDrgs.Single(Function(d) d.Caption = inCaption).GrViews.Cast(Of cGrView2D).ToList()
+    End Function
+
+    ' Model text, one tag a line: a slab outline (SAFE) and a steel column of story 2 (ETABS).
+    Private Shared Function Outline(ByVal inType As String, ByVal inX1 As Integer, ByVal inX2 As Integer) As String
+        Return String.Join(vbLf, "<SDSlabOutline>", "<SectionType>" & inType & "</SectionType>", "<Thickness>24</Thickness>", "<MidPlane>",
+                           $"<Pt>{inX1},0</Pt>", $"<Pt>{inX2},0</Pt>", $"<Pt>{inX2},360</Pt>", $"<Pt>{inX1},360</Pt>", "</MidPlane>", "</SDSlabOutline>", "")
+    End Function
+    Private Shared Function SteelColumn(ByVal inY As Integer, ByVal inDepth As Integer) As String
+        Return String.Join(vbLf, "<EDColumnHRS>", "<StoryID>2</StoryID>", $"<Pt1>720,{inY},0</Pt1>", $"<Pt2>720,{inY},144</Pt2>", "<EDFrameXS>",
+                           "<IDName>W" & inDepth & "</IDName>", "<ShapeID>Isection</ShapeID>", $"<Depth>{inDepth}</Depth>", "<TopB>8</TopB>", "</EDFrameXS>", "</EDColumnHRS>", "")
+    End Function
+
+    ' One cover sheet first, then the notes pages in the notes slot, and no blank sheet or
+    ' placeholder view anywhere.
+    <Fact>
+    Public Sub CoverSheetAndNotesPagesTakeTheirSlots()
+        Dim D As List(Of cDrawing) = Run("SAFE.csx")
+        Dim Caps As List(Of String) = D.Select(Function(x) x.Caption).ToList()
+        Dim N As Integer = Caps.Where(Function(c) c.StartsWith("General Notes")).Count()
+        Assert.Equal("Cover Sheet", Caps(0))
+        Assert.All(Caps.Skip(1).Take(N), Sub(c) Assert.StartsWith("General Notes", c))
+        Assert.Equal("List of Drawings", D(1).GrViews(0).Caption)
+        Assert.Equal("Slab Framing Plan", Caps(N + 1))
+        Assert.All(D, Sub(x) Assert.True(x.GrViews.Count > 0 AndAlso x.GrViews.Cast(Of cGrView2D).All(Function(v) v.Caption <> "Temp"), x.Caption))
+    End Sub
+
+    ' SAFE: the tendon layout plan draws both tendons and the beams get their framing plan. ETABS: the
+    ' wall stack's drawing holds its elevation over both stories (2 x 144 in) and its section.
+    <Fact>
+    Public Sub EachListedDrawingIsMadeForTheMembersOfTheModel()
+        Dim D As List(Of cDrawing) = Run("SAFE.csx")
+        Assert.Equal(2, Views(D, "Tendon Layout Plan").Single().View2D.Plines.Count)
+        Assert.Single(Views(D, "Beam Framing Plans"))
+        D = Run("ETABS.csx")
+        Dim W As List(Of cGrView2D) = Views(D, "Wall Stack Reinforcement")
+        Assert.Equal({"Elevation", "Section"}, W.Select(Function(v) v.ViewType.ToString))
+        Assert.Equal(288 / W(0).View2D.ScaleY, W(0).ProjectedBounds.Height, 6)
+    End Sub
+
+    ' The two wall groups of the ETABS sample and three steel column stacks of different sections
+    ' each get a mark of their own.
+    <Fact>
+    Public Sub EveryWallGroupAndSteelColumnStackKeepsItsOwnMark()
+        Dim D As List(Of cDrawing) = Run("ETABS.csx", Function(t) t.Replace("</ETABSDetailingModel>",
+                                         "<EDColumnsHRS>" & vbLf & SteelColumn(0, 10) & SteelColumn(120, 12) & SteelColumn(240, 14) & "</EDColumnsHRS>" & vbLf & "</ETABSDetailingModel>"))
+        Assert.Equal({"W-1:Plan", "W-2:Plan"}, Views(D, "Wall Group Reinforcement").Select(Function(v) v.Caption))
+        Dim S As cDetailedObjects = cAppDet.DetModel(DetModelTypes.ColumnsHRS).DetObjects
+        Assert.Equal({"SC-1", "SC-2", "SC-3"}, Enumerable.Range(0, S.Count).Select(Function(i) S.Item(i).Caption))
+    End Sub
+
+    ' A mat beside the slab: the slab's opening changes the slab plan, and the mat plan is the same
+    ' with or without it.
+    <Fact>
+    Public Sub MatPlanHoldsNoneOfTheSlabsOpenings()
+        Dim Plans = Function(inOpening As Boolean) As List(Of cGrView2D)
+                        Dim D As List(Of cDrawing) = Run("SAFE.csx", Function(t)
+                                                                          t = t.Replace("</SDSlabOutlines>", Outline("Mat", 600, 1080) & "</SDSlabOutlines>")
+                                                                          Return If(inOpening, t, Regex.Replace(t, "<SDSlabOpenings>.*</SDSlabOpenings>", "", RegexOptions.Singleline))
+                                                                      End Function)
+                        Return {"Slab Rebar Plan - Top Bars", "Mat Rebar Plan - Top Bars"}.Select(Function(c) Views(D, c).Single()).ToList()
+                    End Function
+        Dim Size = Function(V As cGrView2D) {V.View2D.Lines.Count + V.View2D.Plines.Count + V.View2D.RebarCalls.Count, V.ProjectedBounds.Width}
+        Dim A As List(Of cGrView2D) = Plans(True), B As List(Of cGrView2D) = Plans(False)
+        Assert.NotEqual(Size(B(0)), Size(A(0)))
+        Assert.Equal(Size(B(1)), Size(A(1)))
+    End Sub
+
+End Class
