@@ -89,13 +89,16 @@ Namespace Globals
         End Function
 
         ''' <summary>
-        ''' Puts the current culture's decimal separator in place of either "." or ",".
+        ''' Puts the current culture's decimal separator in place of either "." or "," in a number;
+        ''' other text (e.g. "A,B,C") comes back unchanged.
         ''' </summary>
         Public Shared Function CorrectForRegionalDecimal(ByVal inVal As String) As String
             If inVal Is Nothing Then Return inVal
             Dim sep As String = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
-            If sep = "," Then Return inVal.Replace(".", ",")
-            Return inVal.Replace(",", ".")
+            Dim mOut As String = If(sep = ",", inVal.Replace(".", ","), inVal.Replace(",", "."))
+            Dim d As Double
+            If Double.TryParse(mOut, NumberStyles.Float, CultureInfo.CurrentCulture, d) Then Return mOut
+            Return inVal
         End Function
 
         Public Shared Function StringToNumber(ByVal inVal As String) As Double

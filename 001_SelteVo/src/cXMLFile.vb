@@ -292,7 +292,7 @@ Public Class cXMLFile
                 Dim tstr2 As String
                 For m = 1 To i
                     j = InStr(S2(m), cApp.Quotes, CompareMethod.Text)
-                    k = InStr(j + 1, S2(m), cApp.Quotes, CompareMethod.Text)
+                    k = InStrRev(S2(m), cApp.Quotes, -1, CompareMethod.Text)
                     tstr2 = CStr(Mid(S2(m), j + 1, k - j - 1))
                     S3(m) = tstr2
                 Next

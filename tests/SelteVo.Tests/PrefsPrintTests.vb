@@ -1,0 +1,75 @@
+Imports System.Drawing
+Imports System.Drawing.Printing
+Imports System.Windows.Forms
+Imports SelteVo
+Imports SelteVo.Globals
+
+' The main window's model tree, the Print View dialog, the preferences kept in a saved project and
+' the drawing scales each standard/unit pair gets.
+Public Class PrefsPrintTests
+
+    ' The SAFE sample (inEdit applied to its text) detailed as StartApplication runs it.
+    Private Shared Sub SafeSession(Optional ByVal inEdit As Func(Of String, String) = Nothing)
+        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until Directory.Exists(Path.Combine(d.FullName, "001_SelteVo", "samples"))
+            d = d.Parent
+        Loop
+        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_pp_" & Guid.NewGuid().ToString("N") & ".csx")
+        Dim txt As String = File.ReadAllText(Path.Combine(d.FullName, "001_SelteVo", "samples", "SAFE.csx"))
+        File.WriteAllText(f, If(inEdit Is Nothing, txt, inEdit(txt)))
+        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
+        cApp.ForRelease = False
+        cAppDet.Drawings.Clear()
+        Dim x As New cXMLFile(f, OpenMode.Input)
+        cAppDet.DetActivation = New sDetAppActivation(0)
+        cAppDet.DetActivation.ReadFromXML(x, "/ZENLELIXDetAppActivation")
+        x.CloseFile()
+        cAppDet.DetActivation.GetFileNameModel = f
+        cAppDet.Detailer = New cDetailerSAFE
+        cAppDet.Detailer.InitializeViewProperties()
+        cAppDet.DetActivation.InitialzePreferences()
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
+        cAppDet.Detailer.StartDetailingProcess()
+    End Sub
+
+    Private Shared Function Captions() As List(Of String)
+        Return Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i).Caption).ToList()
+    End Function
+
+    Private Shared Function GetControls(ByVal inC As Control) As IEnumerable(Of Control)
+        Return inC.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(GetControls(c)))
+    End Function
+
+    Private Shared Function AllNodes(ByVal inNodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return inNodes.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
+    End Function
+
+    ' Dark pixels of a printed page below its header band.
+    Private Shared Function Ink(ByVal inPage As Image) As HashSet(Of Integer)
+        Dim b As New Bitmap(inPage)
+        Dim R As New HashSet(Of Integer)
+        For y As Integer = b.Height \ 8 To b.Height - 1
+            For x As Integer = 0 To b.Width - 1
+                If b.GetPixel(x, y).GetBrightness < 0.5 Then R.Add(y * b.Width + x)
+            Next
+        Next
+        Return R
+    End Function
+
+    ' Texts with commas and a quote as the inch symbol come back from a saved project unchanged.
+    <Fact>
+    Public Sub PreferencesComeBackFromASavedProjectUnchanged()
+        SafeSession()
+        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_pp_" & Guid.NewGuid().ToString("N") & ".xml")
+        Using w As New fDetMain
+            Assert.Equal(FunctionResponse.OK, w.SaveDetailing(f))
+            Assert.Equal(FunctionResponse.OK, w.OpenDetailing(f))
+        End Using
+        With cAppDet.PrefSets
+            Assert.Equal("MK-01, MK02...", .GetPrefValUnitMain(DetDimensionUnitMain.RebarMarkType))
+            Assert.Equal(", (Comma)", .GetPrefValUnitMain(DetDimensionUnitMain.BarMarkNumbSep))
+            Assert.Equal("A,B,C", .GetDetPrefVal(DetPrefOptsMainSlab.SectionNoFormat))
+            Assert.Equal("""", .Gen.GetMainPreference(DetPrefOptsMain.DetDimUnitFormatCombined)("InSymbol"))
+        End With
+    End Sub
+End Class
