@@ -44,6 +44,8 @@ Public Class cDetailingPrefSets
     ''' </summary>
     Public Function InitializeFromSystemFiles(ByVal inAct As sDetAppActivation) As FunctionResponse
         InitializeMembPrefFromSystemFiles(inAct.DetStandards)
+        ' The standard's file names its scales from one list; the units pick the active list.
+        myDetPrefSet.UpdateForDrawingScalesChange()
         InitializeGenPrefFromSystemFiles()
 
         SetPrefValUnitMain(DetDimensionUnitMain.DetStandard, cAppDet.DetActivation.DetStandards)

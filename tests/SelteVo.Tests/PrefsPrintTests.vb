@@ -72,4 +72,14 @@ Public Class PrefsPrintTests
             Assert.Equal("""", .Gen.GetMainPreference(DetPrefOptsMain.DetDimUnitFormatCombined)("InSymbol"))
         End With
     End Sub
+
+    ' An ACI model in kN-m gets the metric list; the standard's imperial scale names map onto it.
+    <Fact>
+    Public Sub ImperialStandardInMetricUnitsDrawsItsPlansAtAMetricScale()
+        SafeSession(Function(t) t.Replace("<DataBaseUnits>3<", "<DataBaseUnits>6<").Replace("<PresentUnits>3<", "<PresentUnits>6<"))
+        Dim plan As cGrView2D = cAppDet.Drawings(Captions().IndexOf("Slab Rebar Plan - Top Bars")).GrViews(0)
+        Assert.Equal(100, plan.ScaleFactor)
+        Assert.False(Double.IsNaN(plan.GetBounds.MinX))
+        Assert.Contains("Slab Sections", Captions())
+    End Sub
 End Class
