@@ -194,7 +194,7 @@ Public Class fCDFilePrintView
                 idefault = idefault + 1
                 myPapSources(idefault) = myPs.PaperSources(cntr)
             Next
-            cboPaperSource.SelectedIndex = 0
+            If cboPaperSource.Items.Count > 0 Then cboPaperSource.SelectedIndex = 0
         Catch e1 As Exception
 
         End Try
@@ -569,6 +569,14 @@ Public Class fCDFilePrintView
 
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' The print document is shared, so a closed dialog's printer lets go of it and does not
+    ''' print its page again with the next dialog's.
+    ''' </summary>
+    Private Sub fCDFilePrintView_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        If myViewPrinter IsNot Nothing Then myViewPrinter.PrinterDocument = Nothing
     End Sub
 
     Private Sub btnDone_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnDone.Click

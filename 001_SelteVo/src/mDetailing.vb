@@ -319,6 +319,7 @@ Public Structure sDetAppActivation
         cApp.RebarSet.ChangeRebarSet(RebarSet)
         'Now Initialize the Standards for Detailing.
         cAppDet.DrgScales.InitializeForUnits(Me.DataBaseUnits)
+        cAppDet.PrefMain.Drg.Setup.DrgScalesID = cAppDet.DrgScales.ScalesID
         cAppDet.DrgSizes.InitializeForUnits(Me.DataBaseUnits)
         cAppDet.PrefSets = New cDetailingPrefSets
         ' The preference sets are built from this structure and only then copied into PrefMain.

@@ -9,7 +9,7 @@ Public Structure sDODrawingSetup
     Public LogoFile As String
     Public DrgSizesID As Integer        ' family in cAppDet.DrgSizes, 1-based
     Public DrgSizeID As Integer         ' sheet size in that family, 1-based
-    Public DrgScalesID As Integer       ' default scale in the current scale list, 1-based
+    Public DrgScalesID As Integer       ' scale list in cAppDet.DrgScales (its ScalesID), 1-based
     Public MarginLeft As Double
     Public MarginRight As Double
     Public MarginTop As Double
@@ -24,7 +24,7 @@ Public Structure sDODrawingSetup
     Public Sub New(ByVal inDef As Double)
         LogoFile = ""
         DrgSizesID = 3 : DrgSizeID = 4      ' ANSI D, 22 x 34 in
-        DrgScalesID = 8                     ' 1"=4'-0" or 1:50
+        DrgScalesID = 1                     ' Engineering, until the units pick the list
         MarginLeft = 1.0 : MarginRight = 0.5 : MarginTop = 0.5 : MarginBottom = 0.5
         TitleBlockWidth = 4.0
         BasicTextH = 0.1 : BasicSymbH = 0.25 : BasicLineTh = 0.01
@@ -67,12 +67,12 @@ Public Structure sDODrawingSetup
 
 #Region "Model-unit sizes"
     ''' <summary>
-    ''' Model units per inch of paper at inScale (0 takes the default scale DrgScalesID).
+    ''' Model units per inch of paper at inScale (0 takes the default scale, 1"=4'-0" or 1:50).
     ''' </summary>
     Private Function ModelPerPaperInch(ByVal inScale As Double) As Double
         If inScale <= 0 Then
             inScale = 1
-            If cAppDet.DrgScales.Items IsNot Nothing Then inScale = cAppDet.DrgScales.GetFactor(DrgScalesID)
+            If cAppDet.DrgScales.Items IsNot Nothing Then inScale = cAppDet.DrgScales.GetFactor(8)
         End If
         Return inScale * If(cApp.WorkUnits Is Nothing, 1.0, cApp.WorkUnits.InchToModel())
     End Function

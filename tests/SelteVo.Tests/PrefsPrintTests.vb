@@ -56,6 +56,45 @@ Public Class PrefsPrintTests
         Return R
     End Function
 
+    ' The dialog offers the scales of the active list at the view's own; each Print puts only its
+    ' own view on the page (the print document is shared by every dialog).
+    <Fact>
+    Public Sub PrintViewPrintsTheViewFittedAndAtItsScale()
+        SafeSession()
+        Dim pc As New PreviewPrintController
+        cApp.PrintDocView.PrintController = pc
+        Dim scales As New List(Of String), pages As New List(Of Image)
+        Try
+            Using w As New fDetMain
+                Dim list As ListBox = GetControls(w).OfType(Of ListBox)().First()
+                For Each cap As String In {"Beam Rebar", "Slab Sections"}
+                    list.SelectedIndex = Captions().IndexOf(cap)
+                    Dim seen As Boolean = False
+                    Dim h As EventHandler = Sub(s, e)
+                                                Dim d As fCDFilePrintView = Application.OpenForms.OfType(Of fCDFilePrintView)().FirstOrDefault()
+                                                If seen OrElse d Is Nothing OrElse Not d.Visible Then Return
+                                                seen = True
+                                                scales.Add(d.cboScale.Text)
+                                                d.optUseScale.Checked = (cap = "Slab Sections")
+                                                d.btnStartPrinting.PerformClick()
+                                                pages.AddRange(pc.GetPreviewPageInfo().Select(Function(p) New Bitmap(p.Image)))
+                                                d.Close()
+                                            End Sub
+                    AddHandler Application.Idle, h
+                    w.PrintView()
+                    RemoveHandler Application.Idle, h
+                Next
+            End Using
+        Finally
+            cApp.PrintDocView.PrintController = New StandardPrintController
+        End Try
+        Assert.Equal({"1''=4'-0''", "1''=2'-0''"}, scales)
+        Assert.Equal(2, pages.Count)
+        Dim beam As HashSet(Of Integer) = Ink(pages(0)), sect As HashSet(Of Integer) = Ink(pages(1))
+        Assert.True(beam.Count > 500 And sect.Count > 500)
+        Assert.True(beam.Intersect(sect).Count < beam.Count / 2)
+    End Sub
+
     ' Texts with commas and a quote as the inch symbol come back from a saved project unchanged.
     <Fact>
     Public Sub PreferencesComeBackFromASavedProjectUnchanged()
