@@ -114,6 +114,34 @@ Public Class fDetMain
         ShowDrawing(myList.SelectedIndex)
     End Sub
 
+    ''' <summary>
+    ''' A view node (its Tag is the base view) shows the drawing that holds the view's copy, zoomed
+    ''' to it, and makes that copy the current view.
+    ''' </summary>
+    Private Sub myTree_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles myTree.AfterSelect
+        Dim zBV As cDetBaseView = TryCast(e.Node.Tag, cDetBaseView)
+        If zBV Is Nothing Then Return
+        For I As Integer = 0 To cAppDet.Drawings.Count - 1
+            For Each zView As cGrView2D In cAppDet.Drawings(I).GrViews
+                If zView.BaseViewID = zBV.IDName Then
+                    myList.SelectedIndex = I
+                    myView = zView
+                    myViewer.ZoomToBounds(zView.GetBounds)
+                    myViewer.RefreshDisplay()
+                    Return
+                End If
+            Next
+        Next
+        ' A view on no drawing is shown by itself (made first when it never was).
+        If zBV.DetailedObject Is Nothing Then Return
+        myList.SelectedIndex = -1
+        myView = zBV.DetailedObject.GetNewViewCopy(zBV.IDName, zBV.Caption)
+        If myView Is Nothing Then Return
+        myViewer.GraphicModel = New cGraphicModel
+        myViewer.GraphicModel.GrObjects.Add(myView, "")
+        myViewer.ResetView()
+    End Sub
+
     Private Sub myPic_Resize(sender As Object, e As EventArgs) Handles myPic.Resize
         If myViewer IsNot Nothing AndAlso myPic.Width > 0 AndAlso myPic.Height > 0 Then myViewer.ResetView()
     End Sub

@@ -56,6 +56,26 @@ Public Class PrefsPrintTests
         Return R
     End Function
 
+    ' A view node of the tree shows the drawing holding the view, with that view current; a view
+    ' on no drawing is shown by itself.
+    <Fact>
+    Public Sub SelectingAViewNodeShowsThatView()
+        SafeSession()
+        Using w As New fDetMain
+            w.Show()
+            Dim tree As TreeView = GetControls(w).OfType(Of TreeView)().First()
+            Dim elev As TreeNode = AllNodes(tree.Nodes).First(Function(n) n.Text = "B-1:Elevation")
+            tree.SelectedNode = elev
+            Assert.Equal("Beam Rebar", w.CurrentDrawing.Caption)
+            Assert.Equal(CType(elev.Tag, cDetBaseView).IDName, w.CurrentView.BaseViewID)
+            Dim sched As TreeNode = AllNodes(tree.Nodes).First(Function(n) n.Text = "Rebar Schedule")
+            tree.SelectedNode = sched
+            Assert.Null(w.CurrentDrawing)
+            Assert.Equal(CType(sched.Tag, cDetBaseView).IDName, w.CurrentView.BaseViewID)
+            Assert.True(w.CurrentView.View2D.CheckOnlyHasTables)
+        End Using
+    End Sub
+
     ' The dialog offers the scales of the active list at the view's own; each Print puts only its
     ' own view on the page (the print document is shared by every dialog).
     <Fact>
