@@ -1,0 +1,144 @@
+Imports System.Drawing
+Imports System.Drawing.Printing
+Imports System.Windows.Forms
+Imports SelteVo
+Imports SelteVo.Globals
+
+' The main window's model tree, the Print View dialog, the preferences kept in a saved project and
+' the drawing scales each standard/unit pair gets.
+Public Class PrefsPrintTests
+
+    ' The SAFE sample (inEdit applied to its text) detailed as StartApplication runs it.
+    Private Shared Sub SafeSession(Optional ByVal inEdit As Func(Of String, String) = Nothing)
+        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until Directory.Exists(Path.Combine(d.FullName, "001_SelteVo", "samples"))
+            d = d.Parent
+        Loop
+        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_pp_" & Guid.NewGuid().ToString("N") & ".csx")
+        Dim txt As String = File.ReadAllText(Path.Combine(d.FullName, "001_SelteVo", "samples", "SAFE.csx"))
+        File.WriteAllText(f, If(inEdit Is Nothing, txt, inEdit(txt)))
+        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
+        cApp.ForRelease = False
+        cAppDet.Drawings.Clear()
+        Dim x As New cXMLFile(f, OpenMode.Input)
+        cAppDet.DetActivation = New sDetAppActivation(0)
+        cAppDet.DetActivation.ReadFromXML(x, "/ZENLELIXDetAppActivation")
+        x.CloseFile()
+        cAppDet.DetActivation.GetFileNameModel = f
+        cAppDet.Detailer = New cDetailerSAFE
+        cAppDet.Detailer.InitializeViewProperties()
+        cAppDet.DetActivation.InitialzePreferences()
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
+        cAppDet.Detailer.StartDetailingProcess()
+    End Sub
+
+    Private Shared Function Captions() As List(Of String)
+        Return Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i).Caption).ToList()
+    End Function
+
+    Private Shared Function GetControls(ByVal inC As Control) As IEnumerable(Of Control)
+        Return inC.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(GetControls(c)))
+    End Function
+
+    Private Shared Function AllNodes(ByVal inNodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return inNodes.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
+    End Function
+
+    ' Dark pixels of a printed page below its header band.
+    Private Shared Function Ink(ByVal inPage As Image) As HashSet(Of Integer)
+        Dim b As New Bitmap(inPage)
+        Dim R As New HashSet(Of Integer)
+        For y As Integer = b.Height \ 8 To b.Height - 1
+            For x As Integer = 0 To b.Width - 1
+                If b.GetPixel(x, y).GetBrightness < 0.5 Then R.Add(y * b.Width + x)
+            Next
+        Next
+        Return R
+    End Function
+
+    ' A view node of the tree shows the drawing holding the view, with that view current; a view
+    ' on no drawing is shown by itself.
+    <Fact>
+    Public Sub SelectingAViewNodeShowsThatView()
+        SafeSession()
+        Using w As New fDetMain
+            w.Show()
+            Dim tree As TreeView = GetControls(w).OfType(Of TreeView)().First()
+            Dim elev As TreeNode = AllNodes(tree.Nodes).First(Function(n) n.Text = "B-1:Elevation")
+            tree.SelectedNode = elev
+            Assert.Equal("Beam Rebar", w.CurrentDrawing.Caption)
+            Assert.Equal(CType(elev.Tag, cDetBaseView).IDName, w.CurrentView.BaseViewID)
+            Dim sched As TreeNode = AllNodes(tree.Nodes).First(Function(n) n.Text = "Rebar Schedule")
+            tree.SelectedNode = sched
+            Assert.Null(w.CurrentDrawing)
+            Assert.Equal(CType(sched.Tag, cDetBaseView).IDName, w.CurrentView.BaseViewID)
+            Assert.True(w.CurrentView.View2D.CheckOnlyHasTables)
+        End Using
+    End Sub
+
+    ' The dialog offers the scales of the active list at the view's own; each Print puts only its
+    ' own view on the page (the print document is shared by every dialog).
+    <Fact>
+    Public Sub PrintViewPrintsTheViewFittedAndAtItsScale()
+        SafeSession()
+        Dim pc As New PreviewPrintController
+        cApp.PrintDocView.PrintController = pc
+        Dim scales As New List(Of String), pages As New List(Of Image)
+        Try
+            Using w As New fDetMain
+                Dim list As ListBox = GetControls(w).OfType(Of ListBox)().First()
+                For Each cap As String In {"Beam Rebar", "Slab Sections"}
+                    list.SelectedIndex = Captions().IndexOf(cap)
+                    Dim seen As Boolean = False
+                    Dim h As EventHandler = Sub(s, e)
+                                                Dim d As fCDFilePrintView = Application.OpenForms.OfType(Of fCDFilePrintView)().FirstOrDefault()
+                                                If seen OrElse d Is Nothing OrElse Not d.Visible Then Return
+                                                seen = True
+                                                scales.Add(d.cboScale.Text)
+                                                d.optUseScale.Checked = (cap = "Slab Sections")
+                                                d.btnStartPrinting.PerformClick()
+                                                pages.AddRange(pc.GetPreviewPageInfo().Select(Function(p) New Bitmap(p.Image)))
+                                                d.Close()
+                                            End Sub
+                    AddHandler Application.Idle, h
+                    w.PrintView()
+                    RemoveHandler Application.Idle, h
+                Next
+            End Using
+        Finally
+            cApp.PrintDocView.PrintController = New StandardPrintController
+        End Try
+        Assert.Equal({"1''=4'-0''", "1''=2'-0''"}, scales)
+        Assert.Equal(2, pages.Count)
+        Dim beam As HashSet(Of Integer) = Ink(pages(0)), sect As HashSet(Of Integer) = Ink(pages(1))
+        Assert.True(beam.Count > 500 And sect.Count > 500)
+        Assert.True(beam.Intersect(sect).Count < beam.Count / 2)
+    End Sub
+
+    ' Texts with commas and a quote as the inch symbol come back from a saved project unchanged.
+    <Fact>
+    Public Sub PreferencesComeBackFromASavedProjectUnchanged()
+        SafeSession()
+        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_pp_" & Guid.NewGuid().ToString("N") & ".xml")
+        Using w As New fDetMain
+            Assert.Equal(FunctionResponse.OK, w.SaveDetailing(f))
+            Assert.Equal(FunctionResponse.OK, w.OpenDetailing(f))
+        End Using
+        With cAppDet.PrefSets
+            Assert.Equal("MK-01, MK02...", .GetPrefValUnitMain(DetDimensionUnitMain.RebarMarkType))
+            Assert.Equal(", (Comma)", .GetPrefValUnitMain(DetDimensionUnitMain.BarMarkNumbSep))
+            Assert.Equal("A,B,C", .GetDetPrefVal(DetPrefOptsMainSlab.SectionNoFormat))
+            Assert.Equal("""", .Gen.GetMainPreference(DetPrefOptsMain.DetDimUnitFormatCombined)("InSymbol"))
+        End With
+    End Sub
+
+    ' An ACI model in kN-m gets the metric list; the standard's imperial scale names map onto it.
+    <Fact>
+    Public Sub ImperialStandardInMetricUnitsDrawsItsPlansAtAMetricScale()
+        SafeSession(Function(t) t.Replace("<DataBaseUnits>3<", "<DataBaseUnits>6<").Replace("<PresentUnits>3<", "<PresentUnits>6<"))
+        Dim plan As cGrView2D = cAppDet.Drawings(Captions().IndexOf("Slab Rebar Plan - Top Bars")).GrViews(0)
+        Assert.Equal(100, plan.ScaleFactor)
+        Assert.False(Double.IsNaN(plan.GetBounds.MinX))
+        Assert.Contains("Slab Sections", Captions())
+    End Sub
+End Class
