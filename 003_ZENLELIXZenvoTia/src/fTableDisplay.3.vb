@@ -230,7 +230,10 @@ PostUnits:
             e.Cancel = True
             datGrid.CancelEdit()
 
-        ElseIf Not ValidatedValue Is Nothing Then
+        ElseIf Not ValidatedValue Is Nothing OrElse TypeOf e.FormattedValue Is Double Then
+            ' Mono's grid raises no CellParsing: it hands here the number it parsed itself, which
+            ' takes the same conversion. On .NET the value here is text and CellParsing converts it.
+            If ValidatedValue Is Nothing Then ValidatedValue = e.FormattedValue
             e.Cancel = True
             datGrid.CancelEdit()
 

@@ -827,10 +827,12 @@ Public MustInherit Class fTableList
             ' e.Cancel keeps focus in the cell and CancelEdit restores its previous value.
             e.Cancel = True
             Me.DataGridView1.CancelEdit()
-        ElseIf calculatedValue IsNot Nothing Then
+        ElseIf calculatedValue IsNot Nothing OrElse TypeOf e.FormattedValue Is Double Then
             ' A value produced by the calculator replaces what was typed: the edit is cancelled,
             ' the number goes through the same conversion as typed text, and it is written
-            ' straight to the cell.
+            ' straight to the cell. So does the number Mono's grid parsed itself (it raises no
+            ' CellParsing); on .NET the value here is text and CellParsing converts it.
+            If calculatedValue Is Nothing Then calculatedValue = e.FormattedValue
             e.Cancel = True
             Me.DataGridView1.CancelEdit()
 

@@ -1,0 +1,176 @@
+Imports System.ComponentModel
+Imports System.Drawing
+Imports System.Drawing.Design
+Imports System.Windows.Forms
+Imports ZENLELIX.ZenvoTia
+
+''' <summary>A host program's column: a height in length units and an axial load in force units.</summary>
+Public Class cTestPier : Inherits cAssignSet
+    Private m_Height As Double
+    Private m_Load As Double
+
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+    Public Sub New(value As cTestPier)
+        MyBase.New(value)
+        m_Height = value.m_Height
+        m_Load = value.m_Load
+    End Sub
+
+    Public Overrides Function Clone() As cModelBase
+        Return New cTestPier(Me)
+    End Function
+
+    <Browsable(True)>
+    <cUnit(cDisplayUnit.eType.Length, cUnitAttribute.eCheckMin.CanNotBeLessThanOrEqualTo, 0.0)>
+    Public Property Height As Double
+        Get
+            Return m_Height
+        End Get
+        Set(value As Double)
+            m_Height = value
+        End Set
+    End Property
+
+    <Browsable(True)>
+    <cUnit(cDisplayUnit.eType.Force)>
+    Public Property Load As Double
+        Get
+            Return m_Load
+        End Get
+        Set(value As Double)
+            m_Load = value
+        End Set
+    End Property
+
+End Class
+
+''' <summary>The host's table of its columns.</summary>
+<DisplayName("Columns")>
+Public Class cPierTable : Inherits cTable
+    Public Sub New()
+        MyBase.New("AssignSets", False)
+        EditableType = eEditable.Always
+        SetColumns()
+    End Sub
+
+    Public Overrides Sub SetColumns()
+        AddColumn(Of cTestPier, String)("Name", Function(o) o.Name)
+        AddColumn(Of cTestPier, Double)("Height", Function(o) o.Height)
+        AddColumn(Of cTestPier, Double)("Load", Function(o) o.Load)
+    End Sub
+
+    Public Overrides Function CanBeFilledFrom(myObject As cModelBase) As Boolean
+        Return TypeOf myObject Is cTestPier
+    End Function
+
+    Public Overrides Function Clone() As cModelBase
+        Dim copy As New cPierTable()
+        copy.InitializeMeFrom(Me)
+        Return copy
+    End Function
+End Class
+
+''' <summary>
+''' Tables whose display units (ft, kip) differ from the database units (in, lb): four columns
+''' C1..C4 of 12, 10, 15 and 8 ft carrying 50, 125, 80 and 20 kip.
+''' </summary>
+<Collection("ZenvoTia core")>
+Public Class TableUnitsTests
+    Private Shared Function NewModel() As cObjectModel
+        Dim model = CoreFixture.NewModel()
+        Assert.Equal(cUnits.eLength.inch, model.DatabaseUnits.Length)
+        Assert.Equal(cUnits.eForce.lb, model.DatabaseUnits.Force)
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.ft
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.Force).Force = cUnits.eForce.kip
+        Return model
+    End Function
+
+    Private Shared Function Piers(model As cModel) As List(Of cTestPier)
+        If Not cObjectFactory.AssemblyList.Any(Function(t) t.Assembly Is GetType(cPierTable).Assembly) Then
+            cObjectFactory.InitializeAssemblyList({GetType(cPierTable)})
+        End If
+        Dim heights() As Double = {144, 120, 180, 96}
+        Dim loads() As Double = {50000, 125000, 80000, 20000}
+        Dim list As New List(Of cTestPier)
+        For i As Integer = 0 To 3
+            Dim pier As New cTestPier With {.Height = heights(i), .Load = loads(i)}
+            pier.Name = "C" & (i + 1)
+            model.AssignSets.Add(pier)
+            list.Add(pier)
+        Next
+        Return list
+    End Function
+
+    Private Shared Sub ShowPierTable(model As cModel, script As Action(Of fTableDisplay))
+        Dim tables As New cTableCollection With {.Container = model}
+        Using run = DialogScript.For(Of fTableDisplay)(script)
+            Dim group As cUndoGroup = Nothing
+            tables.DisplayTables(GetType(cPierTable), cUserTableItemCollection.eTableType.none,
+                                 Function()
+                                     If group Is Nothing Then group = model.StartNextUndo("Edit Tables")
+                                     Return group
+                                 End Function)
+            run.Check()
+        End Using
+    End Sub
+
+    Private Shared Sub TypeIntoCell(form As fTableDisplay, row As Integer, column As String, text As String)
+        DirectCast(form.Controls.Find("chkEdit", True)(0), CheckBox).Checked = True
+        Dim grid = TableUi.Grid(form)
+        grid.CurrentCell = grid.Rows(row).Cells(column)
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = text
+        grid.NotifyCurrentCellDirty(True)
+        grid.EndEdit()
+    End Sub
+
+    <Fact>
+    Public Sub TypedValuesAreStoredInDatabaseUnits()
+        Dim model = NewModel()
+        Dim piers = TableUnitsTests.Piers(model)
+        Dim shown As String = ""
+        ShowPierTable(model,
+            Sub(form)
+                shown = CStr(TableUi.Grid(form).Rows(0).Cells("Height").FormattedValue) & "/" & CStr(TableUi.Grid(form).Rows(0).Cells("Load").FormattedValue)
+                TypeIntoCell(form, 0, "Height", "12.5")
+                TypeIntoCell(form, 1, "Load", "95")
+                DirectCast(form.Controls.Find("cmdCommit", True)(0), Button).PerformClick()
+            End Sub)
+        Assert.Equal("12/50", shown)
+        Assert.Equal(150.0, piers(0).Height, 6)
+        Assert.Equal(95000.0, piers(1).Load, 6)
+        Assert.Equal(120.0, piers(1).Height, 6)
+    End Sub
+
+    ''' <summary>Clicks the tool-strip button of the given text (or name) on a form.</summary>
+    Private Shared Sub ClickTool(form As Form, text As String)
+        TableUi.AllControls(form).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).
+            First(Function(i) i.Name = text OrElse (i.Text IsNot Nothing AndAlso i.Text.Replace("&", "") = text)).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub ListEditorStoresTypedValuesInDatabaseUnits()
+        Dim model = NewModel()
+        Dim list As New fTableList.cItemList(False, False, True)
+        list.AddColumnInfo("Story", cDisplayUnit.eType.Text, "S0", GetType(String))
+        list.AddColumnInfo("Height", cDisplayUnit.eType.Length, 0.0, GetType(Double))
+        list.AddRow("S1", 144.0)
+        list.AddRow("S2", 120.0)
+        Using form As New fTestList(model) With {.ItemList = list}
+            form.Show()
+            Application.DoEvents()
+            Dim grid = form.DataGridView1
+            grid.CurrentCell = grid.Rows(1).Cells(1)
+            grid.BeginEdit(True)
+            grid.EditingControl.Text = "30"
+            grid.NotifyCurrentCellDirty(True)
+            grid.EndEdit()
+            ClickTool(form, "OK")
+        End Using
+        ' 30 ft = 360 in; the row left alone keeps its 144 in.
+        Assert.Equal({144.0, 360.0}, {CDbl(list.CellValues(1, 0)), CDbl(list.CellValues(1, 1))})
+    End Sub
+End Class
