@@ -1349,10 +1349,10 @@ Public MustInherit Class cTable
                 myDisplayUnit.LengthUnitSpecial = CurrentLengthUnitSpecial
             End If
 
-            ' The conversion factor is taken relative to mm, N and C. Dividing gives internal
-            ' units and multiplying gives display units. With a factor of 1000, "5" becomes
-            ' "0.005" going in and "5000" coming out.
-            myDisplayUnit.SetConversionFactor(cUnits.eLength.mm, cUnits.eForce.N, cUnits.eTemperature.C)
+            ' The conversion factor is taken relative to the model's database units, the units of
+            ' the table's data. Dividing gives internal units and multiplying gives display units.
+            ' With a factor of 1000, "5" becomes "0.005" going in and "5000" coming out.
+            myDisplayUnit.SetConversionFactor()
 
             If ConvertToNmmCUnits Then
                 Return CStr(MyFilterValue / myDisplayUnit.ConversionFactor)

@@ -132,7 +132,7 @@ Partial Public Class fTableDisplay
 
         m_PreviousTableName = cboTable.Text
         m_Table = CType(m_DataSet.Tables(cboTable.Text).ExtendedProperties.Item("TableData"), cTable)
-        filterString = ConvertFilterStringFromNmmC(m_Table.FilterString)
+        filterString = m_Table.FilterString
         FillConvertedConditionalFormatValues()
         SetConditionalFormatExistsFlag()
         SetAlternateRowBackColor()

@@ -630,18 +630,17 @@ Partial Public Class fTableDisplay
         If FormCancelled = False Then
             InitialFilterString = FilterString
             Try
-                ' The dialog stores the filter in m_Table in NmmC form. It is converted here into
-                ' the form BindingSource.Filter accepts.
-                FilterString = ConvertFilterStringFromNmmC(m_Table.FilterString)
+                ' The dialog stores the filter in m_Table in NmmC form, the units of the table's
+                ' data, which is the form BindingSource.Filter needs.
+                FilterString = m_Table.FilterString
                 BindingSource1.Filter = FilterString
             Catch ex As Exception
                 Dim msg As String = "An error occurred attempting to apply the following SQL filter:" & vbCrLf & vbCrLf & FilterString
                 msg += vbCrLf & vbCrLf & ex.Message
                 cPgmMsgBox.Display(msg, MsgBoxStyle.Exclamation, "", False)
                 ' If the new filter cannot be applied, the previous one is restored in both
-                ' places: converted back to NmmC form for m_Table, and unchanged for the
-                ' BindingSource.
-                m_Table.FilterString = ConvertFilterStringToNmmC(InitialFilterString)
+                ' places.
+                m_Table.FilterString = InitialFilterString
                 FilterString = InitialFilterString
                 BindingSource1.Filter = FilterString
             End Try

@@ -173,4 +173,33 @@ Public Class TableUnitsTests
         ' 30 ft = 360 in; the row left alone keeps its 144 in.
         Assert.Equal({144.0, 360.0}, {CDbl(list.CellValues(1, 0)), CDbl(list.CellValues(1, 1))})
     End Sub
+
+    <Fact>
+    Public Sub FilterKeepsTheRowsThatMeetItInDisplayUnits()
+        Dim model = NewModel()
+        Piers(model)
+        Dim shown As String() = Nothing
+        Dim filter As String = ""
+        ShowPierTable(model,
+            Sub(form)
+                Using dialog = DialogScript.For(Of fTableFilter)(
+                    Sub(f)
+                        DirectCast(f.Controls.Find("chkHelper", True)(0), CheckBox).Checked = True
+                        Dim helper = TableUi.Grid(f)
+                        Dim row = helper.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells("txtColumnName").Value) = "Height")
+                        row.Cells("cboOperator").Value = "<"
+                        row.Cells("txtValue").Value = "12.5"
+                        DirectCast(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                    End Sub)
+                    TableUi.MenuItem(form, "FilterApplySQLFilter").PerformClick()
+                    dialog.Check()
+                End Using
+                shown = TableUi.Grid(form).Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow AndAlso r.Visible).
+                    Select(Function(r) CStr(r.Cells("Name").Value)).ToArray()
+                filter = DirectCast(TableUi.Grid(form).DataSource, BindingSource).Filter
+            End Sub)
+        ' 12.5 ft = 150 in: C1 (12 ft), C2 (10 ft) and C4 (8 ft) stay.
+        Assert.Equal("Height < 150", filter)
+        Assert.Equal({"C1", "C2", "C4"}, shown)
+    End Sub
 End Class
