@@ -109,6 +109,8 @@ Public Class cComboBoxEditor
                             ' therefore converts the preselected item, which may be the first item
                             ' rather than the old value.
                             Dim NewValue = parentObj.ConvertFrom(context.PropertyDescriptor.Name, CType(dropDownEditor, ListBox).Text, True, Nothing, Nothing)
+                            ' An enum property gets its own type: Mono's grid refuses the bare integer.
+                            If context.PropertyDescriptor.PropertyType.IsEnum Then NewValue = [Enum].ToObject(context.PropertyDescriptor.PropertyType, NewValue)
                             Return NewValue
                         End If
                     End If

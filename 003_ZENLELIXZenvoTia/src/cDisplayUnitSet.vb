@@ -178,8 +178,10 @@ Public Class cDisplayUnitSet
     End Get
     Set(value As cDisplayUnit)
       ' The key comes from value.UnitsType and Index is ignored, so the setter can never store a
-      ' unit under a key other than its own type.
+      ' unit under a key other than its own type. The set becomes the unit's container, so the
+      ' unit reaches the model (a unit's setters need it).
       m_DisplayUnits(value.UnitsType) = value
+      value.Container = Me
     End Set
   End Property
 

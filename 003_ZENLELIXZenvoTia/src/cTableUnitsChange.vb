@@ -246,8 +246,9 @@ End Sub
 Public Overrides Sub UpdateValues(Optional ByVal PropertyName As String = "", Optional oldValue As Object = Nothing)
     ' The base receives Nothing as the old value whatever the caller passed.
     MyBase.UpdateValues(PropertyName, Nothing)
-    'UseDisplayUnits
-    If PropertyName = "" OrElse Me.ContainsProperty(PropertyName, Function(obj) obj.UseDisplayUnits) Then
+    'UseDisplayUnits (not on the refresh of every property after each edit, "", which would put the
+    'display units back before the edited unit below can turn UseDisplayUnits off)
+    If Me.ContainsProperty(PropertyName, Function(obj) obj.UseDisplayUnits) Then
         If UseDisplayUnits Then
             With Model.CurrentDisplayUnitSet.Item(UnitsType)
                 Me.Length = .Length

@@ -202,4 +202,39 @@ Public Class TableUnitsTests
         Assert.Equal("Height < 150", filter)
         Assert.Equal({"C1", "C2", "C4"}, shown)
     End Sub
+
+    <Fact>
+    Public Sub ColumnUnitsDialogShowsTheColumnInItsOwnUnitsUntilRemoved()
+        Dim model = NewModel()
+        Piers(model)
+        Dim caption As String = "", own As String() = Nothing, back As String() = Nothing
+        Dim heights = Function(form As fTableDisplay) TableUi.Grid(form).Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+                          Select(Function(r) CStr(r.Cells("Height").FormattedValue)).ToArray()
+        ShowPierTable(model,
+            Sub(form)
+                Dim grid = TableUi.Grid(form)
+                grid.CurrentCell = grid.Rows(0).Cells("Height")
+                TableUi.MenuItem(form, "UnitsMenu").PerformClick()
+                Using dialog = DialogScript.For(Of fTableColumnUnits)(
+                    Sub(f)
+                        ' Length Unit: mm from its drop-down, then Number Decimal Places: 0.
+                        Dim units = TableUi.AllControls(f).OfType(Of PropertyGrid)().First()
+                        Dim length = PropGridUi.Row(units, "Length Unit")
+                        Dim editor = DirectCast(length.PropertyDescriptor.GetEditor(GetType(UITypeEditor)), UITypeEditor)
+                        PropGridUi.Commit(length, editor.EditValue(DirectCast(length, ITypeDescriptorContext), New PropGridDropDownPick("mm"), length.Value))
+                        PropGridUi.Commit(PropGridUi.Row(units, "Number Decimal Places"), "0")
+                        ClickTool(f, "OK")
+                    End Sub)
+                    TableUi.MenuItem(form, "UnitsSetDisplayUnitsOverwritesForColumn").PerformClick()
+                    dialog.Check()
+                End Using
+                caption = TableUi.Grid(form).Columns("Height").HeaderText
+                own = heights(form)
+                TableUi.MenuItem(form, "UnitsRemoveOverwritesFromCurrentTable").PerformClick()
+                back = heights(form)
+            End Sub)
+        Assert.Equal("Height" & vbLf & "mm", caption)
+        Assert.Equal({"3658", "3048", "4572", "2438"}, own)
+        Assert.Equal({"12", "10", "15", "8"}, back)
+    End Sub
 End Class
