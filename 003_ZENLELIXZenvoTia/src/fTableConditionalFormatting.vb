@@ -311,7 +311,9 @@ Public Class fTableConditionalFormatting : Inherits fFormBase
                 v = v & m_Table(datGrid.Columns(e.ColumnIndex).Name).ConditionalFormatValue1ConvertedToTableDisplayUnits(idx)
         End Select
 
-        datGrid.Item(e.ColumnIndex, e.RowIndex).Value = v
+        ' Shown through the event: writing the cell's Value here makes Mono's grid repaint the
+        ' cell, and so format it again, without end.
+        e.Value = v
 
         If m_Table(datGrid.Columns(e.ColumnIndex).Name)(idx) <> cTable.eTableOperation.None Then
             If m_Table(datGrid.Columns(e.ColumnIndex).Name).ConditionalFormatChangeCellBackColor(idx) = True Then
@@ -362,6 +364,15 @@ Public Class fTableConditionalFormatting : Inherits fFormBase
         PropertyGrid1.SelectedObject = New cTableConditionalFormat1(column, 0, Me)
         PropertyGrid2.SelectedObject = New cTableConditionalFormat2(column, 1, Me)
         PropertyGrid3.SelectedObject = New cTableConditionalFormat3(column, 2, Me)
+    End Sub
+
+    ''' <summary>
+    ''' An edit in one of the three grids goes to its condition, which writes it to the column.
+    ''' </summary>
+    Private Sub PropertyGrid_PropertyValueChanged(ByVal s As Object, ByVal e As PropertyValueChangedEventArgs) Handles PropertyGrid1.PropertyValueChanged, PropertyGrid2.PropertyValueChanged, PropertyGrid3.PropertyValueChanged
+        Dim condition As cTableConditionalFormat = DirectCast(DirectCast(s, PropertyGrid).SelectedObject, cTableConditionalFormat)
+        condition.BoundPropertyGrid = DirectCast(s, PropertyGrid)
+        condition.PropertyValueChanged(s, e)
     End Sub
 
     Public Sub UpdateDataGridFromPropertyGrid(ByVal sender As Object)

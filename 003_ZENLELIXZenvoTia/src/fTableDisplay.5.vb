@@ -302,7 +302,8 @@ Partial Public Class fTableDisplay
         ' CellFontStyle starts as Regular and collects the enabled styles.
         Dim CellFontStyle As FontStyle
 
-        ConditionalFormatIndex = CellConditionalFormatConditionMet(Value, datGrid(ColumnIndex, RowIndex).ValueType, column)
+        ' The column's value type: Mono's cell reports Object, which would compare numbers as text.
+        ConditionalFormatIndex = CellConditionalFormatConditionMet(Value, datGrid.Columns(ColumnIndex).ValueType, column)
 
         If Not ConditionalFormatIndex = -1 Then
             ChangeBackColor = column.ConditionalFormatChangeCellBackColor(ConditionalFormatIndex)

@@ -237,4 +237,38 @@ Public Class TableUnitsTests
         Assert.Equal({"3658", "3048", "4572", "2438"}, own)
         Assert.Equal({"12", "10", "15", "8"}, back)
     End Sub
+
+    <Fact>
+    Public Sub ConditionalFormatDialogColoursTheCellsThatMeetItsConditionInDisplayUnits()
+        Dim model = NewModel()
+        Piers(model)
+        Dim colours As Color() = Nothing
+        ShowPierTable(model,
+            Sub(form)
+                Dim grid = TableUi.Grid(form)
+                grid.CurrentCell = grid.Rows(0).Cells("Load")
+                Using dialog = DialogScript.For(Of fTableConditionalFormatting)(
+                    Sub(f)
+                        ' Condition 1 of the Load column: > 60 (kip), cell background yellow.
+                        Dim condition = DirectCast(f.Controls.Find("PropertyGrid1", True)(0), PropertyGrid)
+                        Dim op = PropGridUi.Row(condition, "Operator")
+                        Dim editor = DirectCast(op.PropertyDescriptor.GetEditor(GetType(UITypeEditor)), UITypeEditor)
+                        PropGridUi.Commit(op, editor.EditValue(DirectCast(op, ITypeDescriptorContext), New PropGridDropDownPick(">"), op.Value))
+                        PropGridUi.Commit(PropGridUi.Row(condition, "Value"), "60")
+                        PropGridUi.Commit(PropGridUi.Row(condition, "Change Cell Background Color"), "Yes")
+                        PropGridUi.Commit(PropGridUi.Row(condition, "Cell Background Color"), Color.Yellow)
+                        DirectCast(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                    End Sub)
+                    TableUi.MenuItem(form, "FormatApplyConditionalFormat").PerformClick()
+                    dialog.Check()
+                End Using
+                colours = TableUi.Grid(form).Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+                    Select(Function(r)
+                               Dim unused = r.Cells("Load").FormattedValue
+                               Return r.Cells("Load").Style.BackColor
+                           End Function).ToArray()
+            End Sub)
+        ' 125 kip and 80 kip are over 60 kip; 50 kip and 20 kip are not.
+        Assert.Equal({Color.Empty, Color.Yellow, Color.Yellow, Color.Empty}, colours)
+    End Sub
 End Class
