@@ -89,6 +89,17 @@ Namespace Globals
             inFile.WriteNodeEnd("DetAppState", inTabs)
             Return True
         End Function
+        ''' <summary>
+        ''' Reads the ID counter back; the counter never goes below the IDs this session made.
+        ''' </summary>
+        Public Shared Function ReadStateFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+            Do Until inFile.EOF
+                inFile.ReadNextLine()
+                If inFile.TagText = "LastItemID" Then myLastItemID = Math.Max(myLastItemID, inFile.ValInteger)
+                If inFile.TagText = inEndTag Then Exit Do
+            Loop
+            Return True
+        End Function
 
     End Class
 

@@ -105,6 +105,7 @@ Public Class cDetailedSubModel
 
         'Connect Detailed Object Lists
         Dim iHit As Integer
+        Dim zTaken As New List(Of cDetailedObject)
 
         ' The upper bound is read after the group update, so the scan covers the object list as it
         ' stands at this point.
@@ -160,11 +161,11 @@ Public Class cDetailedSubModel
                     'Find Similar Object in new Model
                     For iHit = 0 To lastObject
                         tObjN = DetObjects.Item(iHit)
-                        If tObjN.MemberType <> tObjP.MemberType Then Continue For
-                        ' For types not matched by bounds, every previous object pairs with the
-                        ' first new object of the same type. When several previous objects of that
-                        ' type exist, each one replaces that object's views in turn, so the last
-                        ' one processed decides its views and caption.
+                        If tObjN.MemberType <> tObjP.MemberType OrElse zTaken.Contains(tObjN) Then Continue For
+                        ' For types not matched by bounds, each previous object pairs with the
+                        ' first new object of the same type that no earlier one took, so they pair
+                        ' in order.
+                        zTaken.Add(tObjN)
                         MemberMatch = ObjectCompareResults.ExactMatch
                         Exit For
                     Next

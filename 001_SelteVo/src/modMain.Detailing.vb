@@ -115,7 +115,13 @@ Public Class cDetailer
         If MessageBox.Show(zMsg & vbCrLf & vbCrLf & "Yes: Open and View Drawings.    No: Re-run the Detailing.", cAppDet.DetActivation.FormCaption,
                            MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             cAppDet.Drawings = OpenDrawingsFromFile(cAppDet.DetActivation.PreviousDetFile)
-            If cAppDet.DetActivation.DetCurrent Then Return ConnectDrawingsToModel()
+            If cAppDet.DetActivation.DetCurrent Then
+                ' The current model is detailed as before (no new views or drawings), then takes
+                ' over the previous model's views, so the return file holds the same detailing.
+                StartDetailingProcess(Nothing, DetailingRunOpts.None)
+                cAppDet.DetModel.GenerateRebars()
+                Return ConnectDrawingsToModel()
+            End If
             Return FunctionResponse.OK
         End If
         Return StartDetailingProcess(Nothing, DetailingRunOpts.OldModelRunNew)
@@ -798,6 +804,8 @@ Public Class cDetailer
         Do Until myFile.EOF
             myFile.ReadNextLine()
             Select Case myFile.TagText
+                Case "DetAppState"
+                    cAppDet.ReadStateFromXML(myFile, myFile.TagTextEnd)
                 Case "DrawingCount"
                     myDrgCount = myFile.ValInteger
                 Case "Drawing"
