@@ -394,7 +394,12 @@ Public Class cDetailedObject
         Dim BV As cDetBaseView = myBaseViews.GetBaseView(inView.BaseViewID)
         If BV Is Nothing Then Return FunctionResponse.NotOK
         If Not MakeView(BV) Then Return FunctionResponse.NotOK
-        inView.View2D = BV.GetViewCopy(inView.Caption).View2D
+        ' The new view takes the scale and place the old one has on its drawing.
+        Dim V As cGrView2D = BV.GetViewCopy(inView.Caption)
+        If inView.ScaleFactor > 0 Then V.Scale(V.ScaleFactor / inView.ScaleFactor)
+        V.ComputeBounds()
+        V.Move(inView.Outline.X1 - V.Outline.X1, inView.Outline.Y1 - V.Outline.Y1)
+        inView.View2D = V.View2D
         inView.IsCurrent = True
         Return FunctionResponse.OK
     End Function

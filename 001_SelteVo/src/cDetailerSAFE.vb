@@ -127,7 +127,7 @@ Public Class cDetailerSAFE
             Next
         End If
 
-        UpdateViewsOnDrawings()
+        rFn = UpdateViewsOnDrawings()
         Return rFn
     End Function
 

@@ -107,7 +107,8 @@ Public Class cDetailer
     ''' <summary>
     ''' With no previous detailing the model is detailed anew. With one, the comparison with the
     ''' backup is shown and the user opens the previous drawings (Yes; connected to the model only
-    ''' when it is current) or re-runs the detailing (No).
+    ''' when it is current) or re-runs the detailing (No), synchronized with the previous drawings
+    ''' when the model is current and the user asks for it.
     ''' </summary>
     Public Overridable Function StartDetailingProcess() As FunctionResponse
         If Not cAppDet.DetActivation.DetAvailable Then Return StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
@@ -124,7 +125,28 @@ Public Class cDetailer
             End If
             Return FunctionResponse.OK
         End If
+        ' A re-run of a current model may keep the previous drawings, synchronized with it.
+        If cAppDet.DetActivation.DetCurrent AndAlso MessageBox.Show("Synchronize the re-run with the previous drawings? Their views, IDs and edits are kept." & vbCrLf & vbCrLf &
+                           "Yes: Re-run and Synchronize.    No: Re-run with New Drawings.", cAppDet.DetActivation.FormCaption,
+                           MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+            cAppDet.Drawings = OpenDrawingsFromFile(cAppDet.DetActivation.PreviousDetFile)
+            Return StartDetailingProcess(ReadPreviousModel(), DetailingRunOpts.OldModelSynchronize)
+        End If
         Return StartDetailingProcess(Nothing, DetailingRunOpts.OldModelRunNew)
+    End Function
+    ''' <summary>
+    ''' The detailed model stored in the previous detailing file, of the current model's type.
+    ''' </summary>
+    Public Function ReadPreviousModel() As cDetailedModel
+        Dim zPrev As cDetailedModel = Activator.CreateInstance(cAppDet.DetModel.GetType())
+        Dim zTag As String = cAppDet.DetActivation.GetModelXMLTag
+        Dim zXML As New cXMLFile(cAppDet.DetActivation.PreviousDetFile, OpenMode.Input)
+        Do Until zXML.EOF
+            zXML.ReadNextLine()
+            If zXML.TagText = zTag Then zPrev.ReadFromXML(zXML, "/" & zTag) : Exit Do
+        Loop
+        zXML.CloseFile()
+        Return zPrev
     End Function
     Public Overridable Function StartDetailingProcess(ByVal inPrevModel As cDetailedModel, ByVal inDetOpts As DetailingRunOpts) As FunctionResponse
 
@@ -179,8 +201,8 @@ Public Class cDetailer
                 mySub.ChangeStatus(FunctionResponse.OK)
                 myAct.ChangeStatus(FunctionResponse.OK)
 
-                ' The base class version of ReRunAndSynchronizeDetailing returns NotOK. Derived
-                ' classes provide the real synchronizing.
+                ' A derived class may synchronize with the previous model in memory; the base
+                ' re-runs the rebars and synchronizes from the previous detailing file.
                 Return ReRunAndSynchronizeDetailing(inPrevModel)
 
         End Select
@@ -224,8 +246,13 @@ Public Class cDetailer
     Public Overridable Function ReRunAndSynchronizeDetailing() As FunctionResponse
         Return FunctionResponse.NotOK
     End Function
+    ''' <summary>
+    ''' Without a synchronizing run of its own, a detailer re-runs the rebars and synchronizes from
+    ''' the previous detailing file.
+    ''' </summary>
     Public Overridable Function ReRunAndSynchronizeDetailing(ByVal inPrefMod As cDetailedModel) As FunctionResponse
-        Return FunctionResponse.NotOK
+        cAppDet.DetModel.GenerateRebars()
+        Return ReRunAndSynchronizeDetailing()
     End Function
     Public Overridable Function DisplayPreviousDrawings() As FunctionResponse
         Return FunctionResponse.NotOK

@@ -87,4 +87,27 @@ Public Class PreviousDetailingTests
         Assert.DoesNotContain("<IDName>" & cAppDet.GenerateDetItemID(DetItemTypes.BaseView) & "<", again)
     End Sub
 
+    ' Re-running with the previous drawings synchronised: each drawing gets the revision, each view
+    ' is redrawn from the current model in its place and scale, and a text added to a view in the
+    ' first session stays on it.
+    <Fact>
+    Public Sub SynchronisedReRunKeepsThePreviousDrawingsAndTheirEditedText()
+        Dim f1 As String = SafeCopy()
+        Session(f1)
+        Dim Plan = Function() cAppDet.Drawings(7).GrViews(0)
+        Plan().DrawnEntities.Add(New cGrEntTextInRect(Plan().Outline.X1, Plan().Outline.Y1, 1, 0.2, "Pour strip by others"))
+        Dim Place = Function() String.Format("{0} {1} {2:0.###} {3:0.###}", cAppDet.Drawings(7).Caption, Plan().ScaleFactor, Plan().Outline.X1, Plan().Outline.Y1)
+        Dim before As String = Place()
+        Close(f1)
+        Dim f2 As String = SafeCopy(Path.ChangeExtension(f1, ".csdb"))
+        File.Copy(Path.ChangeExtension(f1, ".csbk"), Path.ChangeExtension(f2, ".csbk"))
+        Assert.Equal(FunctionResponse.OK, Session(f2, "No", "Yes"))
+        Assert.Equal(before, Place())
+        Assert.Equal("Pour strip by others", CType(Plan().DrawnEntities(0), cGrEntTextInRect).Text)
+        Assert.True(Plan().IsCurrent)
+        For I As Integer = 0 To cAppDet.Drawings.Count - 1
+            Assert.Equal("Drawing Updated and Synchronized", cAppDet.Drawings(I).Revisions.Items(2).Desc)
+        Next
+    End Sub
+
 End Class
