@@ -13,8 +13,13 @@ Public Class cDetailerMain
     ''' class from its ProgName.
     ''' </summary>
     Public Function InitializeDetailer(ByVal inAppActivation As sDetAppActivation) As Boolean
+        ' Sets up what the program's start does before a run: the application, then the
+        ' detailer's view properties and the preferences.
+        If InitializeApplication() = FunctionResponse.NotOK Then Return False
         cAppDet.DetActivation = inAppActivation
         InitializeDetailer()
+        cAppDet.DetActivation.InitialzePreferences()
+        Return True
     End Function
     ''' <summary>
     ''' Writes state, activation, model and drawings to the drawings file, then records the
@@ -129,7 +134,6 @@ Public Class cDetailerMain
     ''' <summary>
     ''' Picks the detailer from ProgName, which is compared case-insensitively under Option
     ''' Compare Text. "Detailer" and any unrecognised name both get the standalone detailer.
-    ''' RunAsDLL repeats this mapping, so change both together.
     ''' </summary>
     Private Function InitializeDetailer() As FunctionResponse
         Select Case cAppDet.DetActivation.ProgName
@@ -142,6 +146,7 @@ Public Class cDetailerMain
             Case Else
                 cAppDet.Detailer = New cDetailerStandAlone()
         End Select
+        cAppDet.Detailer.InitializeViewProperties()
         Return FunctionResponse.OK
     End Function
 
@@ -187,17 +192,7 @@ Public Class cDetailerMain
         Else
             cAppDet.DetActivation = New sDetAppActivation(0)
         End If
-        ' Same mapping as InitializeDetailer; keep the two in step.
-        Select Case cAppDet.DetActivation.ProgName
-            Case "SAFE"
-                cAppDet.Detailer = New cDetailerSAFE()
-            Case "ETABS"
-                cAppDet.Detailer = New cDetailerETABS()
-            Case "Detailer"
-                cAppDet.Detailer = New cDetailerStandAlone()
-            Case Else
-                cAppDet.Detailer = New cDetailerStandAlone()
-        End Select
+        InitializeDetailer()
         Try
             cAppDet.Detailer.StartApplicationAsDLL()
         Catch ex As Exception

@@ -84,14 +84,18 @@ Public Class cDetailer
     ''' (or the previous drawings), then the main window, which runs until the user closes it.
     ''' </summary>
     Public Overridable Function StartApplication() As FunctionResponse
-        cAppDet.DetActivation.InitialzePreferences()
-        Dim rFn As FunctionResponse = GenerateDetailingModel()
-        If rFn = FunctionResponse.OK Then rFn = StartDetailingProcess()
+        Dim rFn As FunctionResponse = StartApplicationAsDLL()
         fDetMain.ShowMainWindow()
         Return rFn
     End Function
+    ''' <summary>
+    ''' The same start without the main window, for a host that loads the detailer as a library.
+    ''' </summary>
     Public Overridable Function StartApplicationAsDLL() As FunctionResponse
-        Return FunctionResponse.OK
+        cAppDet.DetActivation.InitialzePreferences()
+        Dim rFn As FunctionResponse = GenerateDetailingModel()
+        If rFn = FunctionResponse.OK Then rFn = StartDetailingProcess()
+        Return rFn
     End Function
 
     ''' <summary>

@@ -110,4 +110,34 @@ Public Class PreviousDetailingTests
         Next
     End Sub
 
+    ' A host that loads the detailer as a library in a new process gets what the program's start
+    ' gives: the detailed model, its drawing set with the schedules, and the full return file on
+    ' closing; whether it hands over its activation and its model in memory, or its model file.
+    <Fact>
+    Public Sub HostGetsTheDetailedModelAndDrawingsThroughTheLibrary()
+        Dim f As String = SafeCopy()
+        Session(f)
+        Dim Caps = Function() String.Join("|", Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i).Caption & cAppDet.Drawings(i).GrViews.Count))
+        Dim Detailed = Function(t As String) String.Join("|", {"<DetailRegionSlab>", "<RebarExtentStrip>", "<IsDetailed>True", "<GrView2D>"}.Select(Function(k) Count(t, k)))
+        Dim drawings As String = Caps(), returned As String = Detailed(Close(f))
+        Dim act As sDetAppActivation = cAppDet.DetActivation
+        Dim sd As New sSDModel
+        Dim x As New cXMLFile(f, OpenMode.Input)
+        Do Until x.EOF
+            x.ReadNextLine()
+            If x.TagText = "SAFEDetailingModel" Then sd.ReadFromXML(x, "/SAFEDetailingModel") : Exit Do
+        Loop
+        x.CloseFile()
+        Dim h As New cDetailerMain
+        For Each Run As Func(Of cDetailedModel) In {Function() If(h.InitializeDetailer(act), h.RunDetailing(sd, Nothing, DetailingRunOpts.NewModelRunNew), Nothing),
+                                                   Function() h.RunDetailing(f, "")}
+            ' Nothing of an earlier start is left.
+            cApp.WorkUnits = Nothing : cAppDet.PrefSets = Nothing : cAppDet.PrefMain = Nothing : cAppDet.DetModel = Nothing : cAppDet.Drawings.Clear()
+            Dim m As cDetailedModel = Run()
+            Assert.Equal(3, Enumerable.Range(0, m.SubModelCount).Count(Function(i) m.IsSubModelActive(i)))
+            Assert.Equal(drawings, Caps())
+            Assert.Equal(returned, Detailed(Close(f)))
+        Next
+    End Sub
+
 End Class
