@@ -84,14 +84,18 @@ Public Class cDetailer
     ''' (or the previous drawings), then the main window, which runs until the user closes it.
     ''' </summary>
     Public Overridable Function StartApplication() As FunctionResponse
-        cAppDet.DetActivation.InitialzePreferences()
-        Dim rFn As FunctionResponse = GenerateDetailingModel()
-        If rFn = FunctionResponse.OK Then rFn = StartDetailingProcess()
+        Dim rFn As FunctionResponse = StartApplicationAsDLL()
         fDetMain.ShowMainWindow()
         Return rFn
     End Function
+    ''' <summary>
+    ''' The same start without the main window, for a host that loads the detailer as a library.
+    ''' </summary>
     Public Overridable Function StartApplicationAsDLL() As FunctionResponse
-        Return FunctionResponse.OK
+        cAppDet.DetActivation.InitialzePreferences()
+        Dim rFn As FunctionResponse = GenerateDetailingModel()
+        If rFn = FunctionResponse.OK Then rFn = StartDetailingProcess()
+        Return rFn
     End Function
 
     ''' <summary>
@@ -107,7 +111,8 @@ Public Class cDetailer
     ''' <summary>
     ''' With no previous detailing the model is detailed anew. With one, the comparison with the
     ''' backup is shown and the user opens the previous drawings (Yes; connected to the model only
-    ''' when it is current) or re-runs the detailing (No).
+    ''' when it is current) or re-runs the detailing (No), synchronized with the previous drawings
+    ''' when the model is current and the user asks for it.
     ''' </summary>
     Public Overridable Function StartDetailingProcess() As FunctionResponse
         If Not cAppDet.DetActivation.DetAvailable Then Return StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
@@ -115,10 +120,37 @@ Public Class cDetailer
         If MessageBox.Show(zMsg & vbCrLf & vbCrLf & "Yes: Open and View Drawings.    No: Re-run the Detailing.", cAppDet.DetActivation.FormCaption,
                            MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             cAppDet.Drawings = OpenDrawingsFromFile(cAppDet.DetActivation.PreviousDetFile)
-            If cAppDet.DetActivation.DetCurrent Then Return ConnectDrawingsToModel()
+            If cAppDet.DetActivation.DetCurrent Then
+                ' The current model is detailed as before (no new views or drawings), then takes
+                ' over the previous model's views, so the return file holds the same detailing.
+                StartDetailingProcess(Nothing, DetailingRunOpts.None)
+                cAppDet.DetModel.GenerateRebars()
+                Return ConnectDrawingsToModel()
+            End If
             Return FunctionResponse.OK
         End If
+        ' A re-run of a current model may keep the previous drawings, synchronized with it.
+        If cAppDet.DetActivation.DetCurrent AndAlso MessageBox.Show("Synchronize the re-run with the previous drawings? Their views, IDs and edits are kept." & vbCrLf & vbCrLf &
+                           "Yes: Re-run and Synchronize.    No: Re-run with New Drawings.", cAppDet.DetActivation.FormCaption,
+                           MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+            cAppDet.Drawings = OpenDrawingsFromFile(cAppDet.DetActivation.PreviousDetFile)
+            Return StartDetailingProcess(ReadPreviousModel(), DetailingRunOpts.OldModelSynchronize)
+        End If
         Return StartDetailingProcess(Nothing, DetailingRunOpts.OldModelRunNew)
+    End Function
+    ''' <summary>
+    ''' The detailed model stored in the previous detailing file, of the current model's type.
+    ''' </summary>
+    Public Function ReadPreviousModel() As cDetailedModel
+        Dim zPrev As cDetailedModel = Activator.CreateInstance(cAppDet.DetModel.GetType())
+        Dim zTag As String = cAppDet.DetActivation.GetModelXMLTag
+        Dim zXML As New cXMLFile(cAppDet.DetActivation.PreviousDetFile, OpenMode.Input)
+        Do Until zXML.EOF
+            zXML.ReadNextLine()
+            If zXML.TagText = zTag Then zPrev.ReadFromXML(zXML, "/" & zTag) : Exit Do
+        Loop
+        zXML.CloseFile()
+        Return zPrev
     End Function
     Public Overridable Function StartDetailingProcess(ByVal inPrevModel As cDetailedModel, ByVal inDetOpts As DetailingRunOpts) As FunctionResponse
 
@@ -173,8 +205,8 @@ Public Class cDetailer
                 mySub.ChangeStatus(FunctionResponse.OK)
                 myAct.ChangeStatus(FunctionResponse.OK)
 
-                ' The base class version of ReRunAndSynchronizeDetailing returns NotOK. Derived
-                ' classes provide the real synchronizing.
+                ' A derived class may synchronize with the previous model in memory; the base
+                ' re-runs the rebars and synchronizes from the previous detailing file.
                 Return ReRunAndSynchronizeDetailing(inPrevModel)
 
         End Select
@@ -218,8 +250,13 @@ Public Class cDetailer
     Public Overridable Function ReRunAndSynchronizeDetailing() As FunctionResponse
         Return FunctionResponse.NotOK
     End Function
+    ''' <summary>
+    ''' Without a synchronizing run of its own, a detailer re-runs the rebars and synchronizes from
+    ''' the previous detailing file.
+    ''' </summary>
     Public Overridable Function ReRunAndSynchronizeDetailing(ByVal inPrefMod As cDetailedModel) As FunctionResponse
-        Return FunctionResponse.NotOK
+        cAppDet.DetModel.GenerateRebars()
+        Return ReRunAndSynchronizeDetailing()
     End Function
     Public Overridable Function DisplayPreviousDrawings() As FunctionResponse
         Return FunctionResponse.NotOK
@@ -798,6 +835,8 @@ Public Class cDetailer
         Do Until myFile.EOF
             myFile.ReadNextLine()
             Select Case myFile.TagText
+                Case "DetAppState"
+                    cAppDet.ReadStateFromXML(myFile, myFile.TagTextEnd)
                 Case "DrawingCount"
                     myDrgCount = myFile.ValInteger
                 Case "Drawing"
