@@ -137,7 +137,7 @@ Public Structure sRebarExtentRib
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iRebarExtent.WriteToXML
         WriteRebarExtentHead(inFile, inTabs, "RebarExtentRib", Me)
-        inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"X1", "X2", "X3", "X4", "BarsTotal"}, New Double() {X1, X2, X3, X4, BarsTotal})
+        inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"", "X1", "X2", "X3", "X4", "BarsTotal"}, New Double() {0, X1, X2, X3, X4, BarsTotal})
         inFile.WriteNodeEnd("RebarExtentRib", inTabs)
         Return True
     End Function

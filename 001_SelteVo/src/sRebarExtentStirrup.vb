@@ -146,7 +146,7 @@ Public Structure sRebarExtentStirrup
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iRebarExtent.WriteToXML
         WriteRebarExtentHead(inFile, inTabs, "RebarExtentStirrup", Me)
-        inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"Spacing"}, New Double() {Spacing})
+        inFile.WriteAttributeLine("Dims", inTabs + 1, New String() {"", "Spacing"}, New Double() {0, Spacing})
         inFile.WriteNodeEnd("RebarExtentStirrup", inTabs)
         Return True
     End Function
