@@ -46,7 +46,8 @@ Public MustInherit Class cDetObjWallPanelsRC(Of TWall)
     Public Overrides Function Bounds() As sBounds3D
         Dim B As New sBounds2D(0)
         PlanPolygons(mySDObj).UpdateBounds(B)
-        Return New sBounds3D(B.MinX, B.MinY, 0, B.MaxX, B.MaxY, 0)
+        Dim Z As Double = cAppDet.DetModel.StoryElevation(StoryID)
+        Return New sBounds3D(B.MinX, B.MinY, Z, B.MaxX, B.MaxY, Z)
     End Function
 
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
