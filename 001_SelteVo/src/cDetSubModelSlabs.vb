@@ -146,6 +146,15 @@ Public Class cDetSubModelSlabs
 
     End Function
 
+    ''' <summary>
+    ''' Each slab marks its bars again with the edits read from file, so the schedule is cleared
+    ''' first, as after editing, and the marks start from 1 again.
+    ''' </summary>
+    Public Overrides Function ApplyEditedRebarsToCurrent() As FunctionResponse
+        myRebarSched.Clear()
+        Return MyBase.ApplyEditedRebarsToCurrent()
+    End Function
+
     Private Function GenerateRebarTableView(ByRef inView As cDetBaseView) As FunctionResponse
         inView.View2D = myRebarSched.RebarTableView(inView.Caption)
     End Function

@@ -4,7 +4,7 @@ Imports SelteVo
 Imports SelteVo.Globals
 
 ' Later sessions on an ETABS model that was detailed before (PreviousDetFile names the last
-' return file).
+' return file), and a SAFE detailing project saved and opened again.
 Public Class EtabsPreviousTests
 
     ' A copy of a sample in a fresh folder, with inPrevious as PreviousDetFile in its activation
@@ -91,6 +91,21 @@ Public Class EtabsPreviousTests
         Dim f3 As String = Copy("ETABS.csx", Path.ChangeExtension(f2, ".cedb"))
         Assert.Equal(FunctionResponse.OK, Session(f3, "Yes"))
         Assert.Equal(first, Members(Close(f3)))
+    End Sub
+
+    ' A SAFE detailing project saved and opened again in the main window keeps the slab bar marks.
+    <Fact>
+    Public Sub ReopenedSafeProjectKeepsItsSlabBarMarks()
+        Dim f As String = Copy("SAFE.csx")
+        Session(f)
+        Dim Marks = Function(p As String) String.Join(" ", Regex.Matches(File.ReadAllText(p), "<BarMark>([^<]*)<").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
+        Using w As New fDetMain
+            Assert.Equal(FunctionResponse.OK, w.SaveDetailing(f & ".1.xml"))
+            Assert.Equal(FunctionResponse.OK, w.OpenDetailing(f & ".1.xml"))
+            Assert.Equal(FunctionResponse.OK, w.SaveDetailing(f & ".2.xml"))
+        End Using
+        Assert.StartsWith("Slabs-1 Slabs-2 ", Marks(f & ".1.xml"))
+        Assert.Equal(Marks(f & ".1.xml"), Marks(f & ".2.xml"))
     End Sub
 
 End Class
