@@ -20,26 +20,66 @@
 					<Caption>A</Caption>
 					<Direction>X</Direction>
 					<Cord>0</Cord>
+					<CLine>
+						<Pt1 X="0" Y="-57.6" />
+						<Pt2 X="0" Y="268.8" />
+					</CLine>
+					<CLGlobal>
+						<Pt1 X="0" Y="-57.6" />
+						<Pt2 X="0" Y="268.8" />
+					</CLGlobal>
 				</GridLine2D>
 				<GridLine2D>
 					<Caption>B</Caption>
 					<Direction>X</Direction>
 					<Cord>240</Cord>
+					<CLine>
+						<Pt1 X="240" Y="-57.6" />
+						<Pt2 X="240" Y="268.8" />
+					</CLine>
+					<CLGlobal>
+						<Pt1 X="240" Y="-57.6" />
+						<Pt2 X="240" Y="268.8" />
+					</CLGlobal>
 				</GridLine2D>
 				<GridLine2D>
 					<Caption>C</Caption>
 					<Direction>X</Direction>
 					<Cord>480</Cord>
+					<CLine>
+						<Pt1 X="480" Y="-57.6" />
+						<Pt2 X="480" Y="268.8" />
+					</CLine>
+					<CLGlobal>
+						<Pt1 X="480" Y="-57.6" />
+						<Pt2 X="480" Y="268.8" />
+					</CLGlobal>
 				</GridLine2D>
 				<GridLine2D>
 					<Caption>1</Caption>
 					<Direction>Y</Direction>
 					<Cord>0</Cord>
+					<CLine>
+						<Pt1 X="-57.6" Y="0" />
+						<Pt2 X="508.8" Y="0" />
+					</CLine>
+					<CLGlobal>
+						<Pt1 X="-57.6" Y="0" />
+						<Pt2 X="508.8" Y="0" />
+					</CLGlobal>
 				</GridLine2D>
 				<GridLine2D>
 					<Caption>2</Caption>
 					<Direction>Y</Direction>
 					<Cord>240</Cord>
+					<CLine>
+						<Pt1 X="-57.6" Y="240" />
+						<Pt2 X="508.8" Y="240" />
+					</CLine>
+					<CLGlobal>
+						<Pt1 X="-57.6" Y="240" />
+						<Pt2 X="508.8" Y="240" />
+					</CLGlobal>
 				</GridLine2D>
 			</GridLines2D>
 		</GridSystem2D>

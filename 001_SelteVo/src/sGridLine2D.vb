@@ -20,7 +20,7 @@ Public Structure sGridLine2D
     Public TextProperties As sTextProperties
     Public Alive As Boolean
 
-    Public Sub New(ByVal inCap As String, ByVal inDir As GridLineDirections, ByVal inCord As Double, Optional ByVal inType As GridLineTypes = GridLineTypes.Primary)
+    Public Sub New(ByVal inCap As String, ByVal inDir As GridLineDirections, ByVal inCord As Double, Optional ByVal inType As GridLineTypes = GridLineTypes.Plan)
         Caption = inCap
         Direction = inDir
         Cord = inCord
@@ -81,6 +81,9 @@ Public Structure sGridLine2D
             .WriteValueLine("Cord", cApp.DblToStr(Cord), inTabs + 1)
             .WriteValueLine("GridType", GridType.ToString, inTabs + 1)
             .WriteValueLine("BubbleLoc", BubbleLoc.ToString, inTabs + 1)
+            Dim L1 As sLine2D = CLine, L2 As sLine2D = CLGlobal
+            L1.XMLTag = "CLine" : L1.WriteToXML(inFile, inTabs + 1)
+            L2.XMLTag = "CLGlobal" : L2.WriteToXML(inFile, inTabs + 1)
             .WriteNodeEnd("GridLine2D", inTabs)
         End With
         Return True
@@ -95,6 +98,8 @@ Public Structure sGridLine2D
                 Case "Cord" : Cord = inFile.ValDouble
                 Case "GridType" : [Enum].TryParse(inFile.ValString, True, GridType)
                 Case "BubbleLoc" : [Enum].TryParse(inFile.ValString, True, BubbleLoc)
+                Case "CLine" : CLine.ReadFromXML(inFile, "/CLine")
+                Case "CLGlobal" : CLGlobal.ReadFromXML(inFile, "/CLGlobal")
                 Case inEndTag, "/GridLine2D" : Exit While
             End Select
         End While

@@ -138,7 +138,7 @@ Public Structure sGridSystems2D
     End Function
 
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntities2D.ReadFromXML
-        Return ListReadFromXML(GridSys, inFile, inEndTag, "/GridSystems2D", "GridSystem2D", Function() Nothing)
+        Return ListReadFromXML(GridSys, inFile, inEndTag, "/GridSystems2D", "GridSystem2D", Function() New sGridSystem2D(""))
     End Function
 
     Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntities2D.WriteToGraphicFile

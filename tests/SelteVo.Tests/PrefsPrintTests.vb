@@ -87,7 +87,7 @@ Public Class PrefsPrintTests
         Try
             Using w As New fDetMain
                 Dim list As ListBox = GetControls(w).OfType(Of ListBox)().First()
-                For Each cap As String In {"Beam Rebar", "Slab Sections"}
+                For Each cap As String In {"Beam Rebar", "Slab Sections (1 of 4)"}
                     list.SelectedIndex = Captions().IndexOf(cap)
                     Dim seen As Boolean = False
                     Dim h As EventHandler = Sub(s, e)
@@ -95,7 +95,7 @@ Public Class PrefsPrintTests
                                                 If seen OrElse d Is Nothing OrElse Not d.Visible Then Return
                                                 seen = True
                                                 scales.Add(d.cboScale.Text)
-                                                d.optUseScale.Checked = (cap = "Slab Sections")
+                                                d.optUseScale.Checked = (cap = "Slab Sections (1 of 4)")
                                                 d.btnStartPrinting.PerformClick()
                                                 pages.AddRange(pc.GetPreviewPageInfo().Select(Function(p) New Bitmap(p.Image)))
                                                 d.Close()
@@ -139,6 +139,6 @@ Public Class PrefsPrintTests
         Dim plan As cGrView2D = cAppDet.Drawings(Captions().IndexOf("Slab Rebar Plan - Top Bars")).GrViews(0)
         Assert.Equal(100, plan.ScaleFactor)
         Assert.False(Double.IsNaN(plan.GetBounds.MinX))
-        Assert.Contains("Slab Sections", Captions())
+        Assert.Contains("Slab Sections (4 of 4)", Captions())
     End Sub
 End Class

@@ -26,8 +26,8 @@ Public Class SlabBarTests
     End Sub
 
     Private Shared Function Views(ByVal inDrawing As String) As List(Of cGrView2D)
-        Dim D As cDrawing = Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i)).Single(Function(x) x.Caption = inDrawing)
-        Return D.GrViews.Cast(Of cGrView2D).ToList()
+        Dim D As IEnumerable(Of cDrawing) = Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i)).Where(Function(x) x.Caption = inDrawing Or x.Caption.StartsWith(inDrawing & " ("))
+        Return D.SelectMany(Function(x) x.GrViews.Cast(Of cGrView2D)).ToList()
     End Function
 
     ' The strip bar callouts (those naming a bar mark) of a view.
