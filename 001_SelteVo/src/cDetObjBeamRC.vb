@@ -284,8 +284,9 @@ Public Class cDetObjBeamRC
             Dim Av As Double = mySDObj.DesignPts.MaxAstShear
             Dim DesigV As String = cApp.RebarSet.FindMatchingDesig(.PrefSizeV)
             Dim Dv As Double = If(Av > 0, cApp.RebarSet.Dia(DesigV), 0)
-            AddBars(Sched, myTopBarExts, Math.Max(mySDObj.DesignPts.MaxAstTop, .MinAstT), .PrefSizeT, XS, B, Dv, Nos, True)
-            AddBars(Sched, myBotBarExts, Math.Max(mySDObj.DesignPts.MaxAstBot, .MinAstB), .PrefSizeB, XS, B, Dv, Nos, False)
+            ' The minimum areas are percents of the web's concrete (TopBarPercent, BotBarPercent).
+            AddBars(Sched, myTopBarExts, Math.Max(mySDObj.DesignPts.MaxAstTop, .MinAstT / 100 * XS.WebT * XS.Depth), .PrefSizeT, XS, B, Dv, Nos, True)
+            AddBars(Sched, myBotBarExts, Math.Max(mySDObj.DesignPts.MaxAstBot, .MinAstB / 100 * XS.WebT * XS.Depth), .PrefSizeB, XS, B, Dv, Nos, False)
             If Av > 0 Then
                 Dim Sp As Double = Math.Min(Math.Max(Math.Floor(2 * cApp.RebarSet.Area(DesigV) / Av), .MinSpacing), .MaxSpacing)
                 Dim Sh As New sRebarShape(DesigV, Dv)

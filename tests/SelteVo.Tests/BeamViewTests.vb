@@ -91,4 +91,15 @@ Public Class BeamViewTests
         Assert.Equal(2, Calls(S).Count)
     End Sub
 
+    ' Where the design asks for less, the beam takes the preferences' minimum, a percent of its web
+    ' (0.33 % of 12 x 24 is 0.95, three #6), not that number as an area (two, the fewest it places).
+    <Fact>
+    Public Sub BeamWithLittleDesignSteelTakesTheMinimumPercentOfItsWeb()
+        Dim F As String = Path.Combine(Path.GetTempPath(), "sv_beam_" & Guid.NewGuid().ToString("N") & ".csx")
+        File.WriteAllText(F, Text.RegularExpressions.Regex.Replace(File.ReadAllText(SampleFile), "<AstBot>[0-9.]*</AstBot>", "<AstBot>0.1</AstBot>"))
+        Dim B As cDetailedObject = DetailFirstBeam(F)
+        File.Delete(F)
+        Assert.Equal(3, Ents(ViewOf(B, MemberDetViewTypes.Section).Points, RCDetViewItems.RebarBeamBot).Count)
+    End Sub
+
 End Class
