@@ -1118,4 +1118,31 @@
 			</MidPlane>
 		</EDWallObject>
 	</EDWallObjects>
+	<EDWallPiers>
+		<EDWallPier Name="P1" />
+	</EDWallPiers>
+	<EDWallSections>
+		<EDWallSection>
+			<StoryID>1</StoryID>
+			<PierID>1</PierID>
+			<ObjIDList>401</ObjIDList>
+			<DesignType>Uniform</DesignType>
+			<AstTop>0.0517</AstTop>
+			<AstBot>0.0517</AstBot>
+			<AstAH>0.0334</AstAH>
+			<SideBarDesig>#5</SideBarDesig>
+			<SideBarArea>0.31</SideBarArea>
+		</EDWallSection>
+		<EDWallSection>
+			<StoryID>2</StoryID>
+			<PierID>1</PierID>
+			<ObjIDList>402</ObjIDList>
+			<DesignType>Uniform</DesignType>
+			<AstTop>0.062</AstTop>
+			<AstBot>0.062</AstBot>
+			<AstAH>0.04</AstAH>
+			<SideBarDesig>#5</SideBarDesig>
+			<SideBarArea>0.31</SideBarArea>
+		</EDWallSection>
+	</EDWallSections>
 </ETABSDetailingModel>

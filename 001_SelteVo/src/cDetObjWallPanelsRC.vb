@@ -57,11 +57,19 @@ Public MustInherit Class cDetObjWallPanelsRC(Of TWall)
                 Dim P As sPolygons2D = PlanPolygons(mySDObj)
                 P.AssignDispTag(RCDetViewItems.WallXS.ToString)
                 V.Areas.Add(P)
+                ' The bars at the foot of the panels: all of a group's, a stack's lowest (its section).
+                Dim Ps As sEDWallPanels = WallPanels(mySDObj)
+                For I As Integer = 1 To If(inView.ViewType = MemberDetViewTypes.Section, 1, Ps.Count)
+                    V.RebarCalls.Add(Ps.Items(I).DetQuadsVer.GenerateRebarCallsInPlan(0).Calls)
+                    V.RebarCalls.Add(Ps.Items(I).DetQuadsHor.GenerateRebarCallsInPlan(0).Calls)
+                Next
             Case MemberDetViewTypes.Elevation
-                ' Each panel's elevation (drawn from its base) is set at its level.
+                ' Each panel's elevation (drawn from its base) with its bars is set at its level.
                 Dim Ps As sEDWallPanels = WallPanels(mySDObj)
                 For I As Integer = 1 To Ps.Count
                     Dim E As sView2D = Ps.Items(I).GenerateElevationView()
+                    E.RebarCalls.Add(Ps.Items(I).DetQuadsHor.GenerateRebarCallsInElevation(0.25).Calls)
+                    E.RebarCalls.Add(Ps.Items(I).DetQuadsVer.GenerateRebarCallsInElevation(0.6).Calls)
                     E.UpdateEntitiesList()
                     E.Move(0, Ps.Items(I).ZOffset)
                     V.Add(E)
@@ -91,18 +99,20 @@ Public MustInherit Class cDetObjWallPanelsRC(Of TWall)
         Return FunctionResponse.OK
     End Function
 
-    Private Sub AddQuadBars(ByVal inSched As cRebarSchedule, ByVal inQuads As sEDWallDetQuads)
-        For Q As Integer = 1 To inQuads.Count
-            Dim D As sEDWallDetQuad = inQuads.Items(Q)
+    Private Sub AddQuadBars(ByVal inSched As cRebarSchedule, ByRef ioQuads As sEDWallDetQuads)
+        ' A group and the stack made of the same panels share the quads: each marks a copy of its own.
+        If ioQuads.Items IsNot Nothing Then ioQuads.Items = CType(ioQuads.Items.Clone, sEDWallDetQuad())
+        For Q As Integer = 1 To ioQuads.Count
+            Dim D As sEDWallDetQuad = ioQuads.Items(Q)
             If D.BarDesig = "" Or D.Quad.Points.Count = 0 Then Continue For
             Dim B As New sBounds2D(0)
             D.Quad.UpdateBounds(B)
             Dim L As Double = If(D.Angle = 0, B.Width, B.Height)
-            Dim W As Double = If(D.Angle = 0, B.Height, B.Width)
-            Dim N As Integer = 2 * (CInt(Math.Floor(W / D.Spacing)) + 1)
+            Dim N As Integer = 2 * D.BarsPerFace()
             Dim Sh As New sRebarShape(D.BarDesig, cApp.RebarSet.Dia(D.BarDesig))
             Sh.MakeStraight(RebarEndCodes.Cut, RebarEndCodes.Cut, L)
             Sh.Mark = inSched.AddBar(Caption, D.BarDesig, N, Sh)
+            ioQuads.Items(Q).BarMark = Sh.Mark
             If inSched IsNot myRebarSched Then myRebarSched.AddBar(Caption, D.BarDesig, N, Sh)
         Next
     End Sub
