@@ -90,14 +90,18 @@ Public Class cDetObjBeamRC
     End Sub
 
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
+        Dim V As sView2D
         Select Case inView.ViewType
             Case MemberDetViewTypes.Elevation
-                GenerateElevationView(inView)
+                V = GenerateElevationView(inView)
             Case MemberDetViewTypes.Section
-                GenerateSectionView(inView)
+                V = GenerateSectionView(inView)
             Case Else
                 Return FunctionResponse.NotOK
         End Select
+        V.Caption.MainText = inView.Caption
+        V.Caption.SubDispTag = RCDetViewItems.ViewCaption.ToString
+        inView.View2D = V
         Return FunctionResponse.OK
     End Function
 
@@ -108,7 +112,7 @@ Public Class cDetObjBeamRC
     ''' the preferences show every stirrup) with an extents call, the length and depth dimensions
     ''' and a cut mark for each section view.
     ''' </summary>
-    Private Function GenerateElevationView(ByVal inView As cDetBaseView) As FunctionResponse
+    Private Function GenerateElevationView(ByVal inView As cDetBaseView) As sView2D
         Dim aView As New sView2D("Test")
         Dim aPref As sDOPrefBeam = cAppDet.PrefMain.Memb.BeamRC
         Dim aDimTB As Double = cAppDet.PrefMain.Drg.Setup.TextGapInModelUnits(inView.ScaleX)
@@ -159,10 +163,7 @@ Public Class cDetObjBeamRC
                 End If
             End With
         Next
-        aView.Caption.MainText = inView.Caption
-        aView.Caption.SubDispTag = RCDetViewItems.ViewCaption.ToString
-        inView.View2D = aView
-        Return FunctionResponse.OK
+        Return aView
     End Function
 
     ''' <summary>
@@ -185,7 +186,7 @@ Public Class cDetObjBeamRC
     ''' with its dimensions, each top and bottom bar as a dot with a two-dot call per layer, and
     ''' the stirrup with its call.
     ''' </summary>
-    Private Function GenerateSectionView(ByVal inView As cDetBaseView) As FunctionResponse
+    Private Function GenerateSectionView(ByVal inView As cDetBaseView) As sView2D
         Dim aView As New sView2D("Test")
         Dim aPref As sDOPrefBeam = cAppDet.PrefMain.Memb.BeamRC
         Dim aXS As sSDBeamXS = mySDObj.XSForDist(inView.ViewLine.Pt1.X)
@@ -208,10 +209,7 @@ Public Class cDetObjBeamRC
             aCallOut.DisplayTag = RCDetViewItems.RebarBeamCall.ToString
             aView.Annotations.Add(aCallOut)
         Next
-        aView.Caption.MainText = inView.Caption
-        aView.Caption.SubDispTag = RCDetViewItems.ViewCaption.ToString
-        inView.View2D = aView
-        Return FunctionResponse.OK
+        Return aView
     End Function
 
     Private Sub AddBarsInSection(ByRef ioView As sView2D, ByVal inExts As sRebarExtents, ByVal inDy As Double, ByVal inOffs As sDOBarCallOffsets, ByVal inTag As RCDetViewItems)
