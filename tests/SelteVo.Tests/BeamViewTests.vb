@@ -5,22 +5,9 @@ Imports SelteVo.Globals
 ' its GenerateRebars put in the schedule.
 Public Class BeamViewTests
 
-    Private Shared ReadOnly SampleFile As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_SelteVo", "samples", "SAFE.csx"))
-
     ' A new detailing run on a model file, as Main starts it; the first RC beam.
     Private Shared Function DetailFirstBeam(ByVal inFile As String) As cDetailedObject
-        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
-        Dim x As New cXMLFile(inFile, OpenMode.Input)
-        Dim act As New sDetAppActivation(0)
-        act.ReadFromXML(x, "/ZENLELIXDetAppActivation")
-        x.CloseFile()
-        act.GetFileNameModel = inFile
-        cAppDet.DetActivation = act
-        cAppDet.Detailer = New cDetailerSAFE
-        cAppDet.Detailer.InitializeViewProperties()
-        cAppDet.DetActivation.InitialzePreferences()
-        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
-        cAppDet.Detailer.StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
+        DetailNew(inFile)
         Return cAppDet.DetModel(DetModelTypes.BeamsRC).DetObjects.Item(0)
     End Function
 
@@ -50,7 +37,7 @@ Public Class BeamViewTests
     ' schedule row.
     <Fact>
     Public Sub ElevationAndSectionDrawTheBarsAndStirrupsOfTheScheduleWithDimensionsAndCalls()
-        Dim B As cDetailedObject = DetailFirstBeam(SampleFile)
+        Dim B As cDetailedObject = DetailFirstBeam(Sample("SAFE.csx"))
         Dim Sched As List(Of String) = ScheduleCalls(B)
         Assert.Equal(3, Sched.Count)
 
@@ -79,10 +66,7 @@ Public Class BeamViewTests
     ' Without shear steel the beam gets no stirrups; more top steel, more top bars in the section.
     <Fact>
     Public Sub BeamWithoutShearSteelHasNoStirrupsAndItsTopBarsFollowTheArea()
-        Dim F As String = Path.Combine(Path.GetTempPath(), "sv_beam_" & Guid.NewGuid().ToString("N") & ".csx")
-        File.WriteAllText(F, File.ReadAllText(SampleFile).Replace("<AstShear>0.02</AstShear>", "<AstShear>0</AstShear>").Replace("<AstTop>1.8</AstTop>", "<AstTop>3.0</AstTop>"))
-        Dim B As cDetailedObject = DetailFirstBeam(F)
-        File.Delete(F)
+        Dim B As cDetailedObject = DetailFirstBeam(SampleCopy("SAFE.csx", Function(t) t.Replace("<AstShear>0.02</AstShear>", "<AstShear>0</AstShear>").Replace("<AstTop>1.8</AstTop>", "<AstTop>3.0</AstTop>")))
         Assert.Equal(2, ScheduleCalls(B).Count)
         Dim E As sView2D = ViewOf(B, MemberDetViewTypes.Elevation), S As sView2D = ViewOf(B, MemberDetViewTypes.Section)
         Assert.Empty(Ents(E.Plines, RCDetViewItems.RebarBeamWeb))
@@ -95,10 +79,7 @@ Public Class BeamViewTests
     ' (0.33 % of 12 x 24 is 0.95, three #6), not that number as an area (two, the fewest it places).
     <Fact>
     Public Sub BeamWithLittleDesignSteelTakesTheMinimumPercentOfItsWeb()
-        Dim F As String = Path.Combine(Path.GetTempPath(), "sv_beam_" & Guid.NewGuid().ToString("N") & ".csx")
-        File.WriteAllText(F, Text.RegularExpressions.Regex.Replace(File.ReadAllText(SampleFile), "<AstBot>[0-9.]*</AstBot>", "<AstBot>0.1</AstBot>"))
-        Dim B As cDetailedObject = DetailFirstBeam(F)
-        File.Delete(F)
+        Dim B As cDetailedObject = DetailFirstBeam(SampleCopy("SAFE.csx", Function(t) Text.RegularExpressions.Regex.Replace(t, "<AstBot>[0-9.]*</AstBot>", "<AstBot>0.1</AstBot>")))
         Assert.Equal(3, Ents(ViewOf(B, MemberDetViewTypes.Section).Points, RCDetViewItems.RebarBeamBot).Count)
     End Sub
 

@@ -6,28 +6,11 @@ Imports SelteVo.Globals
 ' on copies of the sample models (001_SelteVo/samples), edited where a test needs more members.
 Public Class DrawingSetTests
 
-    Private Shared ReadOnly SampleDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_SelteVo", "samples"))
-
     ' Starts a session on a copy of the sample with inEdit applied to its text, as Main does, runs a
     ' new detailing and returns the drawings.
     Private Shared Function Run(ByVal inName As String, Optional ByVal inEdit As Func(Of String, String) = Nothing) As List(Of cDrawing)
-        Dim F As String = Path.Combine(Path.GetTempPath(), "sv_set_" & Guid.NewGuid().ToString("N") & ".csx")
-        Dim T As String = File.ReadAllText(Path.Combine(SampleDir, inName))
-        File.WriteAllText(F, If(inEdit Is Nothing, T, inEdit(T)))
-        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
-        Dim x As New cXMLFile(F, OpenMode.Input)
-        Dim act As New sDetAppActivation(0)
-        act.ReadFromXML(x, "/ZENLELIXDetAppActivation")
-        x.CloseFile()
-        act.GetFileNameModel = F
-        cAppDet.DetActivation = act
-        cAppDet.Detailer = If(act.ProgName = "ETABS", CType(New cDetailerETABS, cDetailer), New cDetailerSAFE)
-        cAppDet.Detailer.InitializeViewProperties()
-        cAppDet.DetActivation.InitialzePreferences()
-        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
-        cAppDet.Detailer.StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
-        File.Delete(F)
-        Return Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i)).ToList()
+        DetailNew(SampleCopy(inName, inEdit))
+        Return AllDrawings().ToList()
     End Function
 
     Private Shared Function Views(ByVal inDrgs As List(Of cDrawing), ByVal inCaption As String) As List(Of cGrView2D)

@@ -8,29 +8,8 @@ Imports SelteVo.Globals
 ' copies of the sample models.
 Public Class GridLineTests
 
-    Private Shared ReadOnly SampleDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_SelteVo", "samples"))
-
-    ' A session on a copy of the sample as Main starts it, up to the end of a new detailing run.
-    Private Shared Sub Run(ByVal inName As String)
-        Dim F As String = Path.Combine(Path.GetTempPath(), "sv_gl_" & Guid.NewGuid().ToString("N") & ".csx")
-        File.Copy(Path.Combine(SampleDir, inName), F)
-        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
-        cAppDet.Drawings.Clear()
-        Dim x As New cXMLFile(F, OpenMode.Input)
-        Dim act As New sDetAppActivation(0)
-        act.ReadFromXML(x, "/ZENLELIXDetAppActivation")
-        x.CloseFile()
-        act.GetFileNameModel = F
-        cAppDet.DetActivation = act
-        cAppDet.Detailer = If(act.ProgName = "ETABS", CType(New cDetailerETABS, cDetailer), New cDetailerSAFE)
-        cAppDet.Detailer.InitializeViewProperties()
-        cAppDet.DetActivation.InitialzePreferences()
-        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
-        cAppDet.Detailer.StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
-    End Sub
-
     Private Shared Function Drawing(ByVal inStart As String) As cDrawing
-        Return Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i)).First(Function(d) d.Caption.StartsWith(inStart))
+        Return AllDrawings().First(Function(d) d.Caption.StartsWith(inStart))
     End Function
 
     ' The drawn grid lines of a view by caption.
@@ -46,7 +25,7 @@ Public Class GridLineTests
     <InlineData("SAFE.csx", "Slab Rebar Plan - Top Bars")>
     <InlineData("ETABS.csx", "Beam Framing Plans")>
     Public Sub PlansOnTheirDrawingsShowTheGridLines(ByVal inModel As String, ByVal inDrawing As String)
-        Run(inModel)
+        DetailNew(SampleCopy(inModel))
         Dim V As cGrView2D = Drawing(inDrawing).GrViews(0)
         Dim L As Dictionary(Of String, sLine2D) = Lines(V)
         Assert.Equal({"1", "2", "A", "B", "C"}, L.Keys.OrderBy(Function(k) k))
@@ -65,7 +44,7 @@ Public Class GridLineTests
     ' A slab section shows the grid lines it cuts, each drawn across the concrete.
     <Fact>
     Public Sub SlabSectionsShowTheGridLinesTheyCut()
-        Run("SAFE.csx")
+        DetailNew(SampleCopy("SAFE.csx"))
         Dim V As cGrView2D = Drawing("Slab Sections").GrViews(0)
         Dim L As Dictionary(Of String, sLine2D) = Lines(V)
         Assert.Equal({"A", "B", "C"}, L.Keys.OrderBy(Function(k) k))
@@ -80,7 +59,7 @@ Public Class GridLineTests
     ' and marks, centred in the area within the margins.
     <Fact>
     Public Sub APlanPrintedToFitIsCentredOnThePage()
-        Run("SAFE.csx")
+        DetailNew(SampleCopy("SAFE.csx"))
         Dim pc As New PreviewPrintController
         cApp.PrintDocView.PrintController = pc
         Dim page As Bitmap = Nothing
@@ -95,7 +74,7 @@ Public Class GridLineTests
                                             page = New Bitmap(pc.GetPreviewPageInfo()(0).Image)
                                             d.Close()
                                         End Sub
-                GetListBox(w).SelectedIndex = drg
+                GetControls(w).OfType(Of ListBox)().First().SelectedIndex = drg
                 AddHandler Application.Idle, h
                 w.PrintView()
                 RemoveHandler Application.Idle, h
@@ -119,12 +98,4 @@ Public Class GridLineTests
         Assert.True(maxY < page.Height - 0.5 * dpi, maxY.ToString)
     End Sub
 
-    Private Shared Function GetListBox(ByVal inC As Control) As ListBox
-        For Each c As Control In inC.Controls
-            If TypeOf c Is ListBox Then Return c
-            Dim r As ListBox = GetListBox(c)
-            If r IsNot Nothing Then Return r
-        Next
-        Return Nothing
-    End Function
 End Class

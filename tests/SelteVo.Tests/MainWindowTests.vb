@@ -8,30 +8,6 @@ Imports SelteVo.Globals
 ' every modal form is driven and closed from Application.Idle, so no test waits for a user.
 Public Class MainWindowTests
 
-    ' A copy of a shipped sample in a fresh folder (the session writes its files beside it).
-    Private Shared Function Sample(ByVal inName As String) As String
-        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do Until Directory.Exists(Path.Combine(d.FullName, "001_SelteVo", "samples"))
-            d = d.Parent
-        Loop
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "sv_mw_" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Dim f As String = Path.Combine(dir, inName)
-        File.Copy(Path.Combine(d.FullName, "001_SelteVo", "samples", inName), f)
-        Return f
-    End Function
-
-    ' What Main does with 'x|file' before it starts the detailer.
-    Private Shared Sub Activate(ByVal inFile As String)
-        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
-        cApp.ForRelease = False
-        cAppDet.Drawings.Clear()
-        Dim x As New cXMLFile(inFile, OpenMode.Input)
-        cAppDet.DetActivation.ReadFromXML(x, "/ZENLELIXDetAppActivation")
-        x.CloseFile()
-        cAppDet.DetActivation.GetFileNameModel = inFile
-    End Sub
-
     ' Runs inRun; on the first idle moment a visible form of type T is open, inAct drives it and
     ' the form is closed (also when an assertion inside fails, which is then thrown here).
     Private Shared Sub WhenOpen(Of T As Form)(ByVal inAct As Action(Of T), ByVal inRun As Action)
@@ -63,13 +39,10 @@ Public Class MainWindowTests
         Dim l As ListBox = GetControls(inForm).OfType(Of ListBox)().First()
         Return l.Items.Cast(Of Object).Select(Function(o) o.ToString).ToList()
     End Function
-    Private Shared Function GetControls(ByVal inC As Control) As IEnumerable(Of Control)
-        Return inC.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(GetControls(c)))
-    End Function
 
     <Fact>
     Public Sub StandAloneSessionOpensTheMainWindowOnSheet1()
-        Activate(Sample("StandAlone.csx"))
+        Activate(SampleCopy("StandAlone.csx"))
         Dim cap As String = Nothing, items As List(Of String) = Nothing, model As cGraphicModel = Nothing
         WhenOpen(Of fDetMain)(Sub(f)
                                   cap = f.Text
@@ -81,19 +54,6 @@ Public Class MainWindowTests
         Assert.Equal({"Sheet1"}, items)
         Assert.Same(cAppDet.Drawings(0), model)
     End Sub
-
-    ' The SAFE sample's session as StartApplication runs it, short of the window.
-    Private Shared Function SafeSession() As String
-        Dim f As String = Sample("SAFE.csx")
-        Activate(f)
-        cAppDet.Detailer = New cDetailerSAFE
-        cAppDet.Detailer.InitializeViewProperties()
-        cAppDet.DetActivation.InitialzePreferences()
-        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
-        cAppDet.Detailer.StartDetailingProcess()
-        Assert.True(cAppDet.Drawings.Count > 0)
-        Return f
-    End Function
 
     Private Shared Sub Mouse(ByVal pic As PictureBox, ByVal what As String, ByVal x As Single, ByVal y As Single)
         GetType(Control).GetMethod(what, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(pic,
@@ -197,7 +157,7 @@ Public Class MainWindowTests
     <InlineData("ETABS.csx", " ZENLELIXDetailer - ETABS", "Column Layout Plans", "RCColumns Views", ".cedb", ".cebk", ".cedo")>
     Public Sub HostSessionOpensItsDrawingSetAndClosingHandsTheFilesBack(ByVal inSample As String, ByVal inCaption As String, ByVal inSheet As String,
                                                                         ByVal inNode As String, ByVal inDrg As String, ByVal inBak As String, ByVal inMsg As String)
-        Dim f As String = Sample(inSample)
+        Dim f As String = SampleCopy(inSample)
         Activate(f)
         Dim cap As String = Nothing, items As List(Of String) = Nothing, nodes As List(Of String) = Nothing
         WhenOpen(Of fDetMain)(Sub(w)
@@ -243,7 +203,7 @@ Public Class MainWindowTests
     ' the activation, has its model in memory detailed, asks for a slab section and closes.
     <Fact>
     Public Sub HostDetailsItsModelInMemoryGetsASlabSectionAndClosesWithTheReturnFiles()
-        Dim f As String = Sample("SAFE.csx")
+        Dim f As String = SampleCopy("SAFE.csx")
         Dim h As New cDetailerMain
         h.RunDetailing(f, "")
         Assert.IsType(GetType(cDetailerSAFE), cAppDet.Detailer)
@@ -251,13 +211,7 @@ Public Class MainWindowTests
         act.InitialzePreferences()
         h.InitializeDetailer(act)
 
-        Dim sd As New sSDModel
-        Dim x As New cXMLFile(f, OpenMode.Input)
-        Do Until x.EOF
-            x.ReadNextLine()
-            If x.TagText = "SAFEDetailingModel" Then sd.ReadFromXML(x, "/SAFEDetailingModel") : Exit Do
-        Loop
-        x.CloseFile()
+        Dim sd As sSDModel = SafeModel(f)
         cAppDet.Drawings.Clear()
         Dim m As cDetailedModel = h.RunDetailing(sd, Nothing, DetailingRunOpts.NewModelRunNew)
         Assert.IsType(GetType(cDetModelSAFE), m)

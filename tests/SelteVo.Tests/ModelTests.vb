@@ -5,36 +5,6 @@ Imports SelteVo.Globals
 ' The detailing model read from the sample model files that ship with the program (001_SelteVo/samples).
 Public Class ModelTests
 
-    Private Shared ReadOnly SampleDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_SelteVo", "samples"))
-
-    ' A session on a model file as Main and StartApplication start it, up to the model read from the file.
-    Private Shared Function StartOn(ByVal inFile As String) As cDetailer
-        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
-        cApp.ErrorLog.Clear()
-        Dim x As New cXMLFile(inFile, OpenMode.Input)
-        Dim act As New sDetAppActivation(0)
-        act.ReadFromXML(x, "/ZENLELIXDetAppActivation")
-        x.CloseFile()
-        act.GetFileNameModel = inFile
-        cAppDet.DetActivation = act
-        cAppDet.Detailer = If(act.ProgName = "ETABS", CType(New cDetailerETABS, cDetailer), New cDetailerSAFE)
-        cAppDet.Detailer.InitializeViewProperties()
-        cAppDet.DetActivation.InitialzePreferences()
-        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
-        Return cAppDet.Detailer
-    End Function
-
-    Private Shared Function Sample(ByVal inName As String) As String
-        Return Path.Combine(SampleDir, inName)
-    End Function
-
-    ' A copy of a sample with inEdit applied to its text.
-    Private Shared Function EditedSample(ByVal inName As String, ByVal inEdit As Func(Of String, String)) As String
-        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_model_" & Guid.NewGuid().ToString("N") & ".csx")
-        File.WriteAllText(f, inEdit(File.ReadAllText(Sample(inName))))
-        Return f
-    End Function
-
     ' The rows of a rebar schedule as (size, number of bars).
     Private Shared Function Rows(ByVal inSched As cRebarSchedule) As List(Of Tuple(Of String, Integer))
         Dim R As New List(Of Tuple(Of String, Integer))
@@ -83,7 +53,7 @@ Public Class ModelTests
     <InlineData("SAFE.csx", new DetModelTypes() {DetModelTypes.Slabs, DetModelTypes.BeamsRC}, DetModelTypes.Tendons)>
     <InlineData("ETABS.csx", new DetModelTypes() {DetModelTypes.BeamsRC, DetModelTypes.ColumnsRC, DetModelTypes.WallGroup, DetModelTypes.WallStack}, DetModelTypes.Slabs)>
     Public Sub NewRunGeneratesRebarsAndDefaultViewsPerObjectType(ByVal inSample As String, ByVal inRebarTypes() As DetModelTypes, ByVal inViewOnly As DetModelTypes)
-        StartOn(Sample(inSample)).StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
+        DetailNew(Sample(inSample))
         Assert.Empty(cApp.ErrorLog)
         For Each T As DetModelTypes In inRebarTypes.Concat({inViewOnly})
             Dim S As cDetailedSubModel = cAppDet.DetModel(T)
@@ -108,7 +78,7 @@ Public Class ModelTests
 
     <Fact>
     Public Sub ScheduleAndBOQHoldTheBarsFromTheDesignData()
-        StartOn(Sample("SAFE.csx")).StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
+        DetailNew(Sample("SAFE.csx"))
         ' Slab: the slab detailing's schedule and BOQ (Slabs sub model) hold its strip bars, and more
         ' steel when the strips ask for three times the area.
         Dim SlabSched As cRebarSchedule = cAppDet.DetModel(DetModelTypes.Slabs).RebarSchedule
@@ -118,9 +88,9 @@ Public Class ModelTests
         Assert.Equal(Sizes.Count + 1, BOQ.NRows)
         Assert.Equal(Sizes(0), BOQ.CellText(2, 1))
         Dim A1 As Double = SteelArea(SlabSched)
-        Dim F As String = EditedSample("SAFE.csx", Function(t) Regex.Replace(t, "(TopReq|BotReq)=""([0-9.]+)""",
+        Dim F As String = SampleCopy("SAFE.csx", Function(t) Regex.Replace(t, "(TopReq|BotReq)=""([0-9.]+)""",
                                                                         Function(m) m.Groups(1).Value & "=""" & (3 * CDbl(m.Groups(2).Value)).ToString & """"))
-        StartOn(F).StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
+        DetailNew(F)
         File.Delete(F)
         Assert.True(SteelArea(cAppDet.DetModel(DetModelTypes.Slabs).RebarSchedule) > 1.5 * A1)
 
@@ -149,7 +119,7 @@ Public Class ModelTests
                       End Function
         Dim Before = {ViewIDs(Prev, DetModelTypes.Slabs, 0), ViewIDs(Prev, DetModelTypes.BeamsRC, 0), ViewIDs(Prev, DetModelTypes.BeamsRC, 1)}
         ' The beam on line 2 moved 12 in.
-        cAppDet.DetActivation.GetFileNameModel = EditedSample("SAFE.csx", Function(t) t.Replace(",360</Pt1>", ",348</Pt1>").Replace(",360</Pt2>", ",348</Pt2>"))
+        cAppDet.DetActivation.GetFileNameModel = SampleCopy("SAFE.csx", Function(t) t.Replace(",360</Pt1>", ",348</Pt1>").Replace(",360</Pt2>", ",348</Pt2>"))
         D.GenerateDetailingModel()
         Assert.NotSame(Prev, cAppDet.DetModel)
         D.StartDetailingProcess(Prev, DetailingRunOpts.OldModelSynchronize)
@@ -168,7 +138,7 @@ Public Class ModelTests
     <InlineData("SAFE.csx", True)>
     <InlineData("ETABS.csx", False)>
     Public Sub WriteToXMLAndReadFromXMLGiveTheSameModel(ByVal inSample As String, ByVal inSameText As Boolean)
-        StartOn(Sample(inSample)).StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
+        DetailNew(Sample(inSample))
         Dim M As cDetailedModel = cAppDet.DetModel
         Dim F1 As String = Path.GetTempFileName(), F2 As String = Path.GetTempFileName()
         Dim W As New cXMLFile(F1, OpenMode.Output)

@@ -8,36 +8,8 @@ Imports SelteVo.Globals
 ' the drawing scales each standard/unit pair gets.
 Public Class PrefsPrintTests
 
-    ' The SAFE sample (inEdit applied to its text) detailed as StartApplication runs it.
-    Private Shared Sub SafeSession(Optional ByVal inEdit As Func(Of String, String) = Nothing)
-        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do Until Directory.Exists(Path.Combine(d.FullName, "001_SelteVo", "samples"))
-            d = d.Parent
-        Loop
-        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_pp_" & Guid.NewGuid().ToString("N") & ".csx")
-        Dim txt As String = File.ReadAllText(Path.Combine(d.FullName, "001_SelteVo", "samples", "SAFE.csx"))
-        File.WriteAllText(f, If(inEdit Is Nothing, txt, inEdit(txt)))
-        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
-        cApp.ForRelease = False
-        cAppDet.Drawings.Clear()
-        Dim x As New cXMLFile(f, OpenMode.Input)
-        cAppDet.DetActivation = New sDetAppActivation(0)
-        cAppDet.DetActivation.ReadFromXML(x, "/ZENLELIXDetAppActivation")
-        x.CloseFile()
-        cAppDet.DetActivation.GetFileNameModel = f
-        cAppDet.Detailer = New cDetailerSAFE
-        cAppDet.Detailer.InitializeViewProperties()
-        cAppDet.DetActivation.InitialzePreferences()
-        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
-        cAppDet.Detailer.StartDetailingProcess()
-    End Sub
-
     Private Shared Function Captions() As List(Of String)
-        Return Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i).Caption).ToList()
-    End Function
-
-    Private Shared Function GetControls(ByVal inC As Control) As IEnumerable(Of Control)
-        Return inC.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(GetControls(c)))
+        Return AllDrawings().Select(Function(d) d.Caption).ToList()
     End Function
 
     Private Shared Function AllNodes(ByVal inNodes As TreeNodeCollection) As IEnumerable(Of TreeNode)

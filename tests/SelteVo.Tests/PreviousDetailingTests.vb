@@ -1,66 +1,9 @@
-Imports System.Windows.Forms
 Imports SelteVo
 Imports SelteVo.Globals
 
 ' A later session on a model that was detailed before (the host names the last return file as
 ' PreviousDetFile), and the detailer run by a host that loads it as a library.
 Public Class PreviousDetailingTests
-
-    ' A copy of the SAFE sample in a fresh folder (the session writes its files beside it), with
-    ' inPrevious as PreviousDetFile in its activation, as the host writes it.
-    Private Shared Function SafeCopy(Optional ByVal inPrevious As String = "") As String
-        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do Until Directory.Exists(Path.Combine(d.FullName, "001_SelteVo", "samples"))
-            d = d.Parent
-        Loop
-        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_prev_" & Guid.NewGuid().ToString("N"), "SAFE.csx")
-        Directory.CreateDirectory(Path.GetDirectoryName(f))
-        Dim t As String = File.ReadAllText(Path.Combine(d.FullName, "001_SelteVo", "samples", "SAFE.csx"))
-        File.WriteAllText(f, t.Replace("</DesignUnits>", "</DesignUnits>" & vbLf & vbTab & "<PreviousDetFile>" & inPrevious & "</PreviousDetFile>"))
-        Return f
-    End Function
-
-    ' A session as Main and StartApplication run it, short of the window; inAnswers are clicked on
-    ' the start's questions in turn. Returns the start's result.
-    Private Shared Function Session(ByVal inFile As String, ParamArray inAnswers() As String) As FunctionResponse
-        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
-        ' A new start counts its item IDs from 0, as a new process does.
-        GetType(cAppDet).GetField("myLastItemID", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, 0)
-        cApp.ForRelease = False
-        cAppDet.Drawings.Clear()
-        Dim x As New cXMLFile(inFile, OpenMode.Input)
-        cAppDet.DetActivation.ReadFromXML(x, "/ZENLELIXDetAppActivation")
-        x.CloseFile()
-        cAppDet.DetActivation.GetFileNameModel = inFile
-        cAppDet.Detailer = New cDetailerSAFE
-        cAppDet.Detailer.InitializeViewProperties()
-        cAppDet.DetActivation.InitialzePreferences()
-        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
-        Dim n As Integer = 0, seen As Form = Nothing
-        Dim h As EventHandler = Sub(s, e)
-                                    Dim m As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(q) q.Visible AndAlso q IsNot seen)
-                                    If m Is Nothing OrElse n >= inAnswers.Length Then Return
-                                    seen = m
-                                    n += 1
-                                    GetControls(m).OfType(Of Button)().First(Function(b) b.Text.Contains(inAnswers(n - 1))).PerformClick()
-                                End Sub
-        AddHandler Application.Idle, h
-        Try
-            Session = cAppDet.Detailer.StartDetailingProcess()
-        Finally
-            RemoveHandler Application.Idle, h
-        End Try
-        Assert.Equal(inAnswers.Length, n)
-    End Function
-    Private Shared Function GetControls(ByVal inC As Control) As IEnumerable(Of Control)
-        Return inC.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(GetControls(c)))
-    End Function
-
-    ' The return file CloseApplication writes.
-    Private Shared Function Close(ByVal inFile As String) As String
-        Call New cDetailerMain().CloseApplication(Nothing)
-        Return File.ReadAllText(Path.ChangeExtension(inFile, ".csdb"))
-    End Function
 
     Private Shared Function Count(ByVal inText As String, ByVal inWhat As String) As Integer
         Return (inText.Length - inText.Replace(inWhat, "").Length) \ inWhat.Length
@@ -70,11 +13,10 @@ Public Class PreviousDetailingTests
     ' detailing back: the slab's regions and bar extents, the objects detailed, each tendon its mark.
     <Fact>
     Public Sub OpenAndViewHandsBackTheSameDetailing()
-        Dim f1 As String = SafeCopy()
+        Dim f1 As String = PreviousCopy("SAFE.csx")
         Session(f1)
         Dim first As String = Close(f1)
-        Dim f2 As String = SafeCopy(Path.ChangeExtension(f1, ".csdb"))
-        File.Copy(Path.ChangeExtension(f1, ".csbk"), Path.ChangeExtension(f2, ".csbk"))
+        Dim f2 As String = PreviousCopy("SAFE.csx", Path.ChangeExtension(f1, ".csdb"))
         Assert.Equal(FunctionResponse.OK, Session(f2, "Yes"))
         Assert.True(cAppDet.DetActivation.DetCurrent)
         Dim again As String = Close(f2)
@@ -92,15 +34,14 @@ Public Class PreviousDetailingTests
     ' first session stays on it.
     <Fact>
     Public Sub SynchronisedReRunKeepsThePreviousDrawingsAndTheirEditedText()
-        Dim f1 As String = SafeCopy()
+        Dim f1 As String = PreviousCopy("SAFE.csx")
         Session(f1)
         Dim Plan = Function() cAppDet.Drawings(7).GrViews(0)
         Plan().DrawnEntities.Add(New cGrEntTextInRect(Plan().Outline.X1, Plan().Outline.Y1, 1, 0.2, "Pour strip by others"))
         Dim Place = Function() String.Format("{0} {1} {2:0.###} {3:0.###}", cAppDet.Drawings(7).Caption, Plan().ScaleFactor, Plan().Outline.X1, Plan().Outline.Y1)
         Dim before As String = Place()
         Close(f1)
-        Dim f2 As String = SafeCopy(Path.ChangeExtension(f1, ".csdb"))
-        File.Copy(Path.ChangeExtension(f1, ".csbk"), Path.ChangeExtension(f2, ".csbk"))
+        Dim f2 As String = PreviousCopy("SAFE.csx", Path.ChangeExtension(f1, ".csdb"))
         Assert.Equal(FunctionResponse.OK, Session(f2, "No", "Yes"))
         Assert.Equal(before, Place())
         Assert.Equal("Pour strip by others", CType(Plan().DrawnEntities(0), cGrEntTextInRect).Text)
@@ -115,19 +56,13 @@ Public Class PreviousDetailingTests
     ' closing; whether it hands over its activation and its model in memory, or its model file.
     <Fact>
     Public Sub HostGetsTheDetailedModelAndDrawingsThroughTheLibrary()
-        Dim f As String = SafeCopy()
+        Dim f As String = PreviousCopy("SAFE.csx")
         Session(f)
-        Dim Caps = Function() String.Join("|", Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i).Caption & cAppDet.Drawings(i).GrViews.Count))
+        Dim Caps = Function() String.Join("|", AllDrawings().Select(Function(d) d.Caption & d.GrViews.Count))
         Dim Detailed = Function(t As String) String.Join("|", {"<DetailRegionSlab>", "<RebarExtentStrip>", "<IsDetailed>True", "<GrView2D>"}.Select(Function(k) Count(t, k)))
         Dim drawings As String = Caps(), returned As String = Detailed(Close(f))
         Dim act As sDetAppActivation = cAppDet.DetActivation
-        Dim sd As New sSDModel
-        Dim x As New cXMLFile(f, OpenMode.Input)
-        Do Until x.EOF
-            x.ReadNextLine()
-            If x.TagText = "SAFEDetailingModel" Then sd.ReadFromXML(x, "/SAFEDetailingModel") : Exit Do
-        Loop
-        x.CloseFile()
+        Dim sd As sSDModel = SafeModel(f)
         Dim h As New cDetailerMain
         For Each Run As Func(Of cDetailedModel) In {Function() If(h.InitializeDetailer(act), h.RunDetailing(sd, Nothing, DetailingRunOpts.NewModelRunNew), Nothing),
                                                    Function() h.RunDetailing(f, "")}

@@ -6,27 +6,8 @@ Imports SelteVo.Globals
 ' grid lines) as the default drawings show them and as the return file keeps them.
 Public Class SlabBarTests
 
-    Private Shared ReadOnly SampleDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_SelteVo", "samples"))
-
-    ' A host session on the SAFE sample up to the end of its new detailing run.
-    Private Shared Sub RunSafeSample()
-        Dim F As String = Path.Combine(SampleDir, "SAFE.csx")
-        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
-        Dim X As New cXMLFile(F, OpenMode.Input)
-        Dim Act As New sDetAppActivation(0)
-        Act.ReadFromXML(X, "/ZENLELIXDetAppActivation")
-        X.CloseFile()
-        Act.GetFileNameModel = F
-        cAppDet.DetActivation = Act
-        cAppDet.Detailer = New cDetailerSAFE
-        cAppDet.Detailer.InitializeViewProperties()
-        cAppDet.DetActivation.InitialzePreferences()
-        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
-        cAppDet.Detailer.StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
-    End Sub
-
     Private Shared Function Views(ByVal inDrawing As String) As List(Of cGrView2D)
-        Dim D As IEnumerable(Of cDrawing) = Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i)).Where(Function(x) x.Caption = inDrawing Or x.Caption.StartsWith(inDrawing & " ("))
+        Dim D As IEnumerable(Of cDrawing) = AllDrawings().Where(Function(x) x.Caption = inDrawing Or x.Caption.StartsWith(inDrawing & " ("))
         Return D.SelectMany(Function(x) x.GrViews.Cast(Of cGrView2D)).ToList()
     End Function
 
@@ -43,7 +24,7 @@ Public Class SlabBarTests
     <InlineData("Slab Rebar Plan - Top Bars", "Top Rebar Plan", 15, 6)>
     <InlineData("Slab Rebar Plan - Bottom Bars", "Bottom Rebar Plan", 6, 3)>
     Public Sub RebarPlansShowTheStripBarsWithTheirCallouts(ByVal inDrawing As String, ByVal inView As String, ByVal inCalls As Integer, ByVal inAlongY As Integer)
-        RunSafeSample()
+        DetailNew(Sample("SAFE.csx"))
         Dim V As cGrView2D = Views(inDrawing).Single()
         Assert.Equal(inView, V.View2D.Caption.MainText)
         Dim Calls As List(Of sLineDotCall) = BarCalls(V)
@@ -62,7 +43,7 @@ Public Class SlabBarTests
     ' lie inside the concrete, under their cover.
     <Fact>
     Public Sub SlabSectionsShowTheBarsInsideTheConcrete()
-        RunSafeSample()
+        DetailNew(Sample("SAFE.csx"))
         Dim Secs As List(Of cGrView2D) = Views("Slab Sections")
         Assert.Equal(4, Secs.Count)
         For Each V As cGrView2D In Secs
@@ -81,7 +62,7 @@ Public Class SlabBarTests
     ' The bar extents written to the return file read back as they were laid.
     <Fact>
     Public Sub StripBarExtentsReadBackFromTheReturnFile()
-        RunSafeSample()
+        DetailNew(Sample("SAFE.csx"))
         Dim M As cDetailedModel = cAppDet.DetModel
         Dim F As String = Path.GetTempFileName()
         Dim W As New cXMLFile(F, OpenMode.Output)

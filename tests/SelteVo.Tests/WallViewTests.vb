@@ -6,23 +6,10 @@ Imports SelteVo.Globals
 ' walls' GenerateRebars put in the schedule, called with the schedule's marks.
 Public Class WallViewTests
 
-    Private Shared ReadOnly SampleFile As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "001_SelteVo", "samples", "ETABS.csx"))
-
     ' A new detailing run as Main starts it; the views of the drawing inCaption as it holds them.
     Private Shared Function DrawingViews(ByVal inCaption As String) As List(Of sView2D)
-        Assert.Equal(FunctionResponse.OK, mDetailing.InitializeApplication())
-        Dim x As New cXMLFile(SampleFile, OpenMode.Input)
-        Dim act As New sDetAppActivation(0)
-        act.ReadFromXML(x, "/ZENLELIXDetAppActivation")
-        x.CloseFile()
-        act.GetFileNameModel = SampleFile
-        cAppDet.DetActivation = act
-        cAppDet.Detailer = New cDetailerETABS
-        cAppDet.Detailer.InitializeViewProperties()
-        cAppDet.DetActivation.InitialzePreferences()
-        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.GenerateDetailingModel())
-        cAppDet.Detailer.StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
-        Dim D As cDrawing = Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i)).Single(Function(g) g.Caption = inCaption)
+        DetailNew(Sample("ETABS.csx"))
+        Dim D As cDrawing = AllDrawings().Single(Function(g) g.Caption = inCaption)
         Return D.GrViews.Cast(Of cGrView2D).Select(Function(v) v.View2D).ToList()
     End Function
 

@@ -110,6 +110,13 @@ Public Module PropGridUi
                                                Nothing, {GetType(Object), GetType(String).MakeByRefType()}, Nothing)
         setValue.Invoke(row, {value, Nothing})
     End Sub
+
+    ''' <summary>Commits the entry with the given text picked from a row's drop-down, as a user does.</summary>
+    Public Sub CommitPick(grid As PropertyGrid, label As String, text As String)
+        Dim pickRow = Row(grid, label)
+        Dim editor = DirectCast(pickRow.PropertyDescriptor.GetEditor(GetType(UITypeEditor)), UITypeEditor)
+        Commit(pickRow, editor.EditValue(DirectCast(pickRow, ITypeDescriptorContext), New PropGridDropDownPick(text), pickRow.Value))
+    End Sub
 End Module
 
 ''' <summary>The drop-down service the grid hands an editor: picks the entry with the given text.</summary>

@@ -1,6 +1,5 @@
 Imports System.ComponentModel
 Imports System.Drawing
-Imports System.Drawing.Design
 Imports System.Windows.Forms
 Imports ZENLELIX.ZenvoTia
 
@@ -104,35 +103,12 @@ Public Class TableUnitsTests
         Return list
     End Function
 
-    Private Shared Sub ShowPierTable(model As cModel, script As Action(Of fTableDisplay))
-        Dim tables As New cTableCollection With {.Container = model}
-        Using run = DialogScript.For(Of fTableDisplay)(script)
-            Dim group As cUndoGroup = Nothing
-            tables.DisplayTables(GetType(cPierTable), cUserTableItemCollection.eTableType.none,
-                                 Function()
-                                     If group Is Nothing Then group = model.StartNextUndo("Edit Tables")
-                                     Return group
-                                 End Function)
-            run.Check()
-        End Using
-    End Sub
-
-    Private Shared Sub TypeIntoCell(form As fTableDisplay, row As Integer, column As String, text As String)
-        DirectCast(form.Controls.Find("chkEdit", True)(0), CheckBox).Checked = True
-        Dim grid = TableUi.Grid(form)
-        grid.CurrentCell = grid.Rows(row).Cells(column)
-        grid.BeginEdit(True)
-        grid.EditingControl.Text = text
-        grid.NotifyCurrentCellDirty(True)
-        grid.EndEdit()
-    End Sub
-
     <Fact>
     Public Sub TypedValuesAreStoredInDatabaseUnits()
         Dim model = NewModel()
         Dim piers = TableUnitsTests.Piers(model)
         Dim shown As String = ""
-        ShowPierTable(model,
+        TableUi.ShowTable(Of cPierTable)(model,
             Sub(form)
                 shown = CStr(TableUi.Grid(form).Rows(0).Cells("Height").FormattedValue) & "/" & CStr(TableUi.Grid(form).Rows(0).Cells("Load").FormattedValue)
                 TypeIntoCell(form, 0, "Height", "12.5")
@@ -143,12 +119,6 @@ Public Class TableUnitsTests
         Assert.Equal(150.0, piers(0).Height, 6)
         Assert.Equal(95000.0, piers(1).Load, 6)
         Assert.Equal(120.0, piers(1).Height, 6)
-    End Sub
-
-    ''' <summary>Clicks the tool-strip button of the given text (or name) on a form.</summary>
-    Private Shared Sub ClickTool(form As Form, text As String)
-        TableUi.AllControls(form).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).
-            First(Function(i) i.Name = text OrElse (i.Text IsNot Nothing AndAlso i.Text.Replace("&", "") = text)).PerformClick()
     End Sub
 
     <Fact>
@@ -180,7 +150,7 @@ Public Class TableUnitsTests
         Piers(model)
         Dim shown As String() = Nothing
         Dim filter As String = ""
-        ShowPierTable(model,
+        TableUi.ShowTable(Of cPierTable)(model,
             Sub(form)
                 Using dialog = DialogScript.For(Of fTableFilter)(
                     Sub(f)
@@ -210,7 +180,7 @@ Public Class TableUnitsTests
         Dim caption As String = "", own As String() = Nothing, back As String() = Nothing
         Dim heights = Function(form As fTableDisplay) TableUi.Grid(form).Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
                           Select(Function(r) CStr(r.Cells("Height").FormattedValue)).ToArray()
-        ShowPierTable(model,
+        TableUi.ShowTable(Of cPierTable)(model,
             Sub(form)
                 Dim grid = TableUi.Grid(form)
                 grid.CurrentCell = grid.Rows(0).Cells("Height")
@@ -219,9 +189,7 @@ Public Class TableUnitsTests
                     Sub(f)
                         ' Length Unit: mm from its drop-down, then Number Decimal Places: 0.
                         Dim units = TableUi.AllControls(f).OfType(Of PropertyGrid)().First()
-                        Dim length = PropGridUi.Row(units, "Length Unit")
-                        Dim editor = DirectCast(length.PropertyDescriptor.GetEditor(GetType(UITypeEditor)), UITypeEditor)
-                        PropGridUi.Commit(length, editor.EditValue(DirectCast(length, ITypeDescriptorContext), New PropGridDropDownPick("mm"), length.Value))
+                        PropGridUi.CommitPick(units, "Length Unit", "mm")
                         PropGridUi.Commit(PropGridUi.Row(units, "Number Decimal Places"), "0")
                         ClickTool(f, "OK")
                     End Sub)
@@ -243,7 +211,7 @@ Public Class TableUnitsTests
         Dim model = NewModel()
         Piers(model)
         Dim colours As Color() = Nothing
-        ShowPierTable(model,
+        TableUi.ShowTable(Of cPierTable)(model,
             Sub(form)
                 Dim grid = TableUi.Grid(form)
                 grid.CurrentCell = grid.Rows(0).Cells("Load")
@@ -251,9 +219,7 @@ Public Class TableUnitsTests
                     Sub(f)
                         ' Condition 1 of the Load column: > 60 (kip), cell background yellow.
                         Dim condition = DirectCast(f.Controls.Find("PropertyGrid1", True)(0), PropertyGrid)
-                        Dim op = PropGridUi.Row(condition, "Operator")
-                        Dim editor = DirectCast(op.PropertyDescriptor.GetEditor(GetType(UITypeEditor)), UITypeEditor)
-                        PropGridUi.Commit(op, editor.EditValue(DirectCast(op, ITypeDescriptorContext), New PropGridDropDownPick(">"), op.Value))
+                        PropGridUi.CommitPick(condition, "Operator", ">")
                         PropGridUi.Commit(PropGridUi.Row(condition, "Value"), "60")
                         PropGridUi.Commit(PropGridUi.Row(condition, "Change Cell Background Color"), "Yes")
                         PropGridUi.Commit(PropGridUi.Row(condition, "Cell Background Color"), Color.Yellow)

@@ -149,17 +149,46 @@ Public Module TableUi
 
     ''' <summary>Shows the beam table in fTableDisplay as a host does, running script in the dialog.</summary>
     Public Sub ShowBeamTable(model As cModel, script As Action(Of fTableDisplay))
+        ShowTable(Of cBeamTable)(model, script)
+    End Sub
+
+    ''' <summary>Shows a table of type T in fTableDisplay as a host does, running script in the dialog.</summary>
+    Public Sub ShowTable(Of T As cTable)(model As cModel, script As Action(Of fTableDisplay))
         Dim tables As New cTableCollection With {.Container = model}
         Using run = DialogScript.For(Of fTableDisplay)(script)
             ' The host hands the dialog one undo group for all of its edits.
             Dim group As cUndoGroup = Nothing
-            tables.DisplayTables(GetType(cBeamTable), cUserTableItemCollection.eTableType.none,
+            tables.DisplayTables(GetType(T), cUserTableItemCollection.eTableType.none,
                                  Function()
                                      If group Is Nothing Then group = model.StartNextUndo("Edit Tables")
                                      Return group
                                  End Function)
             run.Check()
         End Using
+    End Sub
+
+    ''' <summary>Types text into a cell of the shown table as a user does, and leaves the cell.</summary>
+    Public Sub TypeIntoCell(form As fTableDisplay, row As Integer, column As String, text As String)
+        DirectCast(form.Controls.Find("chkEdit", True)(0), CheckBox).Checked = True
+        Dim grid = TableUi.Grid(form)
+        grid.CurrentCell = grid.Rows(row).Cells(column)
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = text
+        grid.NotifyCurrentCellDirty(True)
+        grid.EndEdit()
+    End Sub
+
+    ''' <summary>Clicks the tool-strip button of the given name (or text) on a form.</summary>
+    Public Sub ClickTool(form As Form, name As String)
+        For Each strip In TableUi.AllControls(form).OfType(Of ToolStrip)()
+            For Each item As ToolStripItem In strip.Items
+                If item.Name = name OrElse (item.Text IsNot Nothing AndAlso item.Text.Replace("&", "") = name) Then
+                    item.PerformClick()
+                    Return
+                End If
+            Next
+        Next
+        Throw New Exception("no tool button " & name)
     End Sub
 End Module
 
@@ -182,17 +211,6 @@ Public Class TablesTests
         Assert.Equal({"B1=3000", "B2=4500", "B3=6000"}, rows)
         ' The caption carries the column's display units on its second line.
         Assert.Equal("Span" & vbLf & "in", caption)
-    End Sub
-
-    ''' <summary>Types text into a cell of the shown table as a user does, and leaves the cell.</summary>
-    Private Shared Sub TypeIntoCell(form As fTableDisplay, row As Integer, column As String, text As String)
-        DirectCast(form.Controls.Find("chkEdit", True)(0), CheckBox).Checked = True
-        Dim grid = TableUi.Grid(form)
-        grid.CurrentCell = grid.Rows(row).Cells(column)
-        grid.BeginEdit(True)
-        grid.EditingControl.Text = text
-        grid.NotifyCurrentCellDirty(True)
-        grid.EndEdit()
     End Sub
 
     <Fact>
@@ -528,18 +546,6 @@ End Class
 
 <Collection("ZenvoTia core")>
 Public Class TableListTests
-    Private Shared Sub ClickTool(form As Form, name As String)
-        For Each strip In TableUi.AllControls(form).OfType(Of ToolStrip)()
-            For Each item As ToolStripItem In strip.Items
-                If item.Name = name OrElse (item.Text IsNot Nothing AndAlso item.Text.Replace("&", "") = name) Then
-                    item.PerformClick()
-                    Return
-                End If
-            Next
-        Next
-        Throw New Exception("no tool button " & name)
-    End Sub
-
     <Fact>
     Public Sub ListGridShowsValuesInDisplayUnitsAndReturnsTheEditedList()
         Dim model = CoreFixture.NewModel()
