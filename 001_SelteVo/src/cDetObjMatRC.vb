@@ -186,7 +186,8 @@ Public Class cDetObjMatRC
 
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
         '***********************************************************************************************************************
-        cAppDet.CurrentDetObj.MemberType = MemberTypes.Mat
+        MemberType = MemberTypes.Mat
+        cAppDet.CurrentDetObj = Me
         Select Case inView.ViewType
             Case MemberDetViewTypes.Plan
                 ' Layer IDs appear in bar callouts only on the combined plan. Top-only and
@@ -296,6 +297,7 @@ Public Class cDetObjMatRC
 
 
         If myHasPlanView = True Then
+            myPlanView.Caption.MainText = inView.Caption
             inView.View2D = myPlanView
             Return FunctionResponse.OK
         Else
@@ -508,18 +510,16 @@ Public Class cDetObjMatRC
             XSMark.AssignDispTag(RCDetViewItems.SectionMarkSlab.ToString)
             V2D.Annotations.Add(XSMark)
 
-            ' The plan is cached here so later plan-based views reuse it until
-            ' ResetBaseViewsForUpdating clears the flag.
-            myPlanView = V2D
-            myHasPlanView = True
-
-
             '&+ Maintain the refrence between the planview and sections
             V2D.Caption.MainText = inView.Caption
             V2D.Caption.MainDispTag = RCDetViewItems.ViewCaption.ToString
             V2D.FinalizeView()
             myPlanViewBounds = V2D.Bounds
             inView.View2D = V2D
+            ' The plan is cached here so later plan-based views reuse it until
+            ' ResetBaseViewsForUpdating clears the flag.
+            myPlanView = V2D
+            myHasPlanView = True
         End If
     End Function
 
@@ -2491,7 +2491,7 @@ Public Class cDetObjMatRC
         Dim Scale As Double
         mySDObj.ComputeBounds()
 
-        cAppDet.CurrentDetObj.MemberType = MemberTypes.Mat
+        MemberType = MemberTypes.Mat
 
         Dim Bnds As sBounds3D = New sBounds3D(0, 0, 0, 0, 0, 0) 'Empty bounds
 

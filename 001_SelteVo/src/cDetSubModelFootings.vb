@@ -146,7 +146,7 @@ Public Class cDetSubModelFootings
                 If MasObj.IsMaster Then
                     Cnt = Cnt + 1
 
-                    Dim SimilarObjIDs() As String = MasObj.GetSimilarDetObjIDs(True)
+                    Dim SimilarObjIDs() As String = MasObj.GetSimilarDetObjIDs(True, True)
                     Dim SldObj As sSDSlabObject = MasObj.SDSlabObject
                     ' Slabs is 1-based, and only the first outline sets Lx, Ly and T.
                     Dim Sld As sSDSlabOutline = SldObj.Slabs(1)
@@ -372,7 +372,7 @@ Public Class cDetSubModelFootings
 
             If MasObj.IsMaster Then
                 Cnt = Cnt + 1
-                Dim SimilarSlabIDs() As String = MasObj.GetSimilarDetObjIDs(True)
+                Dim SimilarSlabIDs() As String = MasObj.GetSimilarDetObjIDs(True, True)
                 Dim SldObj As sSDSlabObject = MasObj.SDSlabObject
                 Dim Sld As sSDSlabOutline = SldObj.Slabs(1)
                 Dim BB As New sBounds2D(0)

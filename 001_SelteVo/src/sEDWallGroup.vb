@@ -44,6 +44,7 @@ Public Structure sEDWallGroup
         Dim P As sPolygons2D = GeneratePlanPolygons()
         P.AssignDispTag(RCDetViewItems.WallXS.ToString)
         V.Areas.Add(P)
+        V.UpdateEntitiesList()
         V.ComputeBounds()
         Return V
     End Function

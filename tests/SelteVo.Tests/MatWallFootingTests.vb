@@ -1,0 +1,78 @@
+Imports System.Windows.Forms
+Imports SelteVo
+Imports SelteVo.Globals
+
+' The wall group layout plans of the ETABS sample, and a SAFE model with a mat (holding an opening
+' of its own) beside the slab and footings: the views and tables of their drawings.
+Public Class MatWallFootingTests
+
+    ' The SAFE sample with a mat beside the slab holding an opening, two footings of one size and
+    ' a larger one.
+    Private Shared Function MatAndFootings(ByVal inText As String) As String
+        Dim Outline = Function(inType As String, inX1 As Integer, inY1 As Integer, inX2 As Integer, inY2 As Integer) String.Join(vbLf,
+                          "<SDSlabOutline>", "<SectionType>" & inType & "</SectionType>", "<Thickness>24</Thickness>", "<MidPlane>",
+                          $"<Pt>{inX1},{inY1}</Pt>", $"<Pt>{inX2},{inY1}</Pt>", $"<Pt>{inX2},{inY2}</Pt>", $"<Pt>{inX1},{inY2}</Pt>", "</MidPlane>", "</SDSlabOutline>", "")
+        Return inText.Replace("</SDSlabOutlines>", Outline("Mat", 600, 0, 1080, 360) & Outline("Footing", 1200, 0, 1272, 72) &
+                              Outline("Footing", 1200, 288, 1272, 360) & Outline("Footing", 1320, 0, 1416, 96) & "</SDSlabOutlines>").
+                      Replace("</SDSlabOpenings>", "<SDOpeningOutline>" & vbLf & "<IDName>O2</IDName>" & vbLf & "<MidPlane>" & vbLf &
+                              "<Pt>800,150</Pt>" & vbLf & "<Pt>848,150</Pt>" & vbLf & "<Pt>848,198</Pt>" & vbLf & "<Pt>800,198</Pt>" & vbLf &
+                              "</MidPlane>" & vbLf & "</SDOpeningOutline>" & vbLf & "</SDSlabOpenings>")
+    End Function
+
+    Private Shared Function Views(ByVal inCaption As String) As List(Of cGrView2D)
+        Return AllDrawings().Single(Function(d) d.Caption = inCaption).GrViews.Cast(Of cGrView2D).ToList()
+    End Function
+
+    ' Each wall number stands centred 12 model units under its wall on the wall group layout plans,
+    ' in a new run and after a synchronised re-run.
+    <Fact>
+    Public Sub WallNumbersStandUnderTheirWallsAlsoAfterSynchronising()
+        Dim Check = Sub()
+                        For Each V As cGrView2D In Views("Wall Group Layout Plans")
+                            Dim W As New sBounds2D(0)
+                            V.View2D.Areas.UpdateBounds(W)
+                            Dim N As sTextBox = CType(V.View2D.Annotations(1), sTextBox)
+                            Assert.Equal(W.MidX, N.RefPoint.X, 4)
+                            Assert.Equal(W.MinY - 12 / V.View2D.ScaleX, N.RefPoint.Y, 4)
+                            Assert.InRange(V.View2D.Outline.Height, W.Height, 100)
+                        Next
+                    End Sub
+        Dim f1 As String = PreviousCopy("ETABS.csx")
+        Session(f1)
+        Check()
+        Close(f1)
+        Assert.Equal(FunctionResponse.OK, Session(PreviousCopy("ETABS.csx", Path.ChangeExtension(f1, ".cedb")), "No", "Yes"))
+        Check()
+    End Sub
+
+    ' The mat's top and bottom bar plans carry their own captions.
+    <Fact>
+    Public Sub MatPlansCarryTheirViewsCaptions()
+        SafeSession(AddressOf MatAndFootings)
+        For Each V As cGrView2D In Views("Mat Rebar Plan - Top Bars").Concat(Views("Mat Rebar Plan - Bottom Bars"))
+            Assert.Equal({V.Caption, RCDetViewItems.ViewCaption.ToString}, {V.View2D.Caption.MainText, V.View2D.Caption.MainDispTag})
+        Next
+    End Sub
+
+    ' With a mat in the model the main window's tree lists the slab as a slab and the mat as a mat.
+    <Fact>
+    Public Sub SlabAndMatKeepTheirOwnMemberTypeAndCaption()
+        SafeSession(AddressOf MatAndFootings)
+        Using w As New fDetMain
+            Dim T As TreeView = GetControls(w).OfType(Of TreeView)().First()
+            Dim Members = Function(inNode As String) T.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = inNode).Nodes.Cast(Of TreeNode).
+                              Single(Function(n) n.Text.StartsWith("Individual")).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text)
+            Assert.Equal({"Slab1", "Mat1"}, Members("Slabs Views").Concat(Members("Mats Views")))
+        End Using
+        Assert.Equal({"Slab", "Mat"}, {DetModelTypes.Slabs, DetModelTypes.Mats}.Select(Function(m) cAppDet.DetModel(m).DetObjects.Item(0).MemberType.ToString))
+    End Sub
+
+    ' The footings table counts each type's footings: two of the first type, one of the second.
+    <Fact>
+    Public Sub FootingsTableCountsEachTypesFootings()
+        SafeSession(AddressOf MatAndFootings)
+        Dim T As sTextTable = Views("Footings Table")(0).View2D.Tables.Tables(1)
+        Assert.Equal({"2", "1"}, {T.CellText(2, 3), T.CellText(3, 3)})
+    End Sub
+
+End Class
