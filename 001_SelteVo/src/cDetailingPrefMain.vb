@@ -323,6 +323,8 @@ Public Structure sDetPrefMember
         ColumnRC.UpdateFromPrefs()
         WallGroup.UpdateFromPrefs()
         WallStack.UpdateFromPrefs()
+        ColumnHRS.UpdateFromPrefs()
+        FrameHRS.UpdateFromPrefs()
         Footing.UpdateFromPrefs()
         Mat.UpdateFromPrefs()
     End Sub
