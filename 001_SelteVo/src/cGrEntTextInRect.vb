@@ -55,20 +55,14 @@ Public Class cGrEntTextInRect
         End Set
     End Property
     ''' <summary>
-    ''' The box as last drawn (DrawnRect holds its centre and size), or the reference point and
-    ''' estimated text extent before the first draw.
+    ''' The reference point and estimated text extent; these follow Move and Scale, while
+    ''' DrawnRect (the box as last drawn) stays where the last draw left it.
     ''' </summary>
     Public Overrides Function GetBounds() As sBounds2D
         Dim T As sTextBox = TextBox
         Dim B As New sBounds2D(0)
-        If T.DrawnRect.Width > 0 Then
-            With T.DrawnRect
-                B = New sBounds2D(.X1 - .Width / 2, .Y1 - .Height / 2, .X1 + .Width / 2, .Y1 + .Height / 2)
-            End With
-        Else
-            B.Update(New sBounds2D(T.RefPoint.X, T.RefPoint.Y, T.RefPoint.X, T.RefPoint.Y))
-            If T.Text <> "" Then B.Update(T.TextProps.GetTextBounds(T.RefPoint, T.Text, T.Angle))
-        End If
+        B.Update(New sBounds2D(T.RefPoint.X, T.RefPoint.Y, T.RefPoint.X, T.RefPoint.Y))
+        If T.Text <> "" Then B.Update(T.TextProps.GetTextBounds(T.RefPoint, T.Text, T.Angle))
         Return B
     End Function
     Public Overrides Function GetSnapPoints() As sPoints2D
