@@ -344,7 +344,7 @@ namespace CalvoNex
         }
 
         /// <summary>
-        /// Escape, P and D all close the form; P and D then put the previous or first value in the
+        /// Escape, P and F all close the form; P and F then put the previous or first value in the
         /// cell, Escape keeps the cell's current entry.
         /// </summary>
         private void myForm_KeyUp(object sender, System.Windows.Forms.KeyEventArgs e)
@@ -369,6 +369,7 @@ namespace CalvoNex
 
                         break;
                     }
+                case Keys.F:
                 case Keys.D:
                     {
                         myForm.Close();

@@ -159,7 +159,7 @@ namespace CalvoNex.Tests
             grid.RowCount = 2;
             grid[0, 1] = "250";
 
-            var popups = WithPopups(() => new cDataValidator().InitializeDisplay(grid.Rows[0].Cells[1], "Out of range", "30", "20", null), Choose(Keys.D, line));
+            var popups = WithPopups(() => new cDataValidator().InitializeDisplay(grid.Rows[0].Cells[1], "Out of range", "30", "20", null), Choose(Keys.F, line));
 
             Assert.Equal(new[] { "Out of range|F - Use First value (20)|P - Use Previous value (30)|Esc - Close (Keep current value)" }, popups);
             Assert.Equal("20", grid[0, 1]);

@@ -60,7 +60,7 @@ Public Class QuickAnalysisTests
         Dim before = Directory.GetFiles(Path.GetTempPath(), pattern).Length
         cQuickAnalysis.PrintGoModel = True
         Try
-            Assert.True(TorsionOfRectangle(1.0, 1.0, 4, 4, False) > 0)
+            Assert.InRange(TorsionOfRectangle(1.0, 1.0, 20, 20, False), 0.1406 * 0.99, 0.1406 * 1.01)
         Finally
             cQuickAnalysis.PrintGoModel = False
         End Try
