@@ -195,24 +195,35 @@ PostUnits:
     End Sub
 
     Private Sub datGrid_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles datGrid.CellValidating
+        ' Mono's grid raises no CellParsing: it hands here the number it parsed itself, which is
+        ' stored here. On .NET the value here is text and CellParsing converts it.
+        ValidateCellEntry(e.ColumnIndex, e.RowIndex, e.FormattedValue, TypeOf e.FormattedValue Is Double, e.Cancel)
+    End Sub
+
+    ''' <summary>
+    ''' Checks an entry for a cell. A refused entry gets the table's message; an accepted one that
+    ''' no CellParsing follows (storeHere, or a calculated value) is converted and written here.
+    ''' Either way cancel is set, so the grid does not commit the entry itself.
+    ''' </summary>
+    Private Sub ValidateCellEntry(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal formattedValue As Object, ByVal storeHere As Boolean, ByRef cancel As Boolean)
 
         ' No validation while the form is loading.
         If FormLoading Then Exit Sub
 
-        Dim Column As cColumn = m_Table.ColumnCollection(datGrid.Columns(e.ColumnIndex).Name)
+        Dim Column As cColumn = m_Table.ColumnCollection(datGrid.Columns(columnIndex).Name)
 
         Dim ErrorMessage As String = ""
         Dim ValidatedValue As Object = Nothing
         ' An empty (DBNull) entry is accepted without validation.
-        If IsDBNull(e.FormattedValue) Then Exit Sub
+        If IsDBNull(formattedValue) Then Exit Sub
 
-        If Not ValidateDatGridCell(Column, e.FormattedValue, ValidatedValue, ErrorMessage) Then
+        If Not ValidateDatGridCell(Column, formattedValue, ValidatedValue, ErrorMessage) Then
             ' Every part of the message is separated by two spaces.
             ErrorMessage = "Column Name:" & Strings.Space(2) & Column.Name & vbLf & _
-                            "Proposed Value:" & Strings.Space(2) & CStr(e.FormattedValue) & vbLf & _
+                            "Proposed Value:" & Strings.Space(2) & CStr(formattedValue) & vbLf & _
                             "Error Message:" & Strings.Space(2) & ErrorMessage & Strings.Space(2)
 
-            Dim R As Rectangle = datGrid.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, False)
+            Dim R As Rectangle = datGrid.GetCellDisplayRectangle(columnIndex, rowIndex, False)
             Dim TR As Point = New Point(R.Right, R.Top)
             TR = datGrid.PointToScreen(TR)
             Dim TL As Point = New Point(R.Left, R.Top)
@@ -227,14 +238,12 @@ PostUnits:
 
             ' Cancel keeps focus in the cell, and CancelEdit brings back the value it had before
             ' editing.
-            e.Cancel = True
+            cancel = True
             datGrid.CancelEdit()
 
-        ElseIf Not ValidatedValue Is Nothing OrElse TypeOf e.FormattedValue Is Double Then
-            ' Mono's grid raises no CellParsing: it hands here the number it parsed itself, which
-            ' takes the same conversion. On .NET the value here is text and CellParsing converts it.
-            If ValidatedValue Is Nothing Then ValidatedValue = e.FormattedValue
-            e.Cancel = True
+        ElseIf Not ValidatedValue Is Nothing OrElse storeHere Then
+            If ValidatedValue Is Nothing Then ValidatedValue = formattedValue
+            cancel = True
             datGrid.CancelEdit()
 
             Dim ParsingApplied As Boolean
@@ -242,10 +251,12 @@ PostUnits:
             ' here from displayed units to stored units.
             DoCellParsing(Column, ValidatedValue, ParsingApplied)
 
-            datGrid(e.ColumnIndex, e.RowIndex).Value = ValidatedValue
+            datGrid(columnIndex, rowIndex).Value = ValidatedValue
             ' RefreshEdit shows the written value in the cell.
             datGrid.RefreshEdit()
         End If
+        ' Mono's CancelEdit also ends the edit, disposing the editing control that held the keyboard.
+        If cancel AndAlso Not datGrid.IsCurrentCellInEditMode Then datGrid.Focus()
     End Sub
     Private Sub datGrid_ColumnDisplayIndexChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewColumnEventArgs) Handles datGrid.ColumnDisplayIndexChanged
         If FormLoading Then Exit Sub
@@ -284,9 +295,13 @@ PostUnits:
     End Sub
 
     Private Sub datGrid_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles datGrid.DataError
+        ' Mono's grid parses the typed text with the column's type before CellValidating, so unit
+        ' text ("3m") and bad entries fail here: the table checks and parses the text as typed.
+        If (e.Context And DataGridViewDataErrorContexts.Commit) <> 0 AndAlso datGrid(e.ColumnIndex, e.RowIndex).IsInEditMode Then
+            ValidateCellEntry(e.ColumnIndex, e.RowIndex, datGrid(e.ColumnIndex, e.RowIndex).EditedFormattedValue, True, e.Cancel)
         ' Only a FormatException on a Double or Int32 column is marked cancelled. Other errors
         ' keep their default handling.
-        If e.Exception.GetType().Equals(GetType(FormatException)) Then
+        ElseIf e.Exception.GetType().Equals(GetType(FormatException)) Then
             ' Double check to see if ValueType matches, allow that exception
             If datGrid.Columns(e.ColumnIndex).ValueType.Equals(GetType(Double)) Then
                 e.Cancel = True

@@ -796,23 +796,34 @@ Public MustInherit Class fTableList
     End Sub
 
     Private Sub DataGridView1_CellValidating(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles DataGridView1.CellValidating
+        ' Mono's grid raises no CellParsing: it hands here the number it parsed itself, which is
+        ' stored here. On .NET the value here is text and CellParsing converts it.
+        ValidateCellEntry(e.ColumnIndex, e.RowIndex, e.FormattedValue, TypeOf e.FormattedValue Is Double, e.Cancel)
+    End Sub
+
+    ''' <summary>
+    ''' Checks an entry for a cell. A refused entry gets the list's message; an accepted one that
+    ''' no CellParsing follows (storeHere, or a calculated value) is converted and written here.
+    ''' Either way cancel is set, so the grid does not commit the entry itself.
+    ''' </summary>
+    Private Sub ValidateCellEntry(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal formattedValue As Object, ByVal storeHere As Boolean, ByRef cancel As Boolean)
         ' An empty entry is accepted without validation.
-        If IsDBNull(e.FormattedValue) Then Exit Sub
+        If IsDBNull(formattedValue) Then Exit Sub
         ' This routine validates the cell value before leaving the cell.
 
-        Dim unitsType As cDisplayUnit.eType = m_ItemList.Item(e.ColumnIndex).UnitsType
-        Dim item As cColumnInfo = m_ItemList.Item(e.ColumnIndex)
+        Dim unitsType As cDisplayUnit.eType = m_ItemList.Item(columnIndex).UnitsType
+        Dim item As cColumnInfo = m_ItemList.Item(columnIndex)
         Dim msg As String = ""
         Dim calculatedValue As Object = Nothing
-        If Not ValidateDatGridCell(item, e.FormattedValue, calculatedValue, msg) Then
+        If Not ValidateDatGridCell(item, formattedValue, calculatedValue, msg) Then
             ' Value is not acceptable, inform user and reject value.
-            msg = "Column Name:" & Space(2) & m_ColumnName(e.ColumnIndex) & vbLf _
-                & "Proposed Value:" & Space(2) & CType(e.FormattedValue, String) & vbLf _
+            msg = "Column Name:" & Space(2) & m_ColumnName(columnIndex) & vbLf _
+                & "Proposed Value:" & Space(2) & CType(formattedValue, String) & vbLf _
                 & "Error Message:" & Space(2) & msg & Space(2)
 
             ' The cell's top-right and top-left corners, in screen coordinates, let the dialog sit
             ' beside the cell.
-            Dim cell As Rectangle = Me.DataGridView1.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, False)
+            Dim cell As Rectangle = Me.DataGridView1.GetCellDisplayRectangle(columnIndex, rowIndex, False)
             Dim locationLeft As Point = New Point(cell.Right, cell.Top)
             Dim locationRight As Point = New Point(cell.Left, cell.Top)
             locationLeft = Me.DataGridView1.PointToScreen(locationLeft)
@@ -824,23 +835,24 @@ Public MustInherit Class fTableList
             dlg.SetErrorMessage(msg)
             dlg.ShowDialog()
             dlg.Dispose()
-            ' e.Cancel keeps focus in the cell and CancelEdit restores its previous value.
-            e.Cancel = True
+            ' cancel keeps focus in the cell and CancelEdit restores its previous value.
+            cancel = True
             Me.DataGridView1.CancelEdit()
-        ElseIf calculatedValue IsNot Nothing OrElse TypeOf e.FormattedValue Is Double Then
+        ElseIf calculatedValue IsNot Nothing OrElse storeHere Then
             ' A value produced by the calculator replaces what was typed: the edit is cancelled,
             ' the number goes through the same conversion as typed text, and it is written
-            ' straight to the cell. So does the number Mono's grid parsed itself (it raises no
-            ' CellParsing); on .NET the value here is text and CellParsing converts it.
-            If calculatedValue Is Nothing Then calculatedValue = e.FormattedValue
-            e.Cancel = True
+            ' straight to the cell. So does an entry that no CellParsing follows.
+            If calculatedValue Is Nothing Then calculatedValue = formattedValue
+            cancel = True
             Me.DataGridView1.CancelEdit()
 
             Dim parsingApplied As Boolean
             Call DoCellParsing(unitsType, calculatedValue, parsingApplied)
-            Me.DataGridView1.Item(e.ColumnIndex, e.RowIndex).Value = calculatedValue
+            Me.DataGridView1.Item(columnIndex, rowIndex).Value = calculatedValue
             Me.DataGridView1.RefreshEdit()
         End If
+        ' Mono's CancelEdit also ends the edit, disposing the editing control that held the keyboard.
+        If cancel AndAlso Not Me.DataGridView1.IsCurrentCellInEditMode Then Me.DataGridView1.Focus()
     End Sub
 
 
@@ -867,7 +879,11 @@ Public MustInherit Class fTableList
     End Sub
 
     Private Sub DataGridView1_DataError(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles DataGridView1.DataError
-        If e.Exception.GetType().Equals(GetType(System.FormatException)) Then
+        ' Mono's grid parses the typed text with the column's type before CellValidating, so unit
+        ' text ("3m") and bad entries fail here: the list checks and parses the text as typed.
+        If (e.Context And DataGridViewDataErrorContexts.Commit) <> 0 AndAlso Me.DataGridView1(e.ColumnIndex, e.RowIndex).IsInEditMode Then
+            ValidateCellEntry(e.ColumnIndex, e.RowIndex, Me.DataGridView1(e.ColumnIndex, e.RowIndex).EditedFormattedValue, True, e.Cancel)
+        ElseIf e.Exception.GetType().Equals(GetType(System.FormatException)) Then
             If Me.DataGridView1.Columns(e.ColumnIndex).ValueType.Equals(GetType(Double)) Then
                 e.Cancel = True
             ElseIf Me.DataGridView1.Columns(e.ColumnIndex).ValueType.Equals(GetType(Int32)) Then

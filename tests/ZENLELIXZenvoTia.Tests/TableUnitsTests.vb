@@ -237,4 +237,58 @@ Public Class TableUnitsTests
         ' 125 kip and 80 kip are over 60 kip; 50 kip and 20 kip are not.
         Assert.Equal({Color.Empty, Color.Yellow, Color.Yellow, Color.Empty}, colours)
     End Sub
+
+    ' Typed entries, Return and Tab, as a user meets them.
+
+    <Fact>
+    Public Sub TypedUnitTextIsStoredAndABadEntryGetsTheTablesMessage()
+        Dim model = NewModel()
+        Dim piers = TableUnitsTests.Piers(model)
+        Dim message As String = "", editing As Boolean = True
+        TableUi.ShowTable(Of cPierTable)(model,
+            Sub(form)
+                DirectCast(form.Controls.Find("chkEdit", True)(0), CheckBox).Checked = True
+                Dim grid = TableUi.Grid(form)
+                grid.CurrentCell = grid.Rows(0).Cells("Height")
+                grid.Focus()
+                TypeKeys(form, "3m" & vbCr)
+                grid.CurrentCell = grid.Rows(1).Cells("Load")
+                Using errorDialog = DialogScript.For(Of fInputError)(Sub(f) message = String.Join(" ", TableUi.AllControls(f).Select(Function(c) c.Text)))
+                    TypeKeys(form, "abc" & vbCr)
+                    errorDialog.Check()
+                End Using
+                editing = grid.IsCurrentCellInEditMode
+                DirectCast(form.Controls.Find("cmdCommit", True)(0), Button).PerformClick()
+            End Sub)
+        ' 3 m = 118.11 in; "abc" is refused with the table's message and the cell leaves its edit.
+        Assert.Equal(118.110236, piers(0).Height, 6)
+        Assert.Contains("Illegal value!", message)
+        Assert.False(editing)
+        Assert.Equal(125000.0, piers(1).Load)
+    End Sub
+
+    <Fact>
+    Public Sub ListEditorReturnAndTabEndTheEditAndLeaveTheKeyboardWithTheGrid()
+        Dim model = NewModel()
+        Dim list As New fTableList.cItemList(False, False, True)
+        list.AddColumnInfo("Story", cDisplayUnit.eType.Text, "S0", GetType(String))
+        list.AddColumnInfo("Height", cDisplayUnit.eType.Length, 0.0, GetType(Double))
+        list.AddRow("S1", 144.0)
+        list.AddRow("S2", 120.0)
+        Using form As New fTestList(model) With {.ItemList = list}
+            form.Show()
+            Application.DoEvents()
+            Dim grid = form.DataGridView1
+            grid.CurrentCell = grid.Rows(0).Cells(1)
+            grid.Focus()
+            TypeKeys(form, "24" & vbTab)
+            Assert.False(grid.IsCurrentCellInEditMode)
+            grid.CurrentCell = grid.Rows(1).Cells(1)
+            TypeKeys(form, "3m" & vbCr)
+            Assert.False(grid.IsCurrentCellInEditMode)
+            ClickTool(form, "OK")
+        End Using
+        ' 24 ft = 288 in, 3 m = 118.11 in.
+        Assert.Equal({288.0, 118.110236}, {CDbl(list.CellValues(1, 0)), Math.Round(CDbl(list.CellValues(1, 1)), 6)})
+    End Sub
 End Class

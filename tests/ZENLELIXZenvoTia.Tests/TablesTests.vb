@@ -178,6 +178,24 @@ Public Module TableUi
         grid.EndEdit()
     End Sub
 
+    ''' <summary>
+    ''' Types letters, digits and spaces, vbCr for Return and vbTab for Tab, into the control that
+    ''' has the keyboard as the message loop hands keys on: the key down goes through the control's
+    ''' pre-processing (where Return and Tab are dialog keys), then its character follows.
+    ''' </summary>
+    Public Sub TypeKeys(form As Form, text As String)
+        Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For Each ch As Char In text
+            Dim target = AllControls(form).FirstOrDefault(Function(c) c.Focused)
+            If target Is Nothing Then Throw New Exception("no control has the keyboard for " & ch)
+            Dim key = If(ch = vbCr, Keys.Return, If(ch = vbTab, Keys.Tab, CType(AscW(Char.ToUpper(ch)), Keys)))
+            For Each m In {Message.Create(target.Handle, &H100, New IntPtr(key), IntPtr.Zero), Message.Create(target.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)}
+                If target.PreProcessControlMessage(m) = PreProcessControlState.MessageProcessed Then Exit For
+                wndProc.Invoke(target, New Object() {m})
+            Next
+        Next
+    End Sub
+
     ''' <summary>Clicks the tool-strip button of the given name (or text) on a form.</summary>
     Public Sub ClickTool(form As Form, name As String)
         For Each strip In TableUi.AllControls(form).OfType(Of ToolStrip)()
