@@ -164,6 +164,9 @@ Partial Public Class fTableDisplay
             datGrid.Columns(iCol).HeaderText = m_DataSet.Tables(cboTable.Text).Columns(datGrid.Columns(iCol).Name).Caption
             datGrid.Columns(iCol).HeaderCell.style.alignment = DataGridViewContentAlignment.BottomCenter
         Next
+        ' Mono does not grow the headers to the name and units lines (ColumnHeadersHeightSizeMode
+        ' AutoSize); .NET, which does, keeps this height aside.
+        datGrid.ColumnHeadersHeight = 2 * datGrid.ColumnHeadersDefaultCellStyle.Font.Height + 10
 
         ' For each display position from 0 up, the loop finds the first cColumn with that index
         ' and the grid column of the same name, ignoring case. Assigning positions in ascending

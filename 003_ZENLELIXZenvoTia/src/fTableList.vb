@@ -199,6 +199,9 @@ Public MustInherit Class fTableList
                 End If
                 m_HeaderText(c) = m_HeaderText(c) & vbLf & unitString(c)
             Next
+            ' Mono does not grow the headers to the name and units lines
+            ' (ColumnHeadersHeightSizeMode AutoSize); .NET, which does, keeps this height aside.
+            DataGridView1.ColumnHeadersHeight = 2 * DataGridView1.ColumnHeadersDefaultCellStyle.Font.Height + 10
         End If
         For c = 0 To m_ItemList.ColumnCount - 1
             ' Relies on the bound grid creating its columns in the table's column order, one per

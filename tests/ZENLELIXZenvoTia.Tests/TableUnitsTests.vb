@@ -238,7 +238,7 @@ Public Class TableUnitsTests
         Assert.Equal({Color.Empty, Color.Yellow, Color.Yellow, Color.Empty}, colours)
     End Sub
 
-    ' Typed entries, Return and Tab, as a user meets them.
+    ' Typed entries, Return and Tab, and the header's units line, as a user meets them.
 
     <Fact>
     Public Sub TypedUnitTextIsStoredAndABadEntryGetsTheTablesMessage()
@@ -290,5 +290,26 @@ Public Class TableUnitsTests
         End Using
         ' 24 ft = 288 in, 3 m = 118.11 in.
         Assert.Equal({288.0, 118.110236}, {CDbl(list.CellValues(1, 0)), Math.Round(CDbl(list.CellValues(1, 1)), 6)})
+    End Sub
+
+    <Fact>
+    Public Sub ColumnHeadersShowTheNameAndTheUnitsLine()
+        Dim model = NewModel()
+        Piers(model)
+        Dim lines As Integer
+        TableUi.ShowTable(Of cPierTable)(model,
+            Sub(form)
+                Dim grid = TableUi.Grid(form)
+                Using shot As New Bitmap(grid.Width, grid.Height)
+                    grid.DrawToBitmap(shot, New Rectangle(Point.Empty, grid.Size))
+                    ' The rows of the Load header that hold ink, and the text lines they make.
+                    Dim header = grid.GetCellDisplayRectangle(grid.Columns("Load").Index, -1, False)
+                    Dim inked = Enumerable.Range(header.Top, header.Height).Where(
+                        Function(y) Enumerable.Range(header.Left + 2, header.Width - 4).Any(Function(x) shot.GetPixel(x, y).GetBrightness() < 0.4)).ToList()
+                    lines = inked.Where(Function(y) Not inked.Contains(y - 1)).Count()
+                End Using
+            End Sub)
+        ' "Load" and "kip".
+        Assert.Equal(2, lines)
     End Sub
 End Class
