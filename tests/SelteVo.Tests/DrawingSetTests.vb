@@ -13,20 +13,6 @@ Public Class DrawingSetTests
         Return AllDrawings().ToList()
     End Function
 
-    Private Shared Function Views(ByVal inDrgs As List(Of cDrawing), ByVal inCaption As String) As List(Of cGrView2D)
-        Return inDrgs.Single(Function(d) d.Caption = inCaption).GrViews.Cast(Of cGrView2D).ToList()
-    End Function
-
-    ' Model text, one tag a line: a slab outline (SAFE) and a steel column of story 2 (ETABS).
-    Private Shared Function Outline(ByVal inType As String, ByVal inX1 As Integer, ByVal inX2 As Integer) As String
-        Return String.Join(vbLf, "<SDSlabOutline>", "<SectionType>" & inType & "</SectionType>", "<Thickness>24</Thickness>", "<MidPlane>",
-                           $"<Pt>{inX1},0</Pt>", $"<Pt>{inX2},0</Pt>", $"<Pt>{inX2},360</Pt>", $"<Pt>{inX1},360</Pt>", "</MidPlane>", "</SDSlabOutline>", "")
-    End Function
-    Private Shared Function SteelColumn(ByVal inY As Integer, ByVal inDepth As Integer) As String
-        Return String.Join(vbLf, "<EDColumnHRS>", "<StoryID>2</StoryID>", $"<Pt1>720,{inY},0</Pt1>", $"<Pt2>720,{inY},144</Pt2>", "<EDFrameXS>",
-                           "<IDName>W" & inDepth & "</IDName>", "<ShapeID>Isection</ShapeID>", $"<Depth>{inDepth}</Depth>", "<TopB>8</TopB>", "</EDFrameXS>", "</EDColumnHRS>", "")
-    End Function
-
     ' One cover sheet first, then the notes pages in the notes slot, and no blank sheet or
     ' placeholder view anywhere.
     <Fact>
@@ -45,11 +31,11 @@ Public Class DrawingSetTests
     ' wall stack's drawing holds its elevation over both stories (2 x 144 in) and its section.
     <Fact>
     Public Sub EachListedDrawingIsMadeForTheMembersOfTheModel()
-        Dim D As List(Of cDrawing) = Run("SAFE.csx")
-        Assert.Equal(2, Views(D, "Tendon Layout Plan").Single().View2D.Plines.Count)
-        Assert.Single(Views(D, "Beam Framing Plans"))
-        D = Run("ETABS.csx")
-        Dim W As List(Of cGrView2D) = Views(D, "Wall Stack Reinforcement")
+        Run("SAFE.csx")
+        Assert.Equal(2, Views("Tendon Layout Plan").Single().View2D.Plines.Count)
+        Assert.Single(Views("Beam Framing Plans"))
+        Run("ETABS.csx")
+        Dim W As List(Of cGrView2D) = Views("Wall Stack Reinforcement")
         Assert.Equal({"Elevation", "Section"}, W.Select(Function(v) v.ViewType.ToString))
         Assert.Equal(288 / W(0).View2D.ScaleY, W(0).ProjectedBounds.Height, 6)
     End Sub
@@ -58,9 +44,9 @@ Public Class DrawingSetTests
     ' each get a mark of their own.
     <Fact>
     Public Sub EveryWallGroupAndSteelColumnStackKeepsItsOwnMark()
-        Dim D As List(Of cDrawing) = Run("ETABS.csx", Function(t) t.Replace("</ETABSDetailingModel>",
-                                         "<EDColumnsHRS>" & vbLf & SteelColumn(0, 10) & SteelColumn(120, 12) & SteelColumn(240, 14) & "</EDColumnsHRS>" & vbLf & "</ETABSDetailingModel>"))
-        Assert.Equal({"W-1:Plan", "W-2:Plan"}, Views(D, "Wall Group Reinforcement").Select(Function(v) v.Caption))
+        Run("ETABS.csx", Function(t) t.Replace("</ETABSDetailingModel>",
+                         "<EDColumnsHRS>" & vbLf & SteelColumn(2, 0, 0, 10) & SteelColumn(2, 0, 120, 12) & SteelColumn(2, 0, 240, 14) & "</EDColumnsHRS>" & vbLf & "</ETABSDetailingModel>"))
+        Assert.Equal({"W-1:Plan", "W-2:Plan"}, Views("Wall Group Reinforcement").Select(Function(v) v.Caption))
         Dim S As cDetailedObjects = cAppDet.DetModel(DetModelTypes.ColumnsHRS).DetObjects
         Assert.Equal({"SC-1", "SC-2", "SC-3"}, Enumerable.Range(0, S.Count).Select(Function(i) S.Item(i).Caption))
     End Sub
@@ -70,11 +56,11 @@ Public Class DrawingSetTests
     <Fact>
     Public Sub MatPlanHoldsNoneOfTheSlabsOpenings()
         Dim Plans = Function(inOpening As Boolean) As List(Of cGrView2D)
-                        Dim D As List(Of cDrawing) = Run("SAFE.csx", Function(t)
-                                                                          t = t.Replace("</SDSlabOutlines>", Outline("Mat", 600, 1080) & "</SDSlabOutlines>")
-                                                                          Return If(inOpening, t, Regex.Replace(t, "<SDSlabOpenings>.*</SDSlabOpenings>", "", RegexOptions.Singleline))
-                                                                      End Function)
-                        Return {"Slab Rebar Plan - Top Bars", "Mat Rebar Plan - Top Bars"}.Select(Function(c) Views(D, c).Single()).ToList()
+                        Run("SAFE.csx", Function(t)
+                                            t = t.Replace("</SDSlabOutlines>", SlabOutline("Mat", 600, 0, 1080, 360) & "</SDSlabOutlines>")
+                                            Return If(inOpening, t, Regex.Replace(t, "<SDSlabOpenings>.*</SDSlabOpenings>", "", RegexOptions.Singleline))
+                                        End Function)
+                        Return {"Slab Rebar Plan - Top Bars", "Mat Rebar Plan - Top Bars"}.Select(Function(c) Views(c).Single()).ToList()
                     End Function
         Dim Size = Function(V As cGrView2D) {V.View2D.Lines.Count + V.View2D.Plines.Count + V.View2D.RebarCalls.Count, V.ProjectedBounds.Width}
         Dim A As List(Of cGrView2D) = Plans(True), B As List(Of cGrView2D) = Plans(False)

@@ -40,11 +40,6 @@ Public Class DrawingTests
         Return New cGrView2D With {.View2D = V, .Caption = cap, .ViewType = MemberDetViewTypes.Plan, .IsCurrent = True}
     End Function
 
-    Private Shared Sub Mouse(ByVal pic As PictureBox, ByVal what As String, ByVal x As Single, ByVal y As Single)
-        GetType(Control).GetMethod(what, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(pic,
-            New Object() {New MouseEventArgs(MouseButtons.Left, 1, CInt(x), CInt(y), 0)})
-    End Sub
-
     ' True when some pixel within 1 of (x, y) is dark.
     Private Shared Function Inked(ByVal img As Bitmap, ByVal x As Single, ByVal y As Single) As Boolean
         For dx As Integer = -1 To 1

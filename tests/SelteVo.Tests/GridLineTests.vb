@@ -66,36 +66,23 @@ Public Class GridLineTests
         Try
             Using w As New fDetMain
                 Dim drg As Integer = Enumerable.Range(0, cAppDet.Drawings.Count).First(Function(i) cAppDet.Drawings(i).Caption = "Slab Rebar Plan - Top Bars")
-                Dim h As EventHandler = Sub(s, e)
-                                            Dim d As fCDFilePrintView = Application.OpenForms.OfType(Of fCDFilePrintView)().FirstOrDefault()
-                                            If page IsNot Nothing OrElse d Is Nothing OrElse Not d.Visible Then Return
-                                            d.optScaleToFit.Checked = True
-                                            d.btnStartPrinting.PerformClick()
-                                            page = New Bitmap(pc.GetPreviewPageInfo()(0).Image)
-                                            d.Close()
-                                        End Sub
                 GetControls(w).OfType(Of ListBox)().First().SelectedIndex = drg
-                AddHandler Application.Idle, h
-                w.PrintView()
-                RemoveHandler Application.Idle, h
+                WhenOpen(Of fCDFilePrintView)(Sub(d)
+                                                  d.optScaleToFit.Checked = True
+                                                  d.btnStartPrinting.PerformClick()
+                                                  page = New Bitmap(pc.GetPreviewPageInfo()(0).Image)
+                                              End Sub, Sub() w.PrintView())
             End Using
         Finally
             cApp.PrintDocView.PrintController = New StandardPrintController
         End Try
         ' The ink below the header band, against the page's width and its area within 0.5 in margins.
-        Dim minX As Integer = page.Width, maxX As Integer = 0, minY As Integer = page.Height, maxY As Integer = 0
-        For y As Integer = page.Height \ 8 To page.Height - 1
-            For x As Integer = 0 To page.Width - 1
-                If page.GetPixel(x, y).GetBrightness < 0.5 Then
-                    minX = Math.Min(minX, x) : maxX = Math.Max(maxX, x) : minY = Math.Min(minY, y) : maxY = Math.Max(maxY, y)
-                End If
-            Next
-        Next
+        Dim r As Rectangle = InkBox(page)
         Dim dpi As Double = page.Width / (cApp.PrintDocView.DefaultPageSettings.PaperSize.Width / 100)
-        Assert.True(maxX - minX > page.Width * 0.8, (minX & "-" & maxX).ToString)
-        Assert.InRange((minX + maxX) / 2.0, page.Width / 2.0 - 0.25 * dpi, page.Width / 2.0 + 0.25 * dpi)
-        Assert.InRange((minY + maxY) / 2.0, page.Height / 2.0 - 0.5 * dpi, page.Height / 2.0 + 0.5 * dpi)
-        Assert.True(maxY < page.Height - 0.5 * dpi, maxY.ToString)
+        Assert.True(r.Width > page.Width * 0.8, (r.Left & "-" & r.Right).ToString)
+        Assert.InRange((r.Left + r.Right) / 2.0, page.Width / 2.0 - 0.25 * dpi, page.Width / 2.0 + 0.25 * dpi)
+        Assert.InRange((r.Top + r.Bottom) / 2.0, page.Height / 2.0 - 0.5 * dpi, page.Height / 2.0 + 0.5 * dpi)
+        Assert.True(r.Bottom < page.Height - 0.5 * dpi, r.Bottom.ToString)
     End Sub
 
 End Class

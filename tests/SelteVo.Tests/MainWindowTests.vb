@@ -8,33 +8,6 @@ Imports SelteVo.Globals
 ' every modal form is driven and closed from Application.Idle, so no test waits for a user.
 Public Class MainWindowTests
 
-    ' Runs inRun; on the first idle moment a visible form of type T is open, inAct drives it and
-    ' the form is closed (also when an assertion inside fails, which is then thrown here).
-    Private Shared Sub WhenOpen(Of T As Form)(ByVal inAct As Action(Of T), ByVal inRun As Action)
-        Dim fault As Exception = Nothing, seen As Boolean = False
-        Dim h As EventHandler = Sub(s, e)
-                                    Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                    If seen OrElse f Is Nothing OrElse Not f.Visible Then Return
-                                    seen = True
-                                    Try
-                                        inAct(f)
-                                    Catch ex As Exception
-                                        fault = ex
-                                    Finally
-                                        If Not f.IsDisposed Then f.Close()
-                                    End Try
-                                End Sub
-        AddHandler Application.Idle, h
-        Try
-            inRun()
-        Catch ex As Exception When fault IsNot Nothing
-        Finally
-            RemoveHandler Application.Idle, h
-        End Try
-        If fault IsNot Nothing Then Throw New Exception(fault.Message, fault)
-        Assert.True(seen, GetType(T).Name & " was not shown")
-    End Sub
-
     Private Shared Function ListItems(ByVal inForm As fDetMain) As List(Of String)
         Dim l As ListBox = GetControls(inForm).OfType(Of ListBox)().First()
         Return l.Items.Cast(Of Object).Select(Function(o) o.ToString).ToList()
@@ -55,17 +28,9 @@ Public Class MainWindowTests
         Assert.Same(cAppDet.Drawings(0), model)
     End Sub
 
-    Private Shared Sub Mouse(ByVal pic As PictureBox, ByVal what As String, ByVal x As Single, ByVal y As Single)
-        GetType(Control).GetMethod(what, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(pic,
-            New Object() {New MouseEventArgs(MouseButtons.Left, 1, CInt(x), CInt(y), 0)})
-    End Sub
     Private Shared Function Field(ByVal inObj As Object, ByVal inName As String) As Object
         Return inObj.GetType.GetField(inName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(inObj)
     End Function
-    Private Shared Sub Click(ByVal pic As PictureBox, ByVal x As Single, ByVal y As Single)
-        Mouse(pic, "OnMouseDown", x, y)
-        Mouse(pic, "OnMouseUp", x, y)
-    End Sub
 
     <Fact>
     Public Sub ViewTextAndAlignedDimensionLineAddedInTheEditorAreWrittenBackOnOK()

@@ -9,18 +9,11 @@ Public Class MatWallFootingTests
     ' The SAFE sample with a mat beside the slab holding an opening, two footings of one size and
     ' a larger one.
     Private Shared Function MatAndFootings(ByVal inText As String) As String
-        Dim Outline = Function(inType As String, inX1 As Integer, inY1 As Integer, inX2 As Integer, inY2 As Integer) String.Join(vbLf,
-                          "<SDSlabOutline>", "<SectionType>" & inType & "</SectionType>", "<Thickness>24</Thickness>", "<MidPlane>",
-                          $"<Pt>{inX1},{inY1}</Pt>", $"<Pt>{inX2},{inY1}</Pt>", $"<Pt>{inX2},{inY2}</Pt>", $"<Pt>{inX1},{inY2}</Pt>", "</MidPlane>", "</SDSlabOutline>", "")
-        Return inText.Replace("</SDSlabOutlines>", Outline("Mat", 600, 0, 1080, 360) & Outline("Footing", 1200, 0, 1272, 72) &
-                              Outline("Footing", 1200, 288, 1272, 360) & Outline("Footing", 1320, 0, 1416, 96) & "</SDSlabOutlines>").
+        Return inText.Replace("</SDSlabOutlines>", SlabOutline("Mat", 600, 0, 1080, 360) & SlabOutline("Footing", 1200, 0, 1272, 72) &
+                              SlabOutline("Footing", 1200, 288, 1272, 360) & SlabOutline("Footing", 1320, 0, 1416, 96) & "</SDSlabOutlines>").
                       Replace("</SDSlabOpenings>", "<SDOpeningOutline>" & vbLf & "<IDName>O2</IDName>" & vbLf & "<MidPlane>" & vbLf &
                               "<Pt>800,150</Pt>" & vbLf & "<Pt>848,150</Pt>" & vbLf & "<Pt>848,198</Pt>" & vbLf & "<Pt>800,198</Pt>" & vbLf &
                               "</MidPlane>" & vbLf & "</SDOpeningOutline>" & vbLf & "</SDSlabOpenings>")
-    End Function
-
-    Private Shared Function Views(ByVal inCaption As String) As List(Of cGrView2D)
-        Return AllDrawings().Single(Function(d) d.Caption = inCaption).GrViews.Cast(Of cGrView2D).ToList()
     End Function
 
     ' Each wall number stands centred 12 model units under its wall on the wall group layout plans,

@@ -61,20 +61,12 @@ Public Class PrefsPrintTests
                 Dim list As ListBox = GetControls(w).OfType(Of ListBox)().First()
                 For Each cap As String In {"Beam Rebar", "Slab Sections (1 of 4)"}
                     list.SelectedIndex = Captions().IndexOf(cap)
-                    Dim seen As Boolean = False
-                    Dim h As EventHandler = Sub(s, e)
-                                                Dim d As fCDFilePrintView = Application.OpenForms.OfType(Of fCDFilePrintView)().FirstOrDefault()
-                                                If seen OrElse d Is Nothing OrElse Not d.Visible Then Return
-                                                seen = True
-                                                scales.Add(d.cboScale.Text)
-                                                d.optUseScale.Checked = (cap = "Slab Sections (1 of 4)")
-                                                d.btnStartPrinting.PerformClick()
-                                                pages.AddRange(pc.GetPreviewPageInfo().Select(Function(p) New Bitmap(p.Image)))
-                                                d.Close()
-                                            End Sub
-                    AddHandler Application.Idle, h
-                    w.PrintView()
-                    RemoveHandler Application.Idle, h
+                    WhenOpen(Of fCDFilePrintView)(Sub(d)
+                                                      scales.Add(d.cboScale.Text)
+                                                      d.optUseScale.Checked = (cap = "Slab Sections (1 of 4)")
+                                                      d.btnStartPrinting.PerformClick()
+                                                      pages.AddRange(pc.GetPreviewPageInfo().Select(Function(p) New Bitmap(p.Image)))
+                                                  End Sub, Sub() w.PrintView())
                 Next
             End Using
         Finally

@@ -1,3 +1,5 @@
+Imports System.Drawing
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports SelteVo
 Imports SelteVo.Globals
@@ -114,6 +116,72 @@ Friend Module Sessions
 
     Friend Function GetControls(ByVal inC As Control) As IEnumerable(Of Control)
         Return inC.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(GetControls(c)))
+    End Function
+
+    ' The views of the drawing of that caption.
+    Friend Function Views(ByVal inCaption As String) As List(Of cGrView2D)
+        Return AllDrawings().Single(Function(d) d.Caption = inCaption).GrViews.Cast(Of cGrView2D).ToList()
+    End Function
+
+    ' Model text, one tag a line: a slab outline (SAFE) and a steel column stack at x = 720 over
+    ' the story that spans inZ to inZ + 144 (ETABS).
+    Friend Function SlabOutline(ByVal inType As String, ByVal inX1 As Integer, ByVal inY1 As Integer, ByVal inX2 As Integer, ByVal inY2 As Integer) As String
+        Return String.Join(vbLf, "<SDSlabOutline>", "<SectionType>" & inType & "</SectionType>", "<Thickness>24</Thickness>", "<MidPlane>",
+                           $"<Pt>{inX1},{inY1}</Pt>", $"<Pt>{inX2},{inY1}</Pt>", $"<Pt>{inX2},{inY2}</Pt>", $"<Pt>{inX1},{inY2}</Pt>", "</MidPlane>", "</SDSlabOutline>", "")
+    End Function
+    Friend Function SteelColumn(ByVal inStoryID As Integer, ByVal inZ As Integer, ByVal inY As Integer, ByVal inDepth As Integer) As String
+        Return String.Join(vbLf, "<EDColumnHRS>", $"<StoryID>{inStoryID}</StoryID>", $"<Pt1>720,{inY},{inZ}</Pt1>", $"<Pt2>720,{inY},{inZ + 144}</Pt2>", "<EDFrameXS>",
+                           "<IDName>W" & inDepth & "</IDName>", "<ShapeID>Isection</ShapeID>", $"<Depth>{inDepth}</Depth>", "<TopB>8</TopB>", "</EDFrameXS>", "</EDColumnHRS>", "")
+    End Function
+
+    ' Runs inRun; on the first idle moment a visible form of type T is open, inAct drives it and
+    ' the form is closed (also when an assertion inside fails, which is then thrown here).
+    Friend Sub WhenOpen(Of T As Form)(ByVal inAct As Action(Of T), ByVal inRun As Action)
+        Dim fault As Exception = Nothing, seen As Boolean = False
+        Dim h As EventHandler = Sub(s, e)
+                                    Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                    If seen OrElse f Is Nothing OrElse Not f.Visible Then Return
+                                    seen = True
+                                    Try
+                                        inAct(f)
+                                    Catch ex As Exception
+                                        fault = ex
+                                    Finally
+                                        If Not f.IsDisposed Then f.Close()
+                                    End Try
+                                End Sub
+        AddHandler Application.Idle, h
+        Try
+            inRun()
+        Catch ex As Exception When fault IsNot Nothing
+        Finally
+            RemoveHandler Application.Idle, h
+        End Try
+        If fault IsNot Nothing Then Throw New Exception(fault.Message, fault)
+        Assert.True(seen, GetType(T).Name & " was not shown")
+    End Sub
+
+    Friend Sub Mouse(ByVal pic As PictureBox, ByVal what As String, ByVal x As Single, ByVal y As Single)
+        GetType(Control).GetMethod(what, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(pic,
+            New Object() {New MouseEventArgs(MouseButtons.Left, 1, CInt(x), CInt(y), 0)})
+    End Sub
+    Friend Sub Click(ByVal pic As PictureBox, ByVal x As Single, ByVal y As Single)
+        Mouse(pic, "OnMouseDown", x, y)
+        Mouse(pic, "OnMouseUp", x, y)
+    End Sub
+
+    ' The box of a printed page's dark pixels under its header band (top eighth); Right and Bottom
+    ' are its last dark column and row.
+    Friend Function InkBox(ByVal b As Bitmap) As Rectangle
+        Dim x0 As Integer = b.Width, x1 As Integer = -1, y0 As Integer = b.Height, y1 As Integer = -1
+        For y As Integer = b.Height \ 8 To b.Height - 1
+            For x As Integer = 0 To b.Width - 1
+                If b.GetPixel(x, y).GetBrightness < 0.5 Then
+                    x0 = Math.Min(x0, x) : x1 = Math.Max(x1, x) : y0 = Math.Min(y0, y) : y1 = Math.Max(y1, y)
+                End If
+            Next
+        Next
+        Return Rectangle.FromLTRB(x0, y0, x1, y1)
     End Function
 
 End Module

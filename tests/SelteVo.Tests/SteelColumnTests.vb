@@ -5,19 +5,14 @@ Imports SelteVo.Globals
 ' three steel column stacks over the roof story at x = 720.
 Public Class SteelColumnTests
 
-    Private Shared Function SteelColumn(ByVal inY As Integer) As String
-        Return String.Join(vbLf, "<EDColumnHRS>", "<StoryID>1</StoryID>", $"<Pt1>720,{inY},144</Pt1>", $"<Pt2>720,{inY},288</Pt2>", "<EDFrameXS>",
-                           $"<IDName>W{10 + inY \ 60}</IDName>", "<ShapeID>Isection</ShapeID>", $"<Depth>{10 + inY \ 60}</Depth>", "<TopB>8</TopB>", "</EDFrameXS>", "</EDColumnHRS>", "")
-    End Function
-
     ' The steel sub model's layout plans make the drawing, each at the steel columns' framing scale
     ' (1:96): the RC columns, which rise from the base, on the Base and the Story2 plan, the steel
     ' stacks only on Story2's, each mark under its column (steel 720 in right of C-1).
     <Fact>
     Public Sub ColumnLayoutPlansDrawSteelAndRCColumnsAtScale()
         DetailNew(SampleCopy("ETABS.csx", Function(t) t.Replace("</ETABSDetailingModel>",
-                             "<EDColumnsHRS>" & vbLf & SteelColumn(0) & SteelColumn(120) & SteelColumn(240) & "</EDColumnsHRS>" & vbLf & "</ETABSDetailingModel>")))
-        Dim V As List(Of sView2D) = AllDrawings().Single(Function(d) d.Caption = "Column Layout Plans").GrViews.Cast(Of cGrView2D).Select(Function(g) g.View2D).ToList()
+                             "<EDColumnsHRS>" & vbLf & SteelColumn(1, 144, 0, 10) & SteelColumn(1, 144, 120, 12) & SteelColumn(1, 144, 240, 14) & "</EDColumnsHRS>" & vbLf & "</ETABSDetailingModel>")))
+        Dim V As List(Of sView2D) = Views("Column Layout Plans").Select(Function(g) g.View2D).ToList()
         Dim Marks = Function(inV As sView2D) Enumerable.Range(1, inV.Annotations.Count).ToDictionary(Function(i) CStr(inV.Annotations.Item(i).Text), Function(i) CType(inV.Annotations.Item(i).RefPoint, sPoint2D))
         Dim RC As String() = {"C-1(1)", "C-2(2)", "C-3(3)", "C-4(4)"}
         Assert.Equal({"Column Layout - Base (EL. 0"")", "Column Layout - Story2 (EL. 12'-0"")"}, V.Select(Function(x) x.Caption.MainText))

@@ -9,8 +9,7 @@ Public Class WallViewTests
     ' A new detailing run as Main starts it; the views of the drawing inCaption as it holds them.
     Private Shared Function DrawingViews(ByVal inCaption As String) As List(Of sView2D)
         DetailNew(Sample("ETABS.csx"))
-        Dim D As cDrawing = AllDrawings().Single(Function(g) g.Caption = inCaption)
-        Return D.GrViews.Cast(Of cGrView2D).Select(Function(v) v.View2D).ToList()
+        Return Views(inCaption).Select(Function(v) v.View2D).ToList()
     End Function
 
     ' The rows of a sub model's schedule for inMember as (number, "number-mark size").

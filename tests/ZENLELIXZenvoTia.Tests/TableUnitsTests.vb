@@ -103,6 +103,16 @@ Public Class TableUnitsTests
         Return list
     End Function
 
+    ' The list editor's items: two stories and their heights (144 and 120 in).
+    Private Shared Function StoryList() As fTableList.cItemList
+        Dim list As New fTableList.cItemList(False, False, True)
+        list.AddColumnInfo("Story", cDisplayUnit.eType.Text, "S0", GetType(String))
+        list.AddColumnInfo("Height", cDisplayUnit.eType.Length, 0.0, GetType(Double))
+        list.AddRow("S1", 144.0)
+        list.AddRow("S2", 120.0)
+        Return list
+    End Function
+
     <Fact>
     Public Sub TypedValuesAreStoredInDatabaseUnits()
         Dim model = NewModel()
@@ -124,11 +134,7 @@ Public Class TableUnitsTests
     <Fact>
     Public Sub ListEditorStoresTypedValuesInDatabaseUnits()
         Dim model = NewModel()
-        Dim list As New fTableList.cItemList(False, False, True)
-        list.AddColumnInfo("Story", cDisplayUnit.eType.Text, "S0", GetType(String))
-        list.AddColumnInfo("Height", cDisplayUnit.eType.Length, 0.0, GetType(Double))
-        list.AddRow("S1", 144.0)
-        list.AddRow("S2", 120.0)
+        Dim list = StoryList()
         Using form As New fTestList(model) With {.ItemList = list}
             form.Show()
             Application.DoEvents()
@@ -270,11 +276,7 @@ Public Class TableUnitsTests
     <Fact>
     Public Sub ListEditorReturnAndTabEndTheEditAndLeaveTheKeyboardWithTheGrid()
         Dim model = NewModel()
-        Dim list As New fTableList.cItemList(False, False, True)
-        list.AddColumnInfo("Story", cDisplayUnit.eType.Text, "S0", GetType(String))
-        list.AddColumnInfo("Height", cDisplayUnit.eType.Length, 0.0, GetType(Double))
-        list.AddRow("S1", 144.0)
-        list.AddRow("S2", 120.0)
+        Dim list = StoryList()
         Using form As New fTestList(model) With {.ItemList = list}
             form.Show()
             Application.DoEvents()
