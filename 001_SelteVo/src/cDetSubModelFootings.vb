@@ -456,9 +456,9 @@ Public Class cDetSubModelFootings
                 If FtBarQty(I) > 0 Then
                     Cnt = Cnt + 1
                     Dim StrLen As String = cApp.WorkUnits.ConvertUnitAndFormatBarLengthForBOQ(FtBarQty(I))
-                    ' 1.0E3*0.49/12^3 is about 0.2836. A bar area of 0.31 therefore gives about
-                    ' 0.0879 per unit length.
-                    Dim Area As Double = cApp.RebarSet.Area(AllBarDesigs(I)) * (1.0E+03 * 0.49) / (12 ^ 3)
+                    ' Steel weighs 0.49 kip/ft3 = 0.49/12^3 kip/in3 in the model's kip-in units; a bar
+                    ' area of 0.31 in2 therefore gives about 0.0879 lb/in.
+                    Dim Area As Double = cApp.RebarSet.Area(AllBarDesigs(I)) * 0.49 / (12 ^ 3)
                     Dim TotWt As Double = FtBarQty(I) * Area
                     Dim StrWt As String = cApp.WorkUnits.ConvertUnitAndFormatNumber(TotWt, DataTypes.BOQWeight)
                     TotalWt = TotalWt + TotWt

@@ -68,4 +68,20 @@ Public Class MatWallFootingTests
         Assert.Equal({"2", "1"}, {T.CellText(2, 3), T.CellText(3, 3)})
     End Sub
 
+    ' The footings' bill of quantities, picked in the main window's tree, weighs each bar size's
+    ' length at 0.49 kip/ft3 of steel: 0.31 in2 #5 bars, in pounds.
+    <Fact>
+    Public Sub FootingsBillWeighsItsBarsInPounds()
+        SafeSession(AddressOf MatAndFootings)
+        Using w As New fDetMain
+            w.Show()
+            Dim T As TreeView = GetControls(w).OfType(Of TreeView)().First()
+            T.SelectedNode = T.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = "Footings Bill of Quantities")
+            Dim B As sTextTable = w.CurrentView.View2D.Tables.Tables(1)
+            Assert.Equal({"#5", "Weight(lb)"}, {B.CellText(2, 2), B.CellText(1, 4)})
+            Assert.Equal(CDbl(B.CellText(2, 3)) * 12 * 0.31 * 0.49 / 1.728, CDbl(B.CellText(2, 4)), 1)
+            Assert.Equal(B.CellText(2, 4), B.CellText(3, 4))
+        End Using
+    End Sub
+
 End Class
