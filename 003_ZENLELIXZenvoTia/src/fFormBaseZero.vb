@@ -186,6 +186,8 @@ Public Partial Class fFormBaseZero
 
         Dim screenGraphics As Drawing.Graphics = Drawing.Graphics.FromHwnd(IntPtr.Zero)
         Dim measureFont As New Drawing.Font("Segoe UI", 9)
+        ' A font put in place of a missing Segoe UI tells nothing of the screen; the ratios stay.
+        If measureFont.Name <> "Segoe UI" Then Exit Sub
         ' The height of "A" in 9 pt Segoe UI is turned into a point size and compared with 9. For
         ' example, 16.8 px gives 16.8 * 72 / 96 / 1.4 = 9.0, and a factor of 1.0.
         Dim pixel_height As Single = screenGraphics.MeasureString("A", measureFont).Height
