@@ -48,28 +48,24 @@ Public Class GraphExampleTests
         Return CType(obj.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(obj), T)
     End Function
 
+    ''' <summary>
+    ''' Each example draws a point of its own data, (x, y) of a plot function in the named graph, in
+    ''' that function's line colour.
+    ''' </summary>
     <Theory>
-    <InlineData(1)>
-    <InlineData(2)>
-    <InlineData(3)>
-    <InlineData(4)>
-    <InlineData(5)>
-    <InlineData(6)>
-    Public Sub EachStartFormExampleOpensAndDrawsItsGraphs(n As Integer)
+    <InlineData(1, "Graph", 0.01, 900.0, "Blue")>
+    <InlineData(2, "Graph4", 100.0, 300.0, "Green")>
+    <InlineData(3, "Graph", 2.3, -0.55915, "Blue")>
+    <InlineData(4, "Graph1", 0.25, 1.0, "Blue")>
+    <InlineData(5, "_Graph1", 90.0, 100.0, "Blue")>
+    <InlineData(6, "Graph", 4.0, 3.0, "Blue")>
+    Public Sub EachStartFormExampleOpensAndDrawsItsGraphs(n As Integer, graphName As String, x As Double, y As Double, lineColor As String)
         OpenExample(n, Sub(f)
-                           Dim all = New List(Of PictureBox)
-                           Dim walk As Action(Of Control) = Nothing
-                           walk = Sub(c)
-                                      For Each k As Control In c.Controls
-                                          If TypeOf k Is PictureBox Then all.Add(CType(k, PictureBox))
-                                          walk(k)
-                                      Next
-                                  End Sub
-                           walk(f)
-                           Assert.NotEmpty(all)
-                           For Each p In all
-                               Assert.NotNull(p.BackgroundImage)
-                           Next
+                           Dim graph = Field(Of cGraph)(f, graphName)
+                           Dim px, py As Double
+                           graph.SetMousePixelsFromCoordinates(x, y, px, py)
+                           Dim image = CType(graph.PicBox.BackgroundImage, Bitmap)
+                           Assert.Equal(Color.FromName(lineColor).ToArgb(), image.GetPixel(CInt(px), CInt(py)).ToArgb())
                        End Sub)
     End Sub
 
