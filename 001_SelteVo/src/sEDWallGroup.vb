@@ -42,6 +42,11 @@ Public Structure sEDWallGroup
     Public Function GeneratePlanView() As sView2D
         Dim V As New sView2D(Caption)
         Dim P As sPolygons2D = GeneratePlanPolygons()
+        ' Each panel's outline (built at its local origin) is turned and moved onto its CLine.
+        For I As Integer = 1 To Panels.Count
+            P.Polygons(I).Rotate(-Panels.Items(I).CLine.AngleDeg)
+            P.Polygons(I).Move(Panels.Items(I).CLine.Pt1.X, Panels.Items(I).CLine.Pt1.Y)
+        Next
         P.AssignDispTag(RCDetViewItems.WallXS.ToString)
         V.Areas.Add(P)
         V.UpdateEntitiesList()
