@@ -159,7 +159,7 @@ Partial Class fCalculator
         Me.cmdMemory2.Location = New System.Drawing.Point(12, 62)
         Me.cmdMemory2.Margin = New System.Windows.Forms.Padding(2)
         Me.cmdMemory2.Name = "cmdMemory2"
-        Me.cmdMemory2.Size = New System.Drawing.Size(72, 21)
+        Me.cmdMemory2.Size = New System.Drawing.Size(72, 22)
         Me.cmdMemory2.TabIndex = 3
         Me.cmdMemory2.Text = "Memory 2"
         Me.cmdMemory2.UseVisualStyleBackColor = True
@@ -169,7 +169,7 @@ Partial Class fCalculator
         Me.cmdMemory1.Location = New System.Drawing.Point(12, 24)
         Me.cmdMemory1.Margin = New System.Windows.Forms.Padding(2)
         Me.cmdMemory1.Name = "cmdMemory1"
-        Me.cmdMemory1.Size = New System.Drawing.Size(72, 21)
+        Me.cmdMemory1.Size = New System.Drawing.Size(72, 22)
         Me.cmdMemory1.TabIndex = 0
         Me.cmdMemory1.Text = "Memory1"
         Me.cmdMemory1.UseVisualStyleBackColor = True

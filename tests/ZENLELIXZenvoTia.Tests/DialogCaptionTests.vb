@@ -13,7 +13,7 @@ Public Class DialogCaptionTests
         Dim heights As New List(Of String)
         Using dialog = DialogScript.For(Of fCalculator)(
             Sub(f)
-                For Each name In {"cmdCalculate", "cmdInsert", "cmdRecall1", "cmdRecall2", "cmdOK", "cmdCancel"}
+                For Each name In {"cmdCalculate", "cmdInsert", "cmdMemory1", "cmdMemory2", "cmdRecall1", "cmdRecall2", "cmdOK", "cmdCancel"}
                     heights.Add(name & " " & f.Controls.Find(name, True)(0).Height)
                 Next
             End Sub)
@@ -21,6 +21,6 @@ Public Class DialogCaptionTests
             Assert.True(fFormBase.TextBoxDoubleClickShared(model, New TextBox With {.Tag = "Length", .Text = "100"}, True))
             dialog.Check()
         End Using
-        Assert.Equal({"cmdCalculate 22", "cmdInsert 22", "cmdRecall1 22", "cmdRecall2 22", "cmdOK 22", "cmdCancel 22"}, heights)
+        Assert.Equal({"cmdCalculate 22", "cmdInsert 22", "cmdMemory1 22", "cmdMemory2 22", "cmdRecall1 22", "cmdRecall2 22", "cmdOK 22", "cmdCancel 22"}, heights)
     End Sub
 End Class
