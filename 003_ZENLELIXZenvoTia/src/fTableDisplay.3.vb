@@ -61,6 +61,10 @@ Partial Public Class fTableDisplay
         ' The edit is pushed to the bound source as soon as the cell edit ends.
         BindingSource1.EndEdit()
     End Sub
+    Private Sub datGrid_ControlRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.ControlEventArgs) Handles datGrid.ControlRemoved
+        ' Mono's grid ends an edit on Escape by disposing the editing control that holds the keyboard.
+        If e.Control.ContainsFocus Then datGrid.Focus()
+    End Sub
 
     Private Sub datGrid_CellEnter(ByVal Sender As Object, ByVal e As DataGridViewCellEventArgs) Handles datGrid.CellEnter
 

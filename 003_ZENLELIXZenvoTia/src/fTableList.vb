@@ -739,6 +739,11 @@ Public MustInherit Class fTableList
         OnValueChanged()
     End Sub
 
+    Private Sub DataGridView1_ControlRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.ControlEventArgs) Handles DataGridView1.ControlRemoved
+        ' Mono's grid ends an edit on Escape by disposing the editing control that holds the keyboard.
+        If e.Control.ContainsFocus Then Me.DataGridView1.Focus()
+    End Sub
+
     Private Sub DataGridView1_CellEnter(ByVal sender As System.Object, ByVal e As DataGridViewCellEventArgs) Handles DataGridView1.CellEnter
         Me.SetDescriptionText()
         Me.cboBox.Visible = False

@@ -244,7 +244,7 @@ Public Class TableUnitsTests
         Assert.Equal({Color.Empty, Color.Yellow, Color.Yellow, Color.Empty}, colours)
     End Sub
 
-    ' Typed entries, Return and Tab, and the header's units line, as a user meets them.
+    ' Typed entries, Return, Tab and Escape, and the header's units line, as a user meets them.
 
     <Fact>
     Public Sub TypedUnitTextIsStoredAndABadEntryGetsTheTablesMessage()
@@ -292,6 +292,48 @@ Public Class TableUnitsTests
         End Using
         ' 24 ft = 288 in, 3 m = 118.11 in.
         Assert.Equal({288.0, 118.110236}, {CDbl(list.CellValues(1, 0)), Math.Round(CDbl(list.CellValues(1, 1)), 6)})
+    End Sub
+
+    ' A left click in the middle of a cell, as the window system hands it to the grid.
+    Private Shared Sub ClickCell(cell As DataGridViewCell)
+        Dim grid = cell.DataGridView
+        Dim box = grid.GetCellDisplayRectangle(cell.ColumnIndex, cell.RowIndex, False)
+        Dim at As New IntPtr((box.Y + box.Height \ 2) << 16 Or (box.X + box.Width \ 2))
+        Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        wndProc.Invoke(grid, New Object() {Message.Create(grid.Handle, &H201, New IntPtr(1), at)})
+        wndProc.Invoke(grid, New Object() {Message.Create(grid.Handle, &H202, IntPtr.Zero, at)})
+    End Sub
+
+    <Fact>
+    Public Sub EscapeCancelsTheEditAndLeavesTheKeyboardWithTheGrid()
+        Dim model = NewModel()
+        Dim piers = TableUnitsTests.Piers(model)
+        TableUi.ShowTable(Of cPierTable)(model,
+            Sub(form)
+                DirectCast(form.Controls.Find("chkEdit", True)(0), CheckBox).Checked = True
+                Dim grid = TableUi.Grid(form)
+                grid.CurrentCell = grid.Rows(0).Cells("Height")
+                grid.Focus()
+                TypeKeys(form, "xyz" & ChrW(27))
+                ClickCell(grid.Rows(2).Cells("Height"))
+                TypeKeys(form, "7" & vbCr)
+                DirectCast(form.Controls.Find("cmdCommit", True)(0), Button).PerformClick()
+            End Sub)
+        Dim list = StoryList()
+        Using form As New fTestList(model) With {.ItemList = list}
+            form.Show()
+            Application.DoEvents()
+            Dim grid = form.DataGridView1
+            grid.CurrentCell = grid.Rows(0).Cells(1)
+            grid.Focus()
+            TypeKeys(form, "xyz" & ChrW(27))
+            ClickCell(grid.Rows(1).Cells(1))
+            TypeKeys(form, "7" & vbCr)
+            ClickTool(form, "OK")
+        End Using
+        ' 7 ft = 84 in; the cells left with Escape keep their 144 in.
+        Assert.Equal({144.0, 84.0}, {piers(0).Height, piers(2).Height})
+        Assert.Equal({144.0, 84.0}, {CDbl(list.CellValues(1, 0)), CDbl(list.CellValues(1, 1))})
     End Sub
 
     <Fact>
