@@ -62,7 +62,8 @@ Partial Public Class fTableDisplay
         BindingSource1.EndEdit()
     End Sub
     Private Sub datGrid_ControlRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.ControlEventArgs) Handles datGrid.ControlRemoved
-        ' Mono's grid ends an edit on Escape by disposing the editing control that holds the keyboard.
+        ' Mono's grid ends an edit on Escape or CancelEdit by disposing the editing control that holds
+        ' the keyboard.
         If e.Control.ContainsFocus Then datGrid.Focus()
     End Sub
 
@@ -259,8 +260,6 @@ PostUnits:
             ' RefreshEdit shows the written value in the cell.
             datGrid.RefreshEdit()
         End If
-        ' Mono's CancelEdit also ends the edit, disposing the editing control that held the keyboard.
-        If cancel AndAlso Not datGrid.IsCurrentCellInEditMode Then datGrid.Focus()
     End Sub
     Private Sub datGrid_ColumnDisplayIndexChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewColumnEventArgs) Handles datGrid.ColumnDisplayIndexChanged
         If FormLoading Then Exit Sub

@@ -740,7 +740,8 @@ Public MustInherit Class fTableList
     End Sub
 
     Private Sub DataGridView1_ControlRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.ControlEventArgs) Handles DataGridView1.ControlRemoved
-        ' Mono's grid ends an edit on Escape by disposing the editing control that holds the keyboard.
+        ' Mono's grid ends an edit on Escape or CancelEdit by disposing the editing control that holds
+        ' the keyboard.
         If e.Control.ContainsFocus Then Me.DataGridView1.Focus()
     End Sub
 
@@ -859,8 +860,6 @@ Public MustInherit Class fTableList
             Me.DataGridView1.Item(columnIndex, rowIndex).Value = calculatedValue
             Me.DataGridView1.RefreshEdit()
         End If
-        ' Mono's CancelEdit also ends the edit, disposing the editing control that held the keyboard.
-        If cancel AndAlso Not Me.DataGridView1.IsCurrentCellInEditMode Then Me.DataGridView1.Focus()
     End Sub
 
 
