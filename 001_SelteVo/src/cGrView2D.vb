@@ -204,6 +204,15 @@ Public Class cGrView2D
             If Not myHasGhost Then
                 myGhostView = myView2D.Duplicate
                 myGhostView.AssignGhostProperties()
+                ' The editor draws the dimension lines, text boxes and callouts (GetViewEntities)
+                ' itself, so the ghost leaves them out rather than drawing each a second time.
+                For Each Slot As Integer In New Integer() {6, 8}
+                    Dim Es As iGraphicEntities2D = myGhostView.Entities(Slot)
+                    For I As Integer = 1 To Es.Count
+                        Dim E As iGraphicEntity2D = Es.Item(I)
+                        If TypeOf E Is sDimLine2D Or TypeOf E Is sTextBox Or TypeOf E Is sCallOut2D Then E.IsAlive = False : Es.SetItem(I, E)
+                    Next
+                Next
                 myHasGhost = True
             End If
             myGhostView.Draw2D(inPaper, inViewer)
