@@ -55,14 +55,24 @@ Public Class cGrEntTextInRect
         End Set
     End Property
     ''' <summary>
-    ''' The reference point and estimated text extent; these follow Move and Scale, while
-    ''' DrawnRect (the box as last drawn) stays where the last draw left it.
+    ''' The reference point and the text's box placed from it as Draw2D places it (GDI's y points
+    ''' down, so the start point's y offset is turned over); the box has the size it was last drawn
+    ''' at, or the estimated text extent before a first draw. Placed from RefPoint, it follows Move
+    ''' and Scale.
     ''' </summary>
     Public Overrides Function GetBounds() As sBounds2D
         Dim T As sTextBox = TextBox
         Dim B As New sBounds2D(0)
         B.Update(New sBounds2D(T.RefPoint.X, T.RefPoint.Y, T.RefPoint.X, T.RefPoint.Y))
-        If T.Text <> "" Then B.Update(T.TextProps.GetTextBounds(T.RefPoint, T.Text, T.Angle))
+        If T.Text = "" Then Return B
+        Dim W As Double = T.DrawnRect.Width, H As Double = T.DrawnRect.Height
+        If W = 0 Then W = T.TextProps.GetTextWidth(T.Text) * 0.6 : H = T.TextProps.GetTextHeight()
+        Dim P As PointF = T.TextProps.GetTextStartPoint(New PointF(0, 0), New SizeF(W, H))
+        With New sPolygon2D(New sRectangle2D(P.X, -P.Y - H, W, H))
+            .Rotate(-T.Angle)
+            .Move(T.RefPoint.X, T.RefPoint.Y)
+            .UpdateBounds(B)
+        End With
         Return B
     End Function
     Public Overrides Function GetSnapPoints() As sPoints2D
