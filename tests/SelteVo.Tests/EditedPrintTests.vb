@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports System.Drawing.Printing
 Imports System.Windows.Forms
 Imports SelteVo
 Imports SelteVo.Globals
@@ -16,9 +15,8 @@ Public Class EditedPrintTests
     <Fact>
     Public Sub EditedViewPrintsFittedAndAtScaleCentredOnThePage()
         SafeSession()
-        Dim pc As New PreviewPrintController, pages As New List(Of Bitmap)
-        cApp.PrintDocView.PrintController = pc
-        Try
+        Dim pages As New List(Of Bitmap)
+        Previewing(Sub(pc)
             Using w As New fDetMain
                 GetControls(w).OfType(Of ListBox)().First().SelectedIndex = AllDrawings().ToList().FindIndex(Function(d) d.Caption = "Beam Rebar")
                 WhenOpen(Of fCDEditorText)(Sub(ed)
@@ -39,9 +37,7 @@ Public Class EditedPrintTests
                                                 End Sub, Sub() w.PrintView())
                 Next
             End Using
-        Finally
-            cApp.PrintDocView.PrintController = New StandardPrintController
-        End Try
+        End Sub)
         Dim p As Bitmap = pages(0)
         Dim grey As Func(Of Integer, Integer, Boolean) = Function(x, y) p.GetPixel(x, y).ToArgb() = Color.Gray.ToArgb()
         Dim pw As Integer = Enumerable.Range(0, p.Width).Last(Function(x) grey(x, p.Height \ 2))

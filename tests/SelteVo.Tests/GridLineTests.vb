@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports System.Drawing.Printing
 Imports System.Windows.Forms
 Imports SelteVo
 Imports SelteVo.Globals
@@ -60,10 +59,8 @@ Public Class GridLineTests
     <Fact>
     Public Sub APlanPrintedToFitIsCentredOnThePage()
         DetailNew(SampleCopy("SAFE.csx"))
-        Dim pc As New PreviewPrintController
-        cApp.PrintDocView.PrintController = pc
         Dim page As Bitmap = Nothing
-        Try
+        Previewing(Sub(pc)
             Using w As New fDetMain
                 Dim drg As Integer = Enumerable.Range(0, cAppDet.Drawings.Count).First(Function(i) cAppDet.Drawings(i).Caption = "Slab Rebar Plan - Top Bars")
                 GetControls(w).OfType(Of ListBox)().First().SelectedIndex = drg
@@ -73,9 +70,7 @@ Public Class GridLineTests
                                                   page = New Bitmap(pc.GetPreviewPageInfo()(0).Image)
                                               End Sub, Sub() w.PrintView())
             End Using
-        Finally
-            cApp.PrintDocView.PrintController = New StandardPrintController
-        End Try
+        End Sub)
         ' The ink below the header band, against the page's width and its area within 0.5 in margins.
         Dim r As Rectangle = InkBox(page)
         Dim dpi As Double = page.Width / (cApp.PrintDocView.DefaultPageSettings.PaperSize.Width / 100)

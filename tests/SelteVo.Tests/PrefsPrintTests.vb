@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports System.Drawing.Printing
 Imports System.Windows.Forms
 Imports SelteVo
 Imports SelteVo.Globals
@@ -53,10 +52,8 @@ Public Class PrefsPrintTests
     <Fact>
     Public Sub PrintViewPrintsTheViewFittedAndAtItsScale()
         SafeSession()
-        Dim pc As New PreviewPrintController
-        cApp.PrintDocView.PrintController = pc
         Dim scales As New List(Of String), pages As New List(Of Image)
-        Try
+        Previewing(Sub(pc)
             Using w As New fDetMain
                 Dim list As ListBox = GetControls(w).OfType(Of ListBox)().First()
                 For Each cap As String In {"Beam Rebar", "Slab Sections (1 of 4)"}
@@ -69,9 +66,7 @@ Public Class PrefsPrintTests
                                                   End Sub, Sub() w.PrintView())
                 Next
             End Using
-        Finally
-            cApp.PrintDocView.PrintController = New StandardPrintController
-        End Try
+        End Sub)
         Assert.Equal({"1''=4'-0''", "1''=2'-0''"}, scales)
         Assert.Equal(2, pages.Count)
         Dim beam As HashSet(Of Integer) = Ink(pages(0)), sect As HashSet(Of Integer) = Ink(pages(1))

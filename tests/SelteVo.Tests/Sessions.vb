@@ -134,6 +134,18 @@ Friend Module Sessions
                            "<IDName>W" & inDepth & "</IDName>", "<ShapeID>Isection</ShapeID>", $"<Depth>{inDepth}</Depth>", "<TopB>8</TopB>", "</EDFrameXS>", "</EDColumnHRS>", "")
     End Function
 
+    ' Runs inRun with the pages that Print View prints going to a print preview, handed to inRun;
+    ' the printer takes them again afterwards.
+    Friend Sub Previewing(ByVal inRun As Action(Of Printing.PreviewPrintController))
+        Dim pc As New Printing.PreviewPrintController
+        cApp.PrintDocView.PrintController = pc
+        Try
+            inRun(pc)
+        Finally
+            cApp.PrintDocView.PrintController = New Printing.StandardPrintController
+        End Try
+    End Sub
+
     ' Runs inRun; on the first idle moment a visible form of type T is open, inAct drives it and
     ' the form is closed (also when an assertion inside fails, which is then thrown here).
     Friend Sub WhenOpen(Of T As Form)(ByVal inAct As Action(Of T), ByVal inRun As Action)
