@@ -2550,6 +2550,8 @@ Err_Handler:
             cmdOK.Width = cmdCancel.Width
             cmdOK.Height = cmdCancel.Height
             cmdCancel.AutoSize = False
+            ' Mono lays an item out at its default size once AutoSize is off.
+            cmdCancel.Size = cmdOK.Size
 
         End If
     End Sub

@@ -245,6 +245,8 @@ PostUnits:
             ' editing.
             cancel = True
             datGrid.CancelEdit()
+            ' Mono's CancelEdit disposes the editing control, which lost the keyboard to the message.
+            If Not datGrid.IsCurrentCellInEditMode Then datGrid.Focus()
 
         ElseIf Not ValidatedValue Is Nothing OrElse storeHere Then
             If ValidatedValue Is Nothing Then ValidatedValue = formattedValue

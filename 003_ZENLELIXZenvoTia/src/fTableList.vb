@@ -847,6 +847,8 @@ Public MustInherit Class fTableList
             ' cancel keeps focus in the cell and CancelEdit restores its previous value.
             cancel = True
             Me.DataGridView1.CancelEdit()
+            ' Mono's CancelEdit disposes the editing control, which lost the keyboard to the message.
+            If Not Me.DataGridView1.IsCurrentCellInEditMode Then Me.DataGridView1.Focus()
         ElseIf calculatedValue IsNot Nothing OrElse storeHere Then
             ' A value produced by the calculator replaces what was typed: the edit is cancelled,
             ' the number goes through the same conversion as typed text, and it is written

@@ -23,4 +23,17 @@ Public Class DialogCaptionTests
         End Using
         Assert.Equal({"cmdCalculate 22", "cmdInsert 22", "cmdMemory1 22", "cmdMemory2 22", "cmdRecall1 22", "cmdRecall2 22", "cmdOK 22", "cmdCancel 22"}, heights)
     End Sub
+
+    ''' <summary>The tool strip's Cancel keeps the width OK is given from it, so both captions show.</summary>
+    <Fact>
+    Public Sub ToolStripCancelKeepsTheWidthOfItsCaption()
+        Using form As New fUnitsSet(CoreFixture.NewModel())
+            form.Show()
+            Application.DoEvents()
+            Dim strip = DirectCast(form.Controls.Find("ToolStrip2", True)(0), ToolStrip)
+            Dim ok = strip.Items("cmdOK"), cancel = strip.Items("cmdCancel")
+            Assert.Equal(ok.Width, cancel.Width)
+            Assert.True(cancel.Width >= TextRenderer.MeasureText(cancel.Text, cancel.Font).Width, "Cancel is " & cancel.Width & " px")
+        End Using
+    End Sub
 End Class

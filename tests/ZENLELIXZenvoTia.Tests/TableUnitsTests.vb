@@ -264,13 +264,33 @@ Public Class TableUnitsTests
                     errorDialog.Check()
                 End Using
                 editing = grid.IsCurrentCellInEditMode
+                ClickCell(grid.Rows(2).Cells("Height"))
+                TypeKeys(form, "7" & vbCr)
                 DirectCast(form.Controls.Find("cmdCommit", True)(0), Button).PerformClick()
             End Sub)
-        ' 3 m = 118.11 in; "abc" is refused with the table's message and the cell leaves its edit.
+        Dim list = StoryList()
+        Using form As New fTestList(model) With {.ItemList = list}
+            form.Show()
+            Application.DoEvents()
+            Dim grid = form.DataGridView1
+            grid.CurrentCell = grid.Rows(0).Cells(1)
+            grid.Focus()
+            Using errorDialog = DialogScript.For(Of fInputError)(Sub(f) f.Close())
+                TypeKeys(form, "abc" & vbCr)
+                errorDialog.Check()
+            End Using
+            ClickCell(grid.Rows(1).Cells(1))
+            TypeKeys(form, "7" & vbCr)
+            ClickTool(form, "OK")
+        End Using
+        ' 3 m = 118.11 in; "abc" is refused with the table's message and the cell leaves its edit;
+        ' once the message is closed the grid takes the next entry, 7 ft = 84 in, in both forms.
         Assert.Equal(118.110236, piers(0).Height, 6)
         Assert.Contains("Illegal value!", message)
         Assert.False(editing)
         Assert.Equal(125000.0, piers(1).Load)
+        Assert.Equal(84.0, piers(2).Height)
+        Assert.Equal({144.0, 84.0}, {CDbl(list.CellValues(1, 0)), CDbl(list.CellValues(1, 1))})
     End Sub
 
     <Fact>
