@@ -269,20 +269,15 @@ Public Class TableUnitsTests
                 DirectCast(form.Controls.Find("cmdCommit", True)(0), Button).PerformClick()
             End Sub)
         Dim list = StoryList()
-        Using form As New fTestList(model) With {.ItemList = list}
-            form.Show()
-            Application.DoEvents()
-            Dim grid = form.DataGridView1
-            grid.CurrentCell = grid.Rows(0).Cells(1)
-            grid.Focus()
-            Using errorDialog = DialogScript.For(Of fInputError)(Sub(f) f.Close())
-                TypeKeys(form, "abc" & vbCr)
-                errorDialog.Check()
-            End Using
-            ClickCell(grid.Rows(1).Cells(1))
-            TypeKeys(form, "7" & vbCr)
-            ClickTool(form, "OK")
-        End Using
+        EditList(model, list,
+            Sub(form, grid)
+                Using errorDialog = DialogScript.For(Of fInputError)(Sub(f) f.Close())
+                    TypeKeys(form, "abc" & vbCr)
+                    errorDialog.Check()
+                End Using
+                ClickCell(grid.Rows(1).Cells(1))
+                TypeKeys(form, "7" & vbCr)
+            End Sub)
         ' 3 m = 118.11 in; "abc" is refused with the table's message and the cell leaves its edit;
         ' once the message is closed the grid takes the next entry, 7 ft = 84 in, in both forms.
         Assert.Equal(118.110236, piers(0).Height, 6)
@@ -297,21 +292,32 @@ Public Class TableUnitsTests
     Public Sub ListEditorReturnAndTabEndTheEditAndLeaveTheKeyboardWithTheGrid()
         Dim model = NewModel()
         Dim list = StoryList()
+        EditList(model, list,
+            Sub(form, grid)
+                TypeKeys(form, "24" & vbTab)
+                Assert.False(grid.IsCurrentCellInEditMode)
+                grid.CurrentCell = grid.Rows(1).Cells(1)
+                TypeKeys(form, "3m" & vbCr)
+                Assert.False(grid.IsCurrentCellInEditMode)
+            End Sub)
+        ' 24 ft = 288 in, 3 m = 118.11 in.
+        Assert.Equal({288.0, 118.110236}, {CDbl(list.CellValues(1, 0)), Math.Round(CDbl(list.CellValues(1, 1)), 6)})
+    End Sub
+
+    ''' <summary>
+    ''' Opens the list editor on list with the keyboard in the first row's second cell, runs the
+    ''' user's steps and clicks OK.
+    ''' </summary>
+    Private Shared Sub EditList(model As cModel, list As fTableList.cItemList, steps As Action(Of fTestList, DataGridView))
         Using form As New fTestList(model) With {.ItemList = list}
             form.Show()
             Application.DoEvents()
             Dim grid = form.DataGridView1
             grid.CurrentCell = grid.Rows(0).Cells(1)
             grid.Focus()
-            TypeKeys(form, "24" & vbTab)
-            Assert.False(grid.IsCurrentCellInEditMode)
-            grid.CurrentCell = grid.Rows(1).Cells(1)
-            TypeKeys(form, "3m" & vbCr)
-            Assert.False(grid.IsCurrentCellInEditMode)
+            steps(form, grid)
             ClickTool(form, "OK")
         End Using
-        ' 24 ft = 288 in, 3 m = 118.11 in.
-        Assert.Equal({288.0, 118.110236}, {CDbl(list.CellValues(1, 0)), Math.Round(CDbl(list.CellValues(1, 1)), 6)})
     End Sub
 
     ' A left click in the middle of a cell, as the window system hands it to the grid.
@@ -340,17 +346,12 @@ Public Class TableUnitsTests
                 DirectCast(form.Controls.Find("cmdCommit", True)(0), Button).PerformClick()
             End Sub)
         Dim list = StoryList()
-        Using form As New fTestList(model) With {.ItemList = list}
-            form.Show()
-            Application.DoEvents()
-            Dim grid = form.DataGridView1
-            grid.CurrentCell = grid.Rows(0).Cells(1)
-            grid.Focus()
-            TypeKeys(form, "xyz" & ChrW(27))
-            ClickCell(grid.Rows(1).Cells(1))
-            TypeKeys(form, "7" & vbCr)
-            ClickTool(form, "OK")
-        End Using
+        EditList(model, list,
+            Sub(form, grid)
+                TypeKeys(form, "xyz" & ChrW(27))
+                ClickCell(grid.Rows(1).Cells(1))
+                TypeKeys(form, "7" & vbCr)
+            End Sub)
         ' 7 ft = 84 in; the cells left with Escape keep their 144 in.
         Assert.Equal({144.0, 84.0}, {piers(0).Height, piers(2).Height})
         Assert.Equal({144.0, 84.0}, {CDbl(list.CellValues(1, 0)), CDbl(list.CellValues(1, 1))})
