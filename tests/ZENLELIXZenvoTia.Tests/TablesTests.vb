@@ -462,18 +462,6 @@ Public Class TablesViewTests
         ' The dialog opens on "Top Percent" of the first numeric column, Span: the upper half.
         Assert.Equal({"B2", "B4"}, shown)
     End Sub
-
-    Private Shared Sub ClickTool(form As Form, text As String)
-        For Each strip In TableUi.AllControls(form).OfType(Of ToolStrip)()
-            For Each item As ToolStripItem In strip.Items
-                If item.Text IsNot Nothing AndAlso item.Text.Replace("&", "") = text Then
-                    item.PerformClick()
-                    Return
-                End If
-            Next
-        Next
-        Throw New Exception("no tool button " & text)
-    End Sub
 End Class
 
 ''' <summary>The host's user-defined table: its columns come from the user's cUserTableItemCollection.</summary>

@@ -87,18 +87,6 @@ Public Class UnitsTests
         Assert.False(CheckCell(model, text))
     End Sub
 
-    Private Shared Sub ClickToolButton(form As Form, text As String)
-        For Each strip In TableUi.AllControls(form).OfType(Of ToolStrip)()
-            For Each item As ToolStripItem In strip.Items
-                If item.Text.Replace("&", "") = text Then
-                    item.PerformClick()
-                    Return
-                End If
-            Next
-        Next
-        Throw New Exception("no tool button " & text)
-    End Sub
-
     <Fact>
     Public Sub UnitsDialogQuickDefaultsChangeTheSetAndCancelRestoresIt()
         Dim model = CoreFixture.NewModel()
@@ -109,7 +97,7 @@ Public Class UnitsTests
             Application.DoEvents()
             form.cmdQuick_Click(Nothing, New ToolStripItemClickedEventArgs(New ToolStripMenuItem("Metric SI Defaults")))
             chosen = lengths()
-            ClickToolButton(form, "Cancel")
+            ClickTool(form, "Cancel")
         End Using
         Assert.Equal(cUnits.eLength.mm, chosen)
         Assert.Equal(cUnits.eLength.inch, lengths())
@@ -124,13 +112,13 @@ Public Class UnitsTests
                 Dim consistent = DirectCast(grid.SelectedObject, cConsistentUnits)
                 consistent.Length = cUnits.eLength.m
                 consistent.Force = cUnits.eForce.kN
-                ClickToolButton(f, "OK")
+                ClickTool(f, "OK")
             End Sub)
             Using form As New fUnitsSet(model)
                 form.Show()
                 Application.DoEvents()
                 form.cmdQuick_Click(Nothing, New ToolStripItemClickedEventArgs(New ToolStripMenuItem("Consistent Units")))
-                ClickToolButton(form, "OK")
+                ClickTool(form, "OK")
             End Using
             dialog.Check()
         End Using
@@ -153,8 +141,8 @@ Public Class UnitsTests
             form.Show()
             Application.DoEvents()
             listed = DirectCast(form.Controls.Find("ListBox1", True)(0), ListBox).SelectedItem.ToString()
-            ClickToolButton(form, "Open")
-            ClickToolButton(form, "OK")
+            ClickTool(form, "Open")
+            ClickTool(form, "OK")
         End Using
         Assert.Equal("Site", listed)
         Assert.Equal(cUnits.eLength.m, model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length)
