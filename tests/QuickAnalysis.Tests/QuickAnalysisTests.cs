@@ -12,6 +12,7 @@ namespace QuickAnalysis.Tests
       public void CloseRemovesEveryFileOfTheModelNameOnlyUnlessKept()
       {
          string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+         string cwd = Environment.CurrentDirectory;
          Directory.CreateDirectory(dir);
          try
          {
@@ -27,9 +28,18 @@ namespace QuickAnalysis.Tests
             model = OpenQuickAnalysis(Path.Combine(dir, "sect.dat"));
             CloseQuickAnalysis(ref model);
             Assert.Equal(new[] { Path.Combine(dir, "other.Y~") }, Directory.GetFiles(dir));
+
+            // A bare name lies in the working folder.
+            Environment.CurrentDirectory = dir;
+            model = OpenQuickAnalysis("sect.dat");
+            File.WriteAllText("sect.Y~", "");
+            CloseQuickAnalysis(ref model);
+            Assert.Null(model);
+            Assert.Equal(new[] { Path.Combine(dir, "other.Y~") }, Directory.GetFiles(dir));
          }
          finally
          {
+            Environment.CurrentDirectory = cwd;
             Directory.Delete(dir, true);
          }
       }

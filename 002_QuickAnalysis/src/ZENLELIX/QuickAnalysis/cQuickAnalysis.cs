@@ -85,7 +85,7 @@ namespace ZENLELIX.QuickAnalysis
          {
             if (!KeepFiles)
             {
-               string fileName = System.IO.Path.GetDirectoryName(goModel.FileName);
+               string fileName = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(goModel.FileName));
                string raw = System.IO.Path.GetFileNameWithoutExtension(goModel.FileName);
 
                // The wildcard also matches the "GOModel.txt" print written next to the model, so
