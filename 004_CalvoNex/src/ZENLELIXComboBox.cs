@@ -82,6 +82,7 @@ namespace CalvoNex
 
         private void ZENLELIXComboBox_DrawItem(object sender, DrawItemEventArgs e)
         {
+            e.DrawBackground();
             // Index -1 is drawn for an empty edit area and gets no text.
             if (e.Index != -1 & myIML != null)
             {

@@ -41,13 +41,19 @@ namespace CalvoNex.Tests
             {
                 g.Clear(Color.White);
                 for (int i = 0; i < 3; i++)
-                    Invoke(combo, "OnDrawItem", new DrawItemEventArgs(g, combo.Font, new Rectangle(0, i * 18, 120, 18), i, DrawItemState.None));
+                    Invoke(combo, "OnDrawItem", new DrawItemEventArgs(g, combo.Font, new Rectangle(0, i * 18, 120, 18), i, DrawItemState.None, Color.Black, Color.White));
             }
             Assert.Equal(Color.Red.ToArgb(), canvas.GetPixel(8, 8).ToArgb());
             Assert.Equal(Color.Lime.ToArgb(), canvas.GetPixel(8, 26).ToArgb());
             Assert.Equal(Color.White.ToArgb(), canvas.GetPixel(8, 44).ToArgb());
             for (int row = 0; row < 3; row++)
                 Assert.True(HasInk(canvas, 19, row * 18), "text of item " + row);
+
+            // The picked entry shows on the highlight colour.
+            using (var g = Graphics.FromImage(canvas))
+                Invoke(combo, "OnDrawItem", new DrawItemEventArgs(g, combo.Font, new Rectangle(0, 36, 120, 18), 2, DrawItemState.Selected));
+            Assert.Equal(SystemColors.Highlight.ToArgb(), canvas.GetPixel(100, 44).ToArgb());
+            Assert.True(HasInk(canvas, 19, 36), "text of the picked item");
         }
 
         static void Invoke(Control target, string name, object args)
