@@ -200,6 +200,7 @@ namespace CalvoNex
                 withBlock.FormBorderStyle = FormBorderStyle.FixedToolWindow;
                 withBlock.SizeGripStyle = SizeGripStyle.Hide;
                 withBlock.ControlBox = false;
+                withBlock.KeyPreview = true;
                 withBlock.StartPosition = FormStartPosition.Manual;
                 // Layout is suspended while the controls are added so the form lays out once.
                 withBlock.SuspendLayout();
