@@ -713,8 +713,8 @@ Public Class cDetObjMatRC
         Dim SYDefault As Double
         Dim DRCount As Integer
         Dim DRIndex As Integer
-        Dim ReqAstBnd As sBounds1D
-        Dim ProvAstBnd As sBounds1D
+        Dim TopAstBnd As sBounds1D
+        Dim BotAstBnd As sBounds1D
 
         '^Copy the scales
         If myHasPlanView Then
@@ -732,21 +732,19 @@ Public Class cDetObjMatRC
 
         '^Determine the SY
         DRCount = myDetRegions.Count
-        ReqAstBnd = New sBounds1D(0)
-        ProvAstBnd = New sBounds1D(0)
+        TopAstBnd = New sBounds1D(0)
+        BotAstBnd = New sBounds1D(0)
         For DRIndex = 1 To DRCount
             myDetRegions(DRIndex).UpdateProvidedProfile()
-            ' Despite its name, ReqAstBnd collects the provided top maxima, and ProvAstBnd
-            ' collects the provided bottom maxima.
-            ReqAstBnd.Update(myDetRegions(DRIndex).TopProf.GetMaxMinAst(AstProfileTypes.Provided))
-            ProvAstBnd.Update(myDetRegions(DRIndex).BotProf.GetMaxMinAst(AstProfileTypes.Provided))
+            TopAstBnd.Update(myDetRegions(DRIndex).TopProf.GetMaxMinAst(AstProfileTypes.Provided))
+            BotAstBnd.Update(myDetRegions(DRIndex).BotProf.GetMaxMinAst(AstProfileTypes.Provided))
         Next
 
         ' One vertical scale is used for every profile, so the largest top peak plus the largest
         ' bottom peak span 60 drawing units. For example, maxima of 2.0 and 1.0 give a scale of
         ' 20, which draws the top peak 40 above and the bottom peak 20 below. If both maxima are
         ' zero, the Double division gives infinity.
-        SYDefault = 60 / (ReqAstBnd.Max + ProvAstBnd.Max)
+        SYDefault = 60 / (TopAstBnd.Max + BotAstBnd.Max)
 
         '^Determine the top and bottom profile for each
         For DRIndex = 1 To DRCount
