@@ -94,13 +94,12 @@ Public Class cDetSubModelFootings
     Private Function GenerateTableView(ByRef inView As cDetBaseView) As FunctionResponse
         Dim V As New sView2D(inView.Caption)
 
-        ' DetCount holds the last index, not the count. Every DetObject must be a
-        ' cDetObjFootingRC, or the cast throws.
-        Dim DetCount As Integer = Me.DetObjects.Count - 1
+        ' Every DetObject must be a cDetObjFootingRC, or the cast throws.
+        Dim LastDetIndex As Integer = Me.DetObjects.Count - 1
         ' Starts at 1 for the header row. Each master footing adds one row.
         Dim NItems As Integer = 1
         Dim I As Integer
-        For I = 0 To DetCount
+        For I = 0 To LastDetIndex
             If CType(Me.DetObjects.Item(I), cDetObjFootingRC).IsMaster Then
                 NItems = NItems + 1
             End If
@@ -140,7 +139,7 @@ Public Class cDetSubModelFootings
 
             Dim MasObj As cDetObjFootingRC
             Dim M As Integer
-            For M = 0 To DetCount
+            For M = 0 To LastDetIndex
                 MasObj = CType(Me.DetObjects.Item(M), cDetObjFootingRC)
 
                 If MasObj.IsMaster Then
