@@ -226,9 +226,9 @@ Public Class cDetObjTendon
     ''' Nothing and reading SDSlabObject fails.
     ''' </summary>
     Private Function GetXSProfile(inPL As sPolyLine2D) As sSDSlabThicknessProfile
-        Dim xx As cDetObjSlabRC = TryCast(mySlab, cDetObjSlabRC)
-        If xx Is Nothing = False Then
-            Dim sdo As sSDSlabObject = xx.SDSlabObject
+        Dim slabRC As cDetObjSlabRC = TryCast(mySlab, cDetObjSlabRC)
+        If slabRC Is Nothing = False Then
+            Dim sdo As sSDSlabObject = slabRC.SDSlabObject
             inPL.RemoveIntermediatePoints()
             Dim tExt As Integer = inPL.Points.Count
             Dim totLen As Double = 0
@@ -248,8 +248,8 @@ Public Class cDetObjTendon
 
         Else
 
-            Dim xx2 As cDetObjMatRC = TryCast(mySlab, cDetObjMatRC)
-            Dim sdo As sSDSlabObject = xx2.SDSlabObject
+            Dim matRC As cDetObjMatRC = TryCast(mySlab, cDetObjMatRC)
+            Dim sdo As sSDSlabObject = matRC.SDSlabObject
             inPL.RemoveIntermediatePoints()
             Dim tExt As Integer = inPL.Points.Count
             Dim totLen As Double = 0
