@@ -536,27 +536,27 @@ Public Class fCDFilePrintView
     ''' </summary>
     Private Sub ComputeUnitFactor()
         Try
-            Dim temp As String
+            Dim drgUnits As String
             '
-            temp = cAppDet.DrgSizes(currDrgSizesID + 1).Units
+            drgUnits = cAppDet.DrgSizes(currDrgSizesID + 1).Units
             ' Option Compare Text makes these unit comparisons case-insensitive.
-            If temp = "mm" Then
+            If drgUnits = "mm" Then
                 myNDigit = 1
                 myUnitFactor = 1 / 25.4
                 myApproxUnitFact = 0.04
-            ElseIf temp = "m" Then
+            ElseIf drgUnits = "m" Then
                 myNDigit = 2
                 myUnitFactor = 39.37
                 myApproxUnitFact = 0.025
-            ElseIf temp = "in" Then
+            ElseIf drgUnits = "in" Then
                 myNDigit = 2
                 myUnitFactor = 1
                 myApproxUnitFact = 1
-            ElseIf temp = "ft" Then
+            ElseIf drgUnits = "ft" Then
                 myNDigit = 2
                 myUnitFactor = 12
                 myApproxUnitFact = 12
-            ElseIf temp = "cm" Then
+            ElseIf drgUnits = "cm" Then
                 myNDigit = 1
                 myUnitFactor = 0.3937007874015748
                 myApproxUnitFact = 0.4
