@@ -18,13 +18,13 @@ Public Structure Vector2
 
     Public Function Length() As Double
 
-        Length = CDbl(System.Math.Sqrt((X ^ 2) + (Y ^ 2)))
+        Length = System.Math.Sqrt((X ^ 2) + (Y ^ 2))
     End Function
 
     Public Function LengthSq() As Double
         '=(X*X+Y*Y)^0.5
         'specify the Vec2 sq length
-        LengthSq = CDbl(System.Math.Sqrt((X ^ 2) + (Y ^ 2)))
+        LengthSq = System.Math.Sqrt((X ^ 2) + (Y ^ 2))
     End Function
 
     ''' <summary>
@@ -32,29 +32,29 @@ Public Structure Vector2
     ''' </summary>
     Public Shared Function LengthSq(ByVal inV As Vector2) As Double
         'specify the Vec2 sq length
-        LengthSq = CDbl((inV.X * inV.X) + (inV.Y * inV.Y))
+        LengthSq = (inV.X * inV.X) + (inV.Y * inV.Y)
     End Function
 
     Public Shared Function Dot(ByVal inV1 As Vector2, ByVal inV2 As Vector2) As Double
-        Dot = CDbl((inV1.X * inV2.X) + (inV1.Y * inV2.Y))
+        Dot = (inV1.X * inV2.X) + (inV1.Y * inV2.Y)
     End Function
 
     Public Shared Function Subtract(ByVal inV1 As Vector2, ByVal inV2 As Vector2) As Vector2
 
-        Subtract.X = CDbl(inV1.X - inV2.X)
-        Subtract.Y = CDbl(inV1.Y - inV2.Y)
+        Subtract.X = inV1.X - inV2.X
+        Subtract.Y = inV1.Y - inV2.Y
     End Function
 
     Public Shared Function Add(ByVal inV1 As Vector2, ByVal inV2 As Vector2) As Vector2
 
-        Add.X = CDbl(inV1.X + inV2.X)
-        Add.Y = CDbl(inV1.Y + inV2.Y)
+        Add.X = inV1.X + inV2.X
+        Add.Y = inV1.Y + inV2.Y
     End Function
 
     Public Shared Function Scale(ByVal inV As Vector2, ByVal inFact As Double) As Vector2
 
-        Scale.X = CDbl(inV.X * inFact)
-        Scale.Y = CDbl(inV.Y * inFact)
+        Scale.X = inV.X * inFact
+        Scale.Y = inV.Y * inFact
 
     End Function
 
