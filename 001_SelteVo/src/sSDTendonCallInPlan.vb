@@ -51,8 +51,7 @@ Public Structure sSDTendonCallInPlan
     Public Function GetWidth() As Double
         ' Both parts are non-negative distances from the CLine tendon; a single-tendon call has a
         ' width of 0.
-        Dim YWidth As Double = YLeft + YRight
-        Return YWidth
+        Return YLeft + YRight
     End Function
 
     ''' <summary>
