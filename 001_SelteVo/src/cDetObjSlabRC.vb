@@ -2231,10 +2231,10 @@ Public Class cDetObjSlabRC
             If mySDObj.RebarStrips(j).Segments.Count > 1 Then
                 Dim tStrID As Integer = 0   ' Count the Extra Quads
 
-                Dim a1 As Integer = mySDObj.RebarStrips(j).Segments.Count
+                Dim tSegCount As Integer = mySDObj.RebarStrips(j).Segments.Count
                 With mySDObj.RebarStrips(j)
 
-                    If a1 > 0 Then
+                    If tSegCount > 0 Then
 
                         tStrID += 1
                         Dim tDevLine As sLine2D = mySDObj.RebarStrips(j).Segments(1).GetCLine()
@@ -2369,7 +2369,7 @@ Public Class cDetObjSlabRC
                     End If
 
 
-                    For m As Integer = 1 To a1 - 1
+                    For m As Integer = 1 To tSegCount - 1
 
                         tStrID += 1
                         Dim tDevLine As sLine2D = mySDObj.RebarStrips(j).Segments(m).GetCLine()
@@ -2525,8 +2525,8 @@ Public Class cDetObjSlabRC
 
                     Next m
 
-                    If a1 > 2 Then
-                        For m As Integer = 2 To a1 - 1
+                    If tSegCount > 2 Then
+                        For m As Integer = 2 To tSegCount - 1
 
                             tStrID += 1
                             Dim tDevLine As sLine2D = mySDObj.RebarStrips(j).Segments(m).GetCLine()
@@ -2646,12 +2646,12 @@ Public Class cDetObjSlabRC
                     End If
 
 
-                    If a1 > 0 Then
+                    If tSegCount > 0 Then
 
                         tStrID += 1
-                        Dim tDevLine As sLine2D = mySDObj.RebarStrips(j).Segments(a1).GetCLine()
-                        Dim tSpaceS As Double = mySDObj.RebarStrips(j).Segments(a1).Pt1.WRight
-                        Dim tSpaceE As Double = mySDObj.RebarStrips(j).Segments(a1).Pt1.WLeft
+                        Dim tDevLine As sLine2D = mySDObj.RebarStrips(j).Segments(tSegCount).GetCLine()
+                        Dim tSpaceS As Double = mySDObj.RebarStrips(j).Segments(tSegCount).Pt1.WRight
+                        Dim tSpaceE As Double = mySDObj.RebarStrips(j).Segments(tSegCount).Pt1.WLeft
                         Dim tWidth As Double = tSpaceS + tSpaceE
 
                         ' The end region runs from min(45% of the length, width) back from the end
@@ -2661,8 +2661,8 @@ Public Class cDetObjSlabRC
 
                         Dim tEnd2 As Double = 0.0
 
-                        Dim tPWidth1 As Double = mySDObj.RebarStrips(j).Segments(a1).Pt1.WRight
-                        Dim tPWidth2 As Double = mySDObj.RebarStrips(j).Segments(a1).Pt1.WLeft
+                        Dim tPWidth1 As Double = mySDObj.RebarStrips(j).Segments(tSegCount).Pt1.WRight
+                        Dim tPWidth2 As Double = mySDObj.RebarStrips(j).Segments(tSegCount).Pt1.WLeft
 
                         Dim tAngle As Double = tDevLine.AngleDeg
 
@@ -2676,7 +2676,7 @@ Public Class cDetObjSlabRC
                         tDetR.DetObj = Me
                         tDetR.OLine = New sPolygon2D(mTempPgArr)
                         tDetR.StripID = j
-                        tDetR.SegmentID = a1
+                        tDetR.SegmentID = tSegCount
 
                         tDetR.CLOrginal.Pt1 = New sPoint2D(-tStart, 0.0)
                         tDetR.CLOrginal.Pt2 = New sPoint2D(tEnd2, 0.0)
@@ -2703,7 +2703,7 @@ Public Class cDetObjSlabRC
                         tx = x2 - tStart
                         ty = x2
 
-                        tTopProf.Points = mySDObj.RebarStrips(j).Segments(a1).RebarPoints.GetTopAstProfile().ExtractProfilePoints(tx, ty)
+                        tTopProf.Points = mySDObj.RebarStrips(j).Segments(tSegCount).RebarPoints.GetTopAstProfile().ExtractProfilePoints(tx, ty)
 
                         If tTopProf.Points Is Nothing Then
                             ReDim tTopProf.Points(1)
@@ -2760,7 +2760,7 @@ Public Class cDetObjSlabRC
 
                         Dim dx As Double = k7 / 20.0
                         tDetR.TopPgs = tDetR.SlabPart.GetTopSurfaceStripMesh(dx, tZPlanes)
-                        tDetR.GenerateDetQuads(j, a1, myDetTol.MinQuadW, myDetTol.MinQuadH, .CoverTop, .CoverTop, tObjectsAtZPlanes)
+                        tDetR.GenerateDetQuads(j, tSegCount, myDetTol.MinQuadW, myDetTol.MinQuadH, .CoverTop, .CoverTop, tObjectsAtZPlanes)
                         tDetR.GenerateRebars()
                         For z As Integer = 1 To tDetR.TopQuads.Count
                             tDetR.TopQuads.Items(z).GenerateAllBarsAsLines()
