@@ -280,15 +280,15 @@ Public Class cDetObjTendon
         ' For 20 points, len is 21 and the height is 21 * 0.23 + 0.5 = 5.33.
         Dim tabHt As Double = (len * 0.23) + 0.5
         ' The net sheet height less 3 is used as the largest height allowed for one table.
-        Dim tabWd As Double = (cAppDet.PrefMain.Drg.Setup.GetNetHeight) - 3
-        Dim tabX As Double = 3
+        Dim maxTabHt As Double = (cAppDet.PrefMain.Drg.Setup.GetNetHeight) - 3
+        Dim tabWidth As Double = 3
         Dim hunit1 As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQLength, True)
         Dim hunit2 As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQWPerL, True)
         Dim hunit3 As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQWeight, True)
 
         Dim tabTopFormat As String = "1111"
 
-        Dim zTable As New cGrEntTable(0, 0, tabX, tabHt, len, wid, True, True, True, tabTopFormat)
+        Dim zTable As New cGrEntTable(0, 0, tabWidth, tabHt, len, wid, True, True, True, tabTopFormat)
         zTable.HeaderLines = 1
         Dim colN As Integer
         Dim rowN As Integer
@@ -321,18 +321,18 @@ Public Class cDetObjTendon
         vw2D.Caption.Visible = False
         Dim nObjTables As Integer
 
-        If tabHt > tabWd Then
+        If tabHt > maxTabHt Then
             Dim zTextTable As sTextTable
             zTextTable = zTable.TextTable
-            ' For example, tabHt 12 and tabWd 5 give 3 tables, each placed tabX + 0.5 = 3.5
+            ' For example, tabHt 12 and maxTabHt 5 give 3 tables, each placed tabWidth + 0.5 = 3.5
             ' further right.
-            nObjTables = Math.Ceiling(tabHt / tabWd)
+            nObjTables = Math.Ceiling(tabHt / maxTabHt)
             Dim zTables As sTextTables = zTextTable.SplitEqually(nObjTables)
             For cnt As Integer = 1 To zTables.Count
                 ' TransLocal and the border's X1 both get the same offset so each border moves
                 ' with its table.
-                zTables.Tables(cnt).TransLocal.Dx = (cnt - 1) * (tabX + 0.5)
-                zTables.Tables(cnt).Border.X1 = (cnt - 1) * (tabX + 0.5)
+                zTables.Tables(cnt).TransLocal.Dx = (cnt - 1) * (tabWidth + 0.5)
+                zTables.Tables(cnt).Border.X1 = (cnt - 1) * (tabWidth + 0.5)
                 vw2D.Tables.Add(zTables.Tables(cnt))
             Next
         Else
