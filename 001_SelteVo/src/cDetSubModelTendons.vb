@@ -436,7 +436,7 @@ Public Class cDetSubModelTendons
 
         Dim ncols As Integer = 3
         ' Height is 0.25 per row plus 0.5, so 10 rows give 3.0.
-        Dim boqWidthinmodelunits As Double = nrows * 0.25 + 0.5
+        Dim boqHeight As Double = nrows * 0.25 + 0.5
         Dim titleboxheight As Double = cAppDet.PrefMain.Drg.Setup.GetNetHeight - 3
         Dim titleboxwidth As Double = 3
         ' add a boq table
@@ -444,7 +444,7 @@ Public Class cDetSubModelTendons
         Dim uvol As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQWPerL, True)
         Dim uwei As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQWeight, True)
 
-        Dim tbm As New cGrEntTable(0, 0, titleboxwidth, boqWidthinmodelunits, nrows, ncols, True, True, True, "1111", False)
+        Dim tbm As New cGrEntTable(0, 0, titleboxwidth, boqHeight, nrows, ncols, True, True, True, "1111", False)
         tbm.HeaderLines = 1
         Dim rP As Integer = 1
         With tbm
@@ -479,11 +479,11 @@ Public Class cDetSubModelTendons
 
         Dim newview As New sView2D("")
         newview.Caption.Visible = False
-        If boqWidthinmodelunits > titleboxheight Then
+        If boqHeight > titleboxheight Then
             Dim ttbl As sTextTable = tbm.TextTable
             ' For example, a height of 7.0 against 3.0 of space splits into 3 tables, each shifted
             ' right by the width plus 0.5 (3.5).
-            Dim nsplit As Integer = CInt(Math.Ceiling(boqWidthinmodelunits / titleboxheight))
+            Dim nsplit As Integer = CInt(Math.Ceiling(boqHeight / titleboxheight))
             Dim stbls As sTextTables = ttbl.SplitEqually(nsplit)
             For t As Int32 = 1 To stbls.Count
                 stbls.Tables(t).TransLocal.Dx = (t - 1) * (titleboxwidth + 0.5)
