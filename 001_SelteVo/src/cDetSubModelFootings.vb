@@ -422,13 +422,12 @@ Public Class cDetSubModelFootings
         NItems = NItems + 2
 
         Dim NCol As Integer = 4
-        ' The table is created with Ht as its width and Wd as its height, so Wd is compared with
-        ' the net sheet height. For example, 5 sizes give NItems 7 and 7*0.35+0.4 = 2.85.
-        Dim Wd As Double = NItems * 0.35 + 0.4
-        Dim AvailWd As Double = cAppDet.PrefMain.Drg.Setup.GetNetHeight - 3
-        Dim Ht As Double = 4.0
+        ' For example, 5 sizes give NItems 7 and a table height of 7*0.35+0.4 = 2.85.
+        Dim TblHt As Double = NItems * 0.35 + 0.4
+        Dim AvailHt As Double = cAppDet.PrefMain.Drg.Setup.GetNetHeight - 3
+        Dim TblWd As Double = 4.0
 
-        Dim T As New sTextTable(0.0, 0.0, Ht, Wd, NItems, NCol, True, True, True, "1111")
+        Dim T As New sTextTable(0.0, 0.0, TblWd, TblHt, NItems, NCol, True, True, True, "1111")
         T.HeaderLines = 1
 
         Dim WU1 As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQLength, True)
@@ -476,15 +475,15 @@ Public Class cDetSubModelFootings
 
         V.Caption.Visible = False
 
-        If Wd > AvailWd Then
+        If TblHt > AvailHt Then
             'Split
-            Dim NSegs As Integer = System.Math.Ceiling(Wd / (AvailWd))
+            Dim NSegs As Integer = System.Math.Ceiling(TblHt / (AvailHt))
             Dim CV As sTextTables = T.SplitEqually(NSegs)
             Dim Ct As Integer = CV.Count
             For I As Integer = 1 To Ct
-                ' Split parts are placed Ht + 0.5 = 4.5 apart horizontally.
-                CV.Tables(I).TransLocal.Dx = (I - 1) * (Ht + 0.5)
-                CV.Tables(I).Border.X1 = (I - 1) * (Ht + 0.5)
+                ' Split parts are placed TblWd + 0.5 = 4.5 apart horizontally.
+                CV.Tables(I).TransLocal.Dx = (I - 1) * (TblWd + 0.5)
+                CV.Tables(I).Border.X1 = (I - 1) * (TblWd + 0.5)
                 Call V.Tables.Add(CV.Tables(I))
             Next
         Else
