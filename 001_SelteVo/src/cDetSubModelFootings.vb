@@ -94,13 +94,12 @@ Public Class cDetSubModelFootings
     Private Function GenerateTableView(ByRef inView As cDetBaseView) As FunctionResponse
         Dim V As New sView2D(inView.Caption)
 
-        ' DetCount holds the last index, not the count. Every DetObject must be a
-        ' cDetObjFootingRC, or the cast throws.
-        Dim DetCount As Integer = Me.DetObjects.Count - 1
+        ' Every DetObject must be a cDetObjFootingRC, or the cast throws.
+        Dim LastDetIndex As Integer = Me.DetObjects.Count - 1
         ' Starts at 1 for the header row. Each master footing adds one row.
         Dim NItems As Integer = 1
         Dim I As Integer
-        For I = 0 To DetCount
+        For I = 0 To LastDetIndex
             If CType(Me.DetObjects.Item(I), cDetObjFootingRC).IsMaster Then
                 NItems = NItems + 1
             End If
@@ -140,7 +139,7 @@ Public Class cDetSubModelFootings
 
             Dim MasObj As cDetObjFootingRC
             Dim M As Integer
-            For M = 0 To DetCount
+            For M = 0 To LastDetIndex
                 MasObj = CType(Me.DetObjects.Item(M), cDetObjFootingRC)
 
                 If MasObj.IsMaster Then
@@ -423,13 +422,12 @@ Public Class cDetSubModelFootings
         NItems = NItems + 2
 
         Dim NCol As Integer = 4
-        ' The table is created with Ht as its width and Wd as its height, so Wd is compared with
-        ' the net sheet height. For example, 5 sizes give NItems 7 and 7*0.35+0.4 = 2.85.
-        Dim Wd As Double = NItems * 0.35 + 0.4
-        Dim AvailWd As Double = cAppDet.PrefMain.Drg.Setup.GetNetHeight - 3
-        Dim Ht As Double = 4.0
+        ' For example, 5 sizes give NItems 7 and a table height of 7*0.35+0.4 = 2.85.
+        Dim TblHt As Double = NItems * 0.35 + 0.4
+        Dim AvailHt As Double = cAppDet.PrefMain.Drg.Setup.GetNetHeight - 3
+        Dim TblWd As Double = 4.0
 
-        Dim T As New sTextTable(0.0, 0.0, Ht, Wd, NItems, NCol, True, True, True, "1111")
+        Dim T As New sTextTable(0.0, 0.0, TblWd, TblHt, NItems, NCol, True, True, True, "1111")
         T.HeaderLines = 1
 
         Dim WU1 As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQLength, True)
@@ -477,15 +475,15 @@ Public Class cDetSubModelFootings
 
         V.Caption.Visible = False
 
-        If Wd > AvailWd Then
+        If TblHt > AvailHt Then
             'Split
-            Dim NSegs As Integer = System.Math.Ceiling(Wd / (AvailWd))
+            Dim NSegs As Integer = System.Math.Ceiling(TblHt / (AvailHt))
             Dim CV As sTextTables = T.SplitEqually(NSegs)
             Dim Ct As Integer = CV.Count
             For I As Integer = 1 To Ct
-                ' Split parts are placed Ht + 0.5 = 4.5 apart horizontally.
-                CV.Tables(I).TransLocal.Dx = (I - 1) * (Ht + 0.5)
-                CV.Tables(I).Border.X1 = (I - 1) * (Ht + 0.5)
+                ' Split parts are placed TblWd + 0.5 = 4.5 apart horizontally.
+                CV.Tables(I).TransLocal.Dx = (I - 1) * (TblWd + 0.5)
+                CV.Tables(I).Border.X1 = (I - 1) * (TblWd + 0.5)
                 Call V.Tables.Add(CV.Tables(I))
             Next
         Else
