@@ -333,13 +333,13 @@ Partial Public Class fTableFilter
             'get the actual value values to use for the variable
             If Not GetFilterValueString(MyOperation, MyUnitsType, MyValue, NewValue1, NewValue2) Then Continue For
 
-            Dim Space As String
+            Dim FilterPrefix As String
             If MyFilterString = "" Then
-                Space = ""
+                FilterPrefix = ""
             Else
-                ' Despite its name, this holds the filter built so far plus " AND ". For example,
-                ' "A > 5" followed by an Equal row for B gives "A > 5 AND B = 3".
-                Space = MyFilterString & Strings.Space(1) & "AND" & Strings.Space(1)
+                ' The filter built so far plus " AND ". For example, "A > 5" followed by an Equal
+                ' row for B gives "A > 5 AND B = 3".
+                FilterPrefix = MyFilterString & Strings.Space(1) & "AND" & Strings.Space(1)
             End If
 
             ' Compares as numbers when both values parse, so "10;9" swaps the bounds. Otherwise it
@@ -353,34 +353,34 @@ Partial Public Class fTableFilter
 
             Select Case MyOperation
                 Case cTable.eTableOperation.Equal
-                    MyFilterString = Space & MyVariableName & Strings.Space(1) & "=" & Strings.Space(1) & NewValue1
+                    MyFilterString = FilterPrefix & MyVariableName & Strings.Space(1) & "=" & Strings.Space(1) & NewValue1
 
                 Case cTable.eTableOperation.NotEqual
-                    MyFilterString = Space & MyVariableName & Strings.Space(1) & "<>" & Strings.Space(1) & NewValue1
+                    MyFilterString = FilterPrefix & MyVariableName & Strings.Space(1) & "<>" & Strings.Space(1) & NewValue1
 
                 Case cTable.eTableOperation.GreaterThan
                     If Trim(NewValue1) = "" Then Continue For
-                    MyFilterString = Space & MyVariableName & Strings.Space(1) & ">" & Strings.Space(1) & NewValue1
+                    MyFilterString = FilterPrefix & MyVariableName & Strings.Space(1) & ">" & Strings.Space(1) & NewValue1
 
                 Case cTable.eTableOperation.LessThan
                     If Trim(NewValue1) = "" Then Continue For
-                    MyFilterString = Space & MyVariableName & Strings.Space(1) & "<" & Strings.Space(1) & NewValue1
+                    MyFilterString = FilterPrefix & MyVariableName & Strings.Space(1) & "<" & Strings.Space(1) & NewValue1
 
                 Case cTable.eTableOperation.GreaterThanOrEqualTo
                     If Trim(NewValue1) = "" Then Continue For
-                    MyFilterString = Space & MyVariableName & Strings.Space(1) & ">=" & Strings.Space(1) & NewValue1
+                    MyFilterString = FilterPrefix & MyVariableName & Strings.Space(1) & ">=" & Strings.Space(1) & NewValue1
 
                 Case cTable.eTableOperation.LessThanOrEqualTo
                     If Trim(NewValue1) = "" Then Continue For
-                    MyFilterString = Space & MyVariableName & Strings.Space(1) & "<=" & Strings.Space(1) & NewValue1
+                    MyFilterString = FilterPrefix & MyVariableName & Strings.Space(1) & "<=" & Strings.Space(1) & NewValue1
 
                 Case cTable.eTableOperation.IsLike
                     If Trim(NewValue1) = "" Then Continue For
-                    MyFilterString = Space & MyVariableName & Strings.Space(1) & "LIKE" & Strings.Space(1) & NewValue1
+                    MyFilterString = FilterPrefix & MyVariableName & Strings.Space(1) & "LIKE" & Strings.Space(1) & NewValue1
 
                 Case cTable.eTableOperation.Between
                     If Trim(NewValue1) = "" Or Trim(NewValue2) = "" Then Continue For
-                    MyFilterString = Space & "(" & MyVariableName
+                    MyFilterString = FilterPrefix & "(" & MyVariableName
                     ' The bounds are written in ascending order whatever order the user typed them
                     ' in. For example, "10;2" becomes (X >= 2 AND X <= 10).
                     If SecondIsLess Then
@@ -393,16 +393,16 @@ Partial Public Class fTableFilter
 
 
                 Case cTable.eTableOperation.Null
-                    MyFilterString = Space & MyVariableName
+                    MyFilterString = FilterPrefix & MyVariableName
                     MyFilterString += Strings.Space(1) & "IS NULL"
 
                 Case cTable.eTableOperation.NotLike
                     If Trim(NewValue1) = "" Then Continue For
-                    MyFilterString = Space & MyVariableName & Strings.Space(1) & "NOT LIKE" & Strings.Space(1) & NewValue1
+                    MyFilterString = FilterPrefix & MyVariableName & Strings.Space(1) & "NOT LIKE" & Strings.Space(1) & NewValue1
 
                 Case cTable.eTableOperation.NotBetween
                     If Trim(NewValue1) = "" Or Trim(NewValue2) = "" Then Continue For
-                    MyFilterString = Space & "(" & MyVariableName
+                    MyFilterString = FilterPrefix & "(" & MyVariableName
                     If SecondIsLess Then
                         MyFilterString += Strings.Space(1) & "<" & Strings.Space(1) & NewValue2 & Strings.Space(1) & "OR" & Strings.Space(1) & _
                                MyVariableName & Strings.Space(1) & ">" & Strings.Space(1) & NewValue1 & ")"
@@ -412,7 +412,7 @@ Partial Public Class fTableFilter
                     End If
 
                 Case cTable.eTableOperation.NotNull
-                    MyFilterString = Space & MyVariableName
+                    MyFilterString = FilterPrefix & MyVariableName
                     MyFilterString += Strings.Space(1) & "IS NOT NULL"
             End Select
         Next I
