@@ -578,7 +578,7 @@ Public Class Calculator
     ''' </summary>
     Public Function CleanParenthesisSet(ByRef ParenSet As Integer, ByRef NumItems2 As Integer, ByRef Items2() As String) As Boolean
         Dim Item As Integer, NumItemsCleaned As Integer, NewItem As Integer, CheckItem As String
-        Dim m_Items2() As String, ItemsOK As Boolean, result As Double, endpoint As Int32, UCaseItem2 As String
+        Dim CleanedItems() As String, ItemsOK As Boolean, result As Double, endpoint As Int32, UCaseItem2 As String
 
         CleanParenthesisSet = False
 
@@ -601,9 +601,9 @@ Public Class Calculator
             If Not IsNumeric(Items2(2)) Then Exit Function
 
             NumItemsCleaned = NumItemsCleaned + 1
-            ReDim m_Items2(NumItemsCleaned)
+            ReDim CleanedItems(NumItemsCleaned)
             If Items2(1) = "-" Then Items2(2) = CStr(-(CDblX(Items2(2))))
-            m_Items2(NumItemsCleaned) = Items2(2)
+            CleanedItems(NumItemsCleaned) = Items2(2)
 
             ' NewItem skips both the sign and the number just folded.
             NewItem = NewItem + 2
@@ -616,14 +616,14 @@ Public Class Calculator
 
         ElseIf CheckItem = "(" Then
             NumItemsCleaned = NumItemsCleaned + 1
-            ReDim m_Items2(NumItemsCleaned)
+            ReDim CleanedItems(NumItemsCleaned)
             ' A leading "(" here belongs to a nested set that opens this one, so startitem + 1 is
             ' its index in m_Items and its stored result replaces it.
             Item = m_ParenthesisSet(ParenSet).startitem + NewItem
             If GetResult(Item, result, endpoint) = False Then
                 Exit Function
             End If
-            m_Items2(NumItemsCleaned) = CStr(result)
+            CleanedItems(NumItemsCleaned) = CStr(result)
 
             ItemsOK = False
             ' The loop does not stop at the first ")": NewItem moves past the last ")" in the
@@ -648,8 +648,8 @@ Public Class Calculator
                 Select Case UCASEX((Items2(2)))
                     Case "+", "-", "*", "/", "^", "MOD"
                         NumItemsCleaned = NumItemsCleaned + 1
-                        ReDim m_Items2(NumItemsCleaned)
-                        m_Items2(NumItemsCleaned) = Items2(1)
+                        ReDim CleanedItems(NumItemsCleaned)
+                        CleanedItems(NumItemsCleaned) = Items2(1)
 
                         NewItem = NewItem + 1
                     Case Else
@@ -658,8 +658,8 @@ Public Class Calculator
                 End Select
             Else
                 NumItemsCleaned = NumItemsCleaned + 1
-                ReDim m_Items2(NumItemsCleaned)
-                m_Items2(NumItemsCleaned) = Items2(1)
+                ReDim CleanedItems(NumItemsCleaned)
+                CleanedItems(NumItemsCleaned) = Items2(1)
 
                 NewItem = NewItem + 1
             End If
@@ -683,8 +683,8 @@ Public Class Calculator
                                 If IsNumeric(Items2(NewItem + 2)) Then
                                     'got it. we're good
                                     NumItemsCleaned = NumItemsCleaned + 2
-                                    ReDim Preserve m_Items2(NumItemsCleaned)
-                                    m_Items2(NumItemsCleaned - 1) = Items2(NewItem)
+                                    ReDim Preserve CleanedItems(NumItemsCleaned)
+                                    CleanedItems(NumItemsCleaned - 1) = Items2(NewItem)
 
                                     ' A "-" after an operator negates the number that follows. A
                                     ' "+" is dropped and the number kept.
@@ -692,7 +692,7 @@ Public Class Calculator
                                         Items2(NewItem + 2) = CStr(-(CDblX(Items2(NewItem + 2))))
                                     End If
 
-                                    m_Items2(NumItemsCleaned) = Items2(NewItem + 2)
+                                    CleanedItems(NumItemsCleaned) = Items2(NewItem + 2)
                                     NewItem = NewItem + 3
                                 Else
                                     Exit Function
@@ -706,8 +706,8 @@ Public Class Calculator
                         Case Else
                             If IsNumeric(Items2(NewItem + 1)) Then
                                 NumItemsCleaned = NumItemsCleaned + 1
-                                ReDim Preserve m_Items2(NumItemsCleaned)
-                                m_Items2(NumItemsCleaned) = Items2(NewItem)
+                                ReDim Preserve CleanedItems(NumItemsCleaned)
+                                CleanedItems(NumItemsCleaned) = Items2(NewItem)
 
                                 NewItem = NewItem + 1
                             Else
@@ -718,14 +718,14 @@ Public Class Calculator
                 Case "("
 
                     NumItemsCleaned = NumItemsCleaned + 1
-                    ReDim Preserve m_Items2(NumItemsCleaned)
+                    ReDim Preserve CleanedItems(NumItemsCleaned)
                     ' The position in Items2 is added to startitem to find the set's "(" in
                     ' m_Items.
                     Item = m_ParenthesisSet(ParenSet).startitem + NewItem
                     If GetResult(Item, result, endpoint) = False Then
                         Exit Function
                     End If
-                    m_Items2(NumItemsCleaned) = CStr(result)
+                    CleanedItems(NumItemsCleaned) = CStr(result)
 
                     ItemsOK = False
                     For Item = NewItem To NumItems2
@@ -742,8 +742,8 @@ Public Class Calculator
                 Case Else
                     If IsNumeric(Items2(NewItem)) Then
                         NumItemsCleaned = NumItemsCleaned + 1
-                        ReDim Preserve m_Items2(NumItemsCleaned)
-                        m_Items2(NumItemsCleaned) = Items2(NewItem)
+                        ReDim Preserve CleanedItems(NumItemsCleaned)
+                        CleanedItems(NumItemsCleaned) = Items2(NewItem)
 
                         NewItem = NewItem + 1
                     Else
@@ -754,11 +754,10 @@ Public Class Calculator
 
         NumItems2 = NumItemsCleaned
 
-        ' m_Items2 is a local list despite its prefix. Index 0 is unused, and Items2 is rebuilt
-        ' from it at the cleaned length.
+        ' Index 0 of CleanedItems is unused, and Items2 is rebuilt from it at the cleaned length.
         ReDim Items2(NumItems2)
         For Item = 0 To NumItems2
-            Items2(Item) = m_Items2(Item)
+            Items2(Item) = CleanedItems(Item)
         Next Item
 
         CleanParenthesisSet = True
