@@ -2,11 +2,8 @@ Public Class cDefaultTypeAttribute
   Inherits Attribute
 
 #Region "Constructors"
-  ''' <summary>
-  ''' Despite the parameter name, this takes a Type object, not a name string.
-  ''' </summary>
-  Public Sub New(ByVal typeFullName As Type)
-    m_DefaultType = typeFullName
+  Public Sub New(ByVal defaultType As Type)
+    m_DefaultType = defaultType
   End Sub
 #End Region
 
