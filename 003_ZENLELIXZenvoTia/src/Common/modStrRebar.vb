@@ -10,7 +10,7 @@ Module modStrRebar
     ''' Points in each ring around a bar node. Mesh array sizes and all ring indexing are derived
     ''' from it.
     ''' </summary>
-    Public Const ccc As Integer = 12
+    Public Const PointsPerRing As Integer = 12
 
     ''' <summary>
     ''' Returns the direction of (xDiff, yDiff) as an angle in [0, 2π), measured from the +x axis.
@@ -155,14 +155,14 @@ Module modStrRebar
         End Function
 
         ''' <summary>
-        ''' Builds a closed tube: one ring of ccc points per node, quads between consecutive rings
+        ''' Builds a closed tube: one ring of PointsPerRing points per node, quads between consecutive rings
         ''' split into two triangles, and a fan cap at each end. Needs at least two nodes, because
         ''' the first ring reads node 2. All output arrays are 1-based.
         ''' </summary>
         Public Function CreateTrianguleMesh(ByRef NumberPoints As Integer, ByRef outX() As Double, ByRef outy() As Double, ByRef outZ() As Double, ByRef nx() As Double, ByRef ny() As Double, ByRef nz() As Double, ByRef NumberTriangles As Integer, ByRef Connectivity(,) As Integer) As Boolean
             ' Two extra points are the cap centres: NumberPoints - 1 for the start and
             ' NumberPoints for the end. Example: 3 nodes give 3 * 12 + 2 = 38.
-            NumberPoints = numPnts * ccc + 2
+            NumberPoints = numPnts * PointsPerRing + 2
             ReDim outX(NumberPoints)
             ReDim outy(NumberPoints)
             ReDim outZ(NumberPoints)
@@ -172,7 +172,7 @@ Module modStrRebar
 
             ' Two triangles per ring side per segment, plus 12 triangles in each cap. Example: 3
             ' nodes give 2 * 12 * 2 + 24 = 72.
-            NumberTriangles = (numPnts - 1) * ccc * 2 + 24
+            NumberTriangles = (numPnts - 1) * PointsPerRing * 2 + 24
             ReDim Connectivity(NumberTriangles, 3)
 
             Dim i As Integer
@@ -237,12 +237,12 @@ Module modStrRebar
                         TempY = (y(i) - y(i - 1)) / tempd
                         Tempz = (z(i) - z(i - 1)) / tempd
                     End If
-                    ReDim Arrayx(ccc)
-                    ReDim Arrayy(ccc)
-                    ReDim Arrayz(ccc)
-                    For j = 1 To ccc
+                    ReDim Arrayx(PointsPerRing)
+                    ReDim Arrayy(PointsPerRing)
+                    ReDim Arrayz(PointsPerRing)
+                    For j = 1 To PointsPerRing
                         ' Index of point j in the ring of node i - 1.
-                        loc = ccc * (i - 2) + j
+                        loc = PointsPerRing * (i - 2) + j
                         ray0 = New Vector3(CSng(outX(loc)), CSng(outy(loc)), CSng(outZ(loc)))
                         ray1 = New Vector3(CSng(outX(loc) + TempX * tempd), CSng(outy(loc) + TempY * tempd), CSng(outZ(loc) + Tempz * tempd))
                         fp = New Vector3(CSng(0), CSng(0), CSng(0))
@@ -263,17 +263,17 @@ Module modStrRebar
                     ' End rings are true circles of the bar radius, with the frame's Z axis along
                     ' the end segment.
                     T = FindTMatrix(x(i), y(i), z(i), x(i + 1), y(i + 1), z(i + 1), Vec1)
-                    CreatePointAroundCenter(x(i), y(i), z(i), T, radius * B, ccc, Arrayx, Arrayy, Arrayz)
+                    CreatePointAroundCenter(x(i), y(i), z(i), T, radius * B, PointsPerRing, Arrayx, Arrayy, Arrayz)
                 ElseIf i = numPnts Then
                     B = 1
                     T = FindTMatrix(x(i - 1), y(i - 1), z(i - 1), x(i), y(i), z(i), Vec1)
-                    CreatePointAroundCenter(x(i), y(i), z(i), T, radius * B, ccc, Arrayx, Arrayy, Arrayz)
+                    CreatePointAroundCenter(x(i), y(i), z(i), T, radius * B, PointsPerRing, Arrayx, Arrayy, Arrayz)
                 End If
 
-                For j = 1 To ccc
-                    outX(ccc * (i - 1) + j) = Arrayx(j)
-                    outy(ccc * (i - 1) + j) = Arrayy(j)
-                    outZ(ccc * (i - 1) + j) = Arrayz(j)
+                For j = 1 To PointsPerRing
+                    outX(PointsPerRing * (i - 1) + j) = Arrayx(j)
+                    outy(PointsPerRing * (i - 1) + j) = Arrayy(j)
+                    outZ(PointsPerRing * (i - 1) + j) = Arrayz(j)
                     ' The normal is the unit direction from the node centre to the ring point. At
                     ' zero distance it stays 0. The cap centre points are never given a normal, so
                     ' theirs remain 0.
@@ -282,34 +282,34 @@ Module modStrRebar
                         Nvx = (Arrayx(j) - x(i)) / Dist
                         Nvy = (Arrayy(j) - y(i)) / Dist
                         Nvz = (Arrayz(j) - z(i)) / Dist
-                        nx(ccc * (i - 1) + j) = Nvx
-                        ny(ccc * (i - 1) + j) = Nvy
-                        nz(ccc * (i - 1) + j) = Nvz
+                        nx(PointsPerRing * (i - 1) + j) = Nvx
+                        ny(PointsPerRing * (i - 1) + j) = Nvy
+                        nz(PointsPerRing * (i - 1) + j) = Nvz
                     End If
                 Next
 
                 If i <> numPnts Then
-                    For j = 1 To ccc
+                    For j = 1 To PointsPerRing
                         NumberTriangles = NumberTriangles + 1
-                        ' Columns are filled 3, 2, 1, and j = ccc wraps back to the first point of
+                        ' Columns are filled 3, 2, 1, and j = PointsPerRing wraps back to the first point of
                         ' the ring. Example: for node 1 and j = 12, the triangles are (24, 1, 12)
                         ' and (1, 13, 24), listed as columns 1, 2, 3.
-                        Connectivity(NumberTriangles, 3) = j + (i - 1) * ccc
-                        Connectivity(NumberTriangles, 2) = j + 1 + (i - 1) * ccc
-                        If j + 1 > ccc Then
-                            Connectivity(NumberTriangles, 2) = 1 + (i - 1) * ccc
+                        Connectivity(NumberTriangles, 3) = j + (i - 1) * PointsPerRing
+                        Connectivity(NumberTriangles, 2) = j + 1 + (i - 1) * PointsPerRing
+                        If j + 1 > PointsPerRing Then
+                            Connectivity(NumberTriangles, 2) = 1 + (i - 1) * PointsPerRing
                         End If
-                        Connectivity(NumberTriangles, 1) = j + i * ccc
+                        Connectivity(NumberTriangles, 1) = j + i * PointsPerRing
 
                         NumberTriangles = NumberTriangles + 1
-                        Connectivity(NumberTriangles, 3) = j + i * ccc
-                        Connectivity(NumberTriangles, 2) = j + 1 + i * ccc
-                        If j + 1 > ccc Then
-                            Connectivity(NumberTriangles, 2) = 1 + i * ccc
+                        Connectivity(NumberTriangles, 3) = j + i * PointsPerRing
+                        Connectivity(NumberTriangles, 2) = j + 1 + i * PointsPerRing
+                        If j + 1 > PointsPerRing Then
+                            Connectivity(NumberTriangles, 2) = 1 + i * PointsPerRing
                         End If
-                        Connectivity(NumberTriangles, 1) = j + 1 + (i - 1) * ccc
-                        If j + 1 > ccc Then
-                            Connectivity(NumberTriangles, 1) = 1 + (i - 1) * ccc
+                        Connectivity(NumberTriangles, 1) = j + 1 + (i - 1) * PointsPerRing
+                        If j + 1 > PointsPerRing Then
+                            Connectivity(NumberTriangles, 1) = 1 + (i - 1) * PointsPerRing
                         End If
                     Next
                 End If
@@ -318,15 +318,15 @@ Module modStrRebar
                     outX(NumberPoints - 1) = x(i)
                     outy(NumberPoints - 1) = y(i)
                     outZ(NumberPoints - 1) = z(i)
-                    For j = 1 To ccc
+                    For j = 1 To PointsPerRing
                         ' Start cap triangles take the 12 fixed slots right after all side
                         ' triangles, with the centre point in column 3.
-                        Connectivity((numPnts - 1) * ccc * 2 + j, 3) = NumberPoints - 1
-                        Connectivity((numPnts - 1) * ccc * 2 + j, 2) = j + (i - 1) * ccc
-                        If j <> ccc Then
-                            Connectivity((numPnts - 1) * ccc * 2 + j, 1) = j + 1 + (i - 1) * ccc
+                        Connectivity((numPnts - 1) * PointsPerRing * 2 + j, 3) = NumberPoints - 1
+                        Connectivity((numPnts - 1) * PointsPerRing * 2 + j, 2) = j + (i - 1) * PointsPerRing
+                        If j <> PointsPerRing Then
+                            Connectivity((numPnts - 1) * PointsPerRing * 2 + j, 1) = j + 1 + (i - 1) * PointsPerRing
                         Else
-                            Connectivity((numPnts - 1) * ccc * 2 + j, 1) = 1 + (i - 1) * ccc
+                            Connectivity((numPnts - 1) * PointsPerRing * 2 + j, 1) = 1 + (i - 1) * PointsPerRing
                         End If
                     Next
                 End If
@@ -335,16 +335,16 @@ Module modStrRebar
                     outX(NumberPoints) = x(i)
                     outy(NumberPoints) = y(i)
                     outZ(NumberPoints) = z(i)
-                    For j = 1 To ccc
+                    For j = 1 To PointsPerRing
                         ' End cap triangles take the last 12 slots. The centre is in column 1,
                         ' which reverses the winding of the start cap, so each cap faces away from
                         ' the bar.
-                        Connectivity((numPnts - 1) * ccc * 2 + ccc + j, 1) = NumberPoints
-                        Connectivity((numPnts - 1) * ccc * 2 + ccc + j, 2) = j + (i - 1) * ccc
-                        If j <> ccc Then
-                            Connectivity((numPnts - 1) * ccc * 2 + ccc + j, 3) = j + 1 + (i - 1) * ccc
+                        Connectivity((numPnts - 1) * PointsPerRing * 2 + PointsPerRing + j, 1) = NumberPoints
+                        Connectivity((numPnts - 1) * PointsPerRing * 2 + PointsPerRing + j, 2) = j + (i - 1) * PointsPerRing
+                        If j <> PointsPerRing Then
+                            Connectivity((numPnts - 1) * PointsPerRing * 2 + PointsPerRing + j, 3) = j + 1 + (i - 1) * PointsPerRing
                         Else
-                            Connectivity((numPnts - 1) * ccc * 2 + ccc + j, 3) = 1 + (i - 1) * ccc
+                            Connectivity((numPnts - 1) * PointsPerRing * 2 + PointsPerRing + j, 3) = 1 + (i - 1) * PointsPerRing
                         End If
                     Next
                 End If
