@@ -56,37 +56,37 @@ Public Class DockContentHandler
 
     Public Property Left As Integer
         Get
-            Return CType(m_Handler.Form, Control).Left
+            Return m_Handler.Form.Left
         End Get
         Set(ByVal value As Integer)
-            CType(m_Handler.Form, Control).Left = value
+            m_Handler.Form.Left = value
         End Set
     End Property
 
     Public Property Top As Integer
         Get
-            Return CType(m_Handler.Form, Control).Top
+            Return m_Handler.Form.Top
         End Get
         Set(ByVal value As Integer)
-            CType(m_Handler.Form, Control).Top = value
+            m_Handler.Form.Top = value
         End Set
     End Property
 
     Public Property Width As Integer
         Get
-            Return CType(m_Handler.Form, Control).Width
+            Return m_Handler.Form.Width
         End Get
         Set(ByVal value As Integer)
-            CType(m_Handler.Form, Control).Width = value
+            m_Handler.Form.Width = value
         End Set
     End Property
 
     Public Property Height As Integer
         Get
-            Return CType(m_Handler.Form, Control).Height
+            Return m_Handler.Form.Height
         End Get
         Set(ByVal value As Integer)
-            CType(m_Handler.Form, Control).Height = value
+            m_Handler.Form.Height = value
         End Set
     End Property
 End Class

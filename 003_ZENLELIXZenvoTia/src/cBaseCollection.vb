@@ -216,11 +216,11 @@ End Property
 
   Private Property IBaseCollection_Item(n As Integer) As cModelBase Implements IBaseCollection.Item
     Get
-      Return CType(CType(Me, cModelBaseCollection(Of T)).Item(n), cModelBase)
+      Return Me.Item(n)
     End Get
     Set(value As cModelBase)
       ' A value that is not a T becomes Nothing, so the slot is cleared rather than rejected.
-      CType(Me, cModelBaseCollection(Of T)).Item(n) = TryCast(value, T)
+      Me.Item(n) = TryCast(value, T)
     End Set
   End Property
 #End Region 'Access to base functions via IBaseCollection
@@ -340,12 +340,12 @@ End Property
   End Function
 
   Private Function IBaseCollection_TryGet(ByVal n As Integer) As cModelBase Implements IBaseCollection.TryGet
-    Return CType(CType(Me, cModelBaseCollection(Of T)).TryGet(n), cModelBase)
+    Return Me.TryGet(n)
   End Function
 
   ''' <summary>Returns the nth item if in range and alive. Does not throw. Use for user input</summary>
   Overridable Overloads Function TryGetAlive(ByVal n As Integer) As T
-    Dim myObj As T = CType(Me, cModelBaseCollection(Of T)).TryGet(n)
+    Dim myObj As T = Me.TryGet(n)
     If myObj IsNot Nothing Then
       ' A Nothing or dead item both give Nothing, so callers cannot tell them apart.
       If myObj.Alive Then Return myObj
@@ -354,7 +354,7 @@ End Property
   End Function
 
   Private Function IBaseCollection_TryGetAlive(ByVal n As Integer) As cModelBase Implements IBaseCollection.TryGetAlive
-    Return CType(CType(Me, cModelBaseCollection(Of T)).TryGetAlive(n), cModelBase)
+    Return Me.TryGetAlive(n)
   End Function
 
   ''' <summary>Flip two items in a collection. Used when sorting a list item on key criteria</summary>

@@ -1014,11 +1014,11 @@ Public MustInherit Class cModelBase
 
         'Set updated properties
         If UnitsType <> Nothing Then
-            unitAttribute.CurrentUnitsType = CType(UnitsType, cDisplayUnit.eType)
+            unitAttribute.CurrentUnitsType = UnitsType
         End If
         If MinimumValueCheck <> cUnitAttribute.eCheckMin.None Then
             If [Enum].IsDefined(GetType(cUnitAttribute.eCheckMin), MinimumValueCheck) Then
-                unitAttribute.MinimumValueCheck = CType(MinimumValueCheck, cUnitAttribute.eCheckMin)
+                unitAttribute.MinimumValueCheck = MinimumValueCheck
             End If
         End If
         If MinimumValue <> 0 Then
@@ -1026,7 +1026,7 @@ Public MustInherit Class cModelBase
         End If
         If MaximumValueCheck <> cUnitAttribute.eCheckMax.None Then
             If [Enum].IsDefined(GetType(cUnitAttribute.eCheckMax), MaximumValueCheck) Then
-                unitAttribute.MaximumValueCheck = CType(MaximumValueCheck, cUnitAttribute.eCheckMax)
+                unitAttribute.MaximumValueCheck = MaximumValueCheck
             End If
         End If
         If MaximumValue <> 0 Then

@@ -208,7 +208,7 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
       Add(CType(value, T), setContainer, newIndex)
 
       ' The name is mapped to the position the base Add reported in newIndex.
-      m_SortedData.Add(value.Name, CType(newIndex, Integer))
+      m_SortedData.Add(value.Name, newIndex)
 
       Return newIndex
 

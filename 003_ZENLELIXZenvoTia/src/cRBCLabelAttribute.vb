@@ -24,14 +24,14 @@ Public Class cRBCLabelAttribute
     Public ReadOnly Property SingularLabel() As String
         Get
             ' The conversion runs on every read rather than once here, so no result is cached.
-            Return cI18N.GT(CStr(m_SingularLabel))
+            Return cI18N.GT(m_SingularLabel)
         End Get
     End Property
     Private m_SingularLabel As String
 
     Public ReadOnly Property PluralLabel() As String
         Get
-            Return cI18N.GT(CStr(m_PluralLabel))
+            Return cI18N.GT(m_PluralLabel)
         End Get
     End Property
     Private m_PluralLabel As String

@@ -26,7 +26,7 @@ Public Class cZenleLixCursor
     ''' </summary>
     Public Function CreateCursor(bmp As Bitmap, _gCursorImage As Bitmap, _gHotSpotPt As Point, _gBlackBitBack As Boolean) As Cursor
         If _gCursorImage IsNot Nothing Then
-            CType(_gCursorImage, IDisposable).Dispose()
+            _gCursorImage.Dispose()
         End If
         ' Only the most recent handle is kept in curPtr, so the previous cursor is destroyed
         ' before a new one is created.

@@ -133,7 +133,7 @@ Public Class fDefineNamed
                 displaymessage = True
             End If
 
-            If CBool(displaymessage) Then
+            If displaymessage Then
                 Dim f As New fMessages(Me.Model)
                 f.Text = cI18N.GT("Messages for item", "fDefineNamed") & Microsoft.VisualBasic.Space(1) & Collection(Me.m_CurrentIndex).Name
                 f.ShowDialog()

@@ -175,7 +175,7 @@ Public Class fDisplayGraphBase
     End Sub
 
     Protected Overridable Sub SetNewGraph()
-        graph = New cGraph(CType(Me, Form), PictureBox1, "")
+        graph = New cGraph(Me, PictureBox1, "")
     End Sub
 
     Protected Overridable Sub AddToolStripItems()

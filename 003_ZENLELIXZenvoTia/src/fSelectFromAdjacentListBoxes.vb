@@ -143,8 +143,8 @@ Public Class fSelectFromAdjacentListBoxes
         ' Add the items in the available listbox
         ' to the selected list box
         For Each o In ListBox1.SelectedItems
-            ListBox2.Items.Add(CType(o, Object))
-            oList.Add(CType(o, Object))
+            ListBox2.Items.Add(o)
+            oList.Add(o)
         Next
 
 
@@ -157,7 +157,7 @@ Public Class fSelectFromAdjacentListBoxes
         For Each o In oList
             ' Removal happens in a second pass over the oList copy, because removing from ListBox1
             ' while enumerating its SelectedItems would change the collection being enumerated.
-            ListBox1.Items.Remove(CType(o, Object))
+            ListBox1.Items.Remove(o)
         Next
 
         ' resort the subsorted items if nessesary.
@@ -178,8 +178,8 @@ Public Class fSelectFromAdjacentListBoxes
         ' Add the items in the selected listbox
         ' to the available list box
         For Each o In ListBox2.SelectedItems
-            ListBox1.Items.Add(CType(o, Object))
-            oList.Add(CType(o, Object))
+            ListBox1.Items.Add(o)
+            oList.Add(o)
         Next
 
         ' resort the subsorted items if nessesary.
@@ -189,7 +189,7 @@ Public Class fSelectFromAdjacentListBoxes
 
         ' Remove the items from the selected list box
         For Each o In oList
-            ListBox2.Items.Remove(CType(o, Object))
+            ListBox2.Items.Remove(o)
         Next
 
         ' resort the subsorted items if nessesary.
