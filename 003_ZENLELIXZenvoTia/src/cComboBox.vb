@@ -15,14 +15,13 @@ Public Class cComboBox
   End Sub
   Private Sub ComboBox_DrawItem(ByVal sender As Object, ByVal e As DrawItemEventArgs)
     Dim g = e.Graphics
-    Dim xxx As Rectangle = e.Bounds
     ' Index is -1 when there is no item to draw, so nothing is painted.
     If e.Index >= 0 Then
       Dim s As String = Items(e.Index).ToString()
       ' The grid must have a current cell here, or this throws.
       Dim backBrushColor As Color = m_DatGrid.CurrentCell.InheritedStyle.BackColor
       BackColor = backBrushColor
-      e.Graphics.FillRectangle(New SolidBrush(backBrushColor), xxx)
+      e.Graphics.FillRectangle(New SolidBrush(backBrushColor), e.Bounds)
       g.DrawString(s, e.Font, Brushes.Black, e.Bounds)
       e.DrawFocusRectangle()
 

@@ -44,8 +44,7 @@ Public Class cGraphBorder
   End Sub
 
   Public Overrides Function Clone() As cModelBase
-    Dim Temp As New cGraphBorder(Me)
-    Return Temp
+    Return New cGraphBorder(Me)
   End Function
 
   ''' <summary>
@@ -272,8 +271,7 @@ Public Class cGraphBorder
         Return value
       End If
       Dim Border As cGraphBorder = CType(value, cGraphBorder)
-      Dim Temp As String = fFormBaseZero.DBYesNo(Border.Visible)
-      Return Temp
+      Return fFormBaseZero.DBYesNo(Border.Visible)
     End Function
 
     ' This function specifies that conversion to the destination type is possible.

@@ -32,8 +32,7 @@ Public Class cGraphCrossHairCollection
   End Sub
 
   Public Overrides Function Clone() As cModelBase
-    Dim Temp As New cGraphCrossHairCollection(Me)
-    Return Temp
+    Return New cGraphCrossHairCollection(Me)
   End Function
 
   ''' <summary>

@@ -37,8 +37,7 @@ Public Class cGraphCrossHairs
   End Sub
 
   Public Overrides Function Clone() As cModelBase
-    Dim Temp As New cGraphCrossHairs(Me)
-    Return Temp
+    Return New cGraphCrossHairs(Me)
   End Function
 
   ''' <summary>
@@ -380,8 +379,7 @@ Public Class cGraphCrossHairs
       Dim CHair As cGraphCrossHairs = CType(value, cGraphCrossHairs)
       ' For the grid text to convert back correctly, each enum description has to start with the
       ' letter that ConvertFrom maps to that member.
-      Dim Temp As String = cEnumTypeConverter.GetEnumDescription(CHair.CrossHairType, False)
-      Return Temp
+      Return cEnumTypeConverter.GetEnumDescription(CHair.CrossHairType, False)
     End Function
 
     ' This function specifies that conversion to the destination type is possible.

@@ -318,8 +318,7 @@ Public Class cGraphLine
   <cGraphLine.cDescriptionAttribute("Sets the line width in pixels")> _
   Public Property LineWidth() As Integer
     Get
-      Dim Temp As Integer = m_LineWidth
-      Return Temp
+      Return m_LineWidth
     End Get
     Set(ByVal Value As Integer)
       m_LineWidth = Value
@@ -338,8 +337,7 @@ Public Class cGraphLine
   <cGraphLine.cDescriptionAttribute("Sets the line color")> _
   Public Property LineColor() As System.Drawing.Color
     Get
-      Dim Temp As Drawing.Color = m_LineColor
-      Return Temp
+      Return m_LineColor
     End Get
     Set(ByVal Value As Drawing.Color)
       m_LineColor = Value
@@ -358,8 +356,7 @@ Public Class cGraphLine
   <cGraphLine.cDescriptionAttribute("Toggles line visibility")> _
   Public Property Visible() As Boolean
     Get
-      Dim Temp As Boolean = m_Visible
-      Return Temp
+      Return m_Visible
     End Get
     Set(ByVal Value As Boolean)
       m_Visible = Value

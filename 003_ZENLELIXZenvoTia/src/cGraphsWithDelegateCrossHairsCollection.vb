@@ -33,8 +33,7 @@ Public Class cGraphsWithDelegateCrossHairsCollection
   End Sub
 
   Public Overrides Function Clone() As cModelBase
-    Dim Temp As New cGraphsWithDelegateCrossHairsCollection(Me)
-    Return Temp
+    Return New cGraphsWithDelegateCrossHairsCollection(Me)
   End Function
 
   ''' <summary>

@@ -475,8 +475,7 @@ Public Class xMath
 	'************************************************************************************************************
 	Public Shared Function DotProduct(ByRef a() As Double, ByRef b As Double()) As Double
 		' Only the first three elements are read, so longer arrays are accepted.
-		Dim temp As Double = (a(0) * b(0) + a(1) * b(1) + a(2) * b(2))
-		Return temp
+		Return (a(0) * b(0) + a(1) * b(1) + a(2) * b(2))
 	End Function
 	'************************************************************************************************************
 	Public Shared Function DotProductfromTs(ByRef T1(,) As Double, ByRef t2(,) As Double, ByRef dirr1 As Integer, ByRef dirr2 As Integer) As Double

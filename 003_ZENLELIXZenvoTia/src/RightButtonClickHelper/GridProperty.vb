@@ -184,8 +184,7 @@ Namespace RightButtonClickHelper
         Public Overloads Overrides Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As CultureInfo, ByVal value As Object, ByVal destinationType As Type) As Object
             ' The collapsed row shows empty text instead of the list's type name.
             If destinationType Is GetType(String) AndAlso TypeOf value Is IList(Of TItem) Then
-                Dim test As String = String.Empty
-                Return test
+                Return String.Empty
             End If
             Return MyBase.ConvertTo(context, culture, value, destinationType)
         End Function
