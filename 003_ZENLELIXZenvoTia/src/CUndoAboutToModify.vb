@@ -106,7 +106,7 @@ Public Class cUndoAboutToModify : Inherits cUndo
 
   Public Overrides Sub Undo()
     If m_AboutToModifyType = eAboutToModifyType.ObjectInACollection Then
-      'TFS534731 - Sometimes the original is never put back into the form
+      'Sometimes the original is never put back into the form
       'when doing a Undo->Reshape. Don't really understand the flow
       'of how this could happen but this should randomly fix the 
       'problem

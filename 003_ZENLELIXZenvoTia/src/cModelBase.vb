@@ -24,11 +24,11 @@ Public MustInherit Class cModelBase
 #Region "Stored Data"
     Private m_Guid As String
     Private m_Alive As Boolean
-    Private m_Container As cModelBase 'CHG 18436 (object may be in stateTrackingCollection, cbaCollection, or any other class)
+    Private m_Container As cModelBase 'object may be in stateTrackingCollection, cbaCollection, or any other class
     ''' <summary>
     ''' Set only by the Container setter, always to the container's model.
     ''' </summary>
-    Private m_Model As cModel 'CHG 18436
+    Private m_Model As cModel
 #End Region
     ''' <summary>
     ''' Per instance, so each new object hides its non-program properties again on its first
@@ -576,7 +576,7 @@ Public MustInherit Class cModelBase
 
 #Region "Named Collection Interface"
     ''' <summary>
-    ''' Property for objects within an INamedCollection (SectionManagerTest 01: "Define Sect: View / Define / Add / Materials / Add Steel"
+    ''' Property for objects within an INamedCollection
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
@@ -778,7 +778,7 @@ Public MustInherit Class cModelBase
         If newValue IsNot Nothing Then
             ' The change property is set after the container, so the value already has its
             ' model when SetChangeProperty runs.
-            newValue.SetChangeProperty(changePropertyName) 'CHg 23794 (intended for options tree but may apply for other properties where 2+ stripes store a deais)
+            newValue.SetChangeProperty(changePropertyName) 'intended for options tree but may apply for other properties where 2+ stripes store a deais
         End If
     End Sub
 
@@ -876,9 +876,6 @@ Public MustInherit Class cModelBase
     ''' <param name="PropertyName">property of the POjct in this class to set</param>
     ''' <param name="Value">True: set to ReadOnly, False: set to NotReadOnly</param>
     ''' <returns>Success flag, True on write success else false</returns>
-    ''' <remarks>
-    ''' Called in SectionManager TEST 1 - 3sect3beam - Step 5 - D) Assign Mateirla
-    ''' </remarks>
     Protected Function ModifyAttributeReadOnly(PropertyName As String, Value As Boolean) As Boolean
         'Check parms
         Dim myType As Type = Me.[GetType]()
@@ -1057,7 +1054,6 @@ Public MustInherit Class cModelBase
         ' point back to this object before FillRequiredItems runs.
         Call ReadSelf(stream)
 
-        'CHG 18436
         Call SetContainers()
         Call FillRequiredItems()
 
@@ -1131,7 +1127,6 @@ Public MustInherit Class cModelBase
 
 #End Region
 
-    'CHG 25220
     Public Sub UpdateGuid()
         Me.m_Guid = System.Guid.NewGuid.ToString
     End Sub
@@ -1141,13 +1136,11 @@ Public MustInherit Class cModelBase
     End Sub
 
     Public Overridable Function ClassDescription() As String
-        'CHG 71605
-
         Return ""
     End Function
 
     Public Overridable Sub CommonToClear()
-        ''TEST 16576 (in initialize) CommonToClear is called for the create EdgeCentroid DPE
+        ''(in initialize) CommonToClear is called for the create EdgeCentroid DPE
     End Sub
 
     Public Overridable Sub OnCommonToChange(
@@ -1335,7 +1328,7 @@ Public MustInherit Class cModelBase
 
     Public Overridable Sub PropertyValueChanged(ByVal sender As Object, e As PropertyValueChangedEventArgs)
 
-        'CHG - 76385 UpdateValues expects the property name and the old value, but
+        'UpdateValues expects the property name and the old value, but
         'property value changed does not give the old value, so we must pass it.
         If e IsNot Nothing Then Me.UpdateValues(e.ChangedItem.PropertyDescriptor.Name, e.OldValue)
 
@@ -1475,7 +1468,6 @@ Public MustInherit Class cModelBase
             If StrComp(CStr(Value), fFormBaseZero.DBYesNo(True), CompareMethod.Text) = 0 Then Return True Else Return False
         ElseIf Not MyEnumType Is Nothing Then
             Return cEnumTypeConverter.GetEnumIntegerValueFromDescription(MyEnumType, CStr(Value), False)
-            'CHG 72902 0 begin:
         ElseIf cDisplayUnit.UnitsTypeIsText(MyUnitsType) Then
             ' Empty text is returned for Nothing and DBNull, so text cells never carry a null.
             If Value Is Nothing Then Return ""

@@ -364,7 +364,7 @@ Imports System.Windows.Forms
     MyBase.GetDescriptionList(PropertyName, DescriptionList, SortType)
     'now do any changes needed for this class
 
-    'show assign set names as per bug 1988
+    'show assign set names
     If Me.ContainsProperty(Of cUserTableItemCollection, Integer)(PropertyName, Function(obj) obj.AssignSet) Then
       ' The base list is replaced, not extended, by the assign set names, and no further handling
       ' follows for this property.
