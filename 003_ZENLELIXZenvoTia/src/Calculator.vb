@@ -206,7 +206,7 @@ Public Class Calculator
         Dim NumberOpenParenthesis As Integer
         Dim NumberClosedParenthesis As Integer, IsClosed() As Boolean
         Dim M1M2Start As Integer, StrToReplace As String
-        Dim NumParenSets As Integer
+        Dim MaxNestingDepth As Integer
 
         CalculateFormula = False
 
@@ -530,11 +530,10 @@ Public Class Calculator
 
             'figure out the solve order 
             'start by finding the set with the most sets inside it (max number of layers of sub sets)
-            NumParenSets = 0
+            MaxNestingDepth = 0
             For counter = 1 To m_NumberParenthesisSets
-                ' NumParenSets ends up holding the greatest nesting depth, not a count of sets.
-                If m_ParenthesisSet(counter).NumberInside > NumParenSets Then
-                    NumParenSets = m_ParenthesisSet(counter).NumberInside
+                If m_ParenthesisSet(counter).NumberInside > MaxNestingDepth Then
+                    MaxNestingDepth = m_ParenthesisSet(counter).NumberInside
                 End If
             Next counter
             'now set the solving order for each parenthesis set
@@ -542,12 +541,12 @@ Public Class Calculator
                 ' Deeper sets get lower SolveOrder values, so every set is solved after all sets
                 ' nested in it. With a greatest depth of 1, set 2 (depth 1) gets |1-1|+1 = 1 and
                 ' the outer set (depth 0) gets |0-1|+1 = 2.
-                m_ParenthesisSet(counter).SolveOrder = Math.Abs(CInt(m_ParenthesisSet(counter).NumberInside - NumParenSets)) + 1
+                m_ParenthesisSet(counter).SolveOrder = Math.Abs(CInt(m_ParenthesisSet(counter).NumberInside - MaxNestingDepth)) + 1
             Next counter
 
             'now that the solve order is known, find out the actual starting and ending items
             ' of each parenthesis set for each group of calculations
-            ItemNumber = NumParenSets + 1
+            ItemNumber = MaxNestingDepth + 1
             ' Orders run from 1 to greatest depth + 1. Sets sharing an order have the same depth,
             ' so none contains another and none needs another's result.
             For counter = 1 To ItemNumber

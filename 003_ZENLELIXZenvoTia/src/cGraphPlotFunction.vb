@@ -617,19 +617,18 @@ Public Class cGraphPlotFunction
 
         Dim tempPoint As cGraphPlotPoint
 
-        ' UBound gives the last index, so NumPoints is the last index to copy, not a count.
-        ' Example: x with 5 values (UBound 4) and y with 3 (UBound 2) gives NumPoints 2 and three
+        ' Example: x with 5 values (UBound 4) and y with 3 (UBound 2) gives LastIndex 2 and three
         ' points. The extra values in the longer array are ignored.
-        Dim NumPoints As Integer = UBound(x)
-        If UBound(y) < NumPoints Then
-            NumPoints = UBound(y)
+        Dim LastIndex As Integer = UBound(x)
+        If UBound(y) < LastIndex Then
+            LastIndex = UBound(y)
         End If
 
         ' The existing collection object is kept rather than replaced, so anything holding
         ' PlotPoints sees the new points. m_PlotPoints must not be Nothing here.
         m_PlotPoints.Initialize()
-        m_PlotPoints.Capacity = NumPoints
-        For I As Integer = 0 To NumPoints
+        m_PlotPoints.Capacity = LastIndex
+        For I As Integer = 0 To LastIndex
             tempPoint = New cGraphPlotPoint
             tempPoint.Alive = True
             tempPoint.X = x(I)
