@@ -206,7 +206,7 @@ Public Class Calculator
         Dim NumberOpenParenthesis As Integer
         Dim NumberClosedParenthesis As Integer, IsClosed() As Boolean
         Dim M1M2Start As Integer, StrToReplace As String
-        Dim NumParenSets As Integer
+        Dim MaxNestingDepth As Integer
 
         CalculateFormula = False
 
@@ -530,11 +530,10 @@ Public Class Calculator
 
             'figure out the solve order 
             'start by finding the set with the most sets inside it (max number of layers of sub sets)
-            NumParenSets = 0
+            MaxNestingDepth = 0
             For counter = 1 To m_NumberParenthesisSets
-                ' NumParenSets ends up holding the greatest nesting depth, not a count of sets.
-                If m_ParenthesisSet(counter).NumberInside > NumParenSets Then
-                    NumParenSets = m_ParenthesisSet(counter).NumberInside
+                If m_ParenthesisSet(counter).NumberInside > MaxNestingDepth Then
+                    MaxNestingDepth = m_ParenthesisSet(counter).NumberInside
                 End If
             Next counter
             'now set the solving order for each parenthesis set
@@ -542,12 +541,12 @@ Public Class Calculator
                 ' Deeper sets get lower SolveOrder values, so every set is solved after all sets
                 ' nested in it. With a greatest depth of 1, set 2 (depth 1) gets |1-1|+1 = 1 and
                 ' the outer set (depth 0) gets |0-1|+1 = 2.
-                m_ParenthesisSet(counter).SolveOrder = Math.Abs(CInt(m_ParenthesisSet(counter).NumberInside - NumParenSets)) + 1
+                m_ParenthesisSet(counter).SolveOrder = Math.Abs(CInt(m_ParenthesisSet(counter).NumberInside - MaxNestingDepth)) + 1
             Next counter
 
             'now that the solve order is known, find out the actual starting and ending items
             ' of each parenthesis set for each group of calculations
-            ItemNumber = NumParenSets + 1
+            ItemNumber = MaxNestingDepth + 1
             ' Orders run from 1 to greatest depth + 1. Sets sharing an order have the same depth,
             ' so none contains another and none needs another's result.
             For counter = 1 To ItemNumber
@@ -578,7 +577,7 @@ Public Class Calculator
     ''' </summary>
     Public Function CleanParenthesisSet(ByRef ParenSet As Integer, ByRef NumItems2 As Integer, ByRef Items2() As String) As Boolean
         Dim Item As Integer, NumItemsCleaned As Integer, NewItem As Integer, CheckItem As String
-        Dim m_Items2() As String, ItemsOK As Boolean, result As Double, endpoint As Int32, UCaseItem2 As String
+        Dim CleanedItems() As String, ItemsOK As Boolean, result As Double, endpoint As Int32, UCaseItem2 As String
 
         CleanParenthesisSet = False
 
@@ -601,9 +600,9 @@ Public Class Calculator
             If Not IsNumeric(Items2(2)) Then Exit Function
 
             NumItemsCleaned = NumItemsCleaned + 1
-            ReDim m_Items2(NumItemsCleaned)
+            ReDim CleanedItems(NumItemsCleaned)
             If Items2(1) = "-" Then Items2(2) = CStr(-(CDblX(Items2(2))))
-            m_Items2(NumItemsCleaned) = Items2(2)
+            CleanedItems(NumItemsCleaned) = Items2(2)
 
             ' NewItem skips both the sign and the number just folded.
             NewItem = NewItem + 2
@@ -616,14 +615,14 @@ Public Class Calculator
 
         ElseIf CheckItem = "(" Then
             NumItemsCleaned = NumItemsCleaned + 1
-            ReDim m_Items2(NumItemsCleaned)
+            ReDim CleanedItems(NumItemsCleaned)
             ' A leading "(" here belongs to a nested set that opens this one, so startitem + 1 is
             ' its index in m_Items and its stored result replaces it.
             Item = m_ParenthesisSet(ParenSet).startitem + NewItem
             If GetResult(Item, result, endpoint) = False Then
                 Exit Function
             End If
-            m_Items2(NumItemsCleaned) = CStr(result)
+            CleanedItems(NumItemsCleaned) = CStr(result)
 
             ItemsOK = False
             ' The loop does not stop at the first ")": NewItem moves past the last ")" in the
@@ -648,8 +647,8 @@ Public Class Calculator
                 Select Case UCASEX((Items2(2)))
                     Case "+", "-", "*", "/", "^", "MOD"
                         NumItemsCleaned = NumItemsCleaned + 1
-                        ReDim m_Items2(NumItemsCleaned)
-                        m_Items2(NumItemsCleaned) = Items2(1)
+                        ReDim CleanedItems(NumItemsCleaned)
+                        CleanedItems(NumItemsCleaned) = Items2(1)
 
                         NewItem = NewItem + 1
                     Case Else
@@ -658,8 +657,8 @@ Public Class Calculator
                 End Select
             Else
                 NumItemsCleaned = NumItemsCleaned + 1
-                ReDim m_Items2(NumItemsCleaned)
-                m_Items2(NumItemsCleaned) = Items2(1)
+                ReDim CleanedItems(NumItemsCleaned)
+                CleanedItems(NumItemsCleaned) = Items2(1)
 
                 NewItem = NewItem + 1
             End If
@@ -683,8 +682,8 @@ Public Class Calculator
                                 If IsNumeric(Items2(NewItem + 2)) Then
                                     'got it. we're good
                                     NumItemsCleaned = NumItemsCleaned + 2
-                                    ReDim Preserve m_Items2(NumItemsCleaned)
-                                    m_Items2(NumItemsCleaned - 1) = Items2(NewItem)
+                                    ReDim Preserve CleanedItems(NumItemsCleaned)
+                                    CleanedItems(NumItemsCleaned - 1) = Items2(NewItem)
 
                                     ' A "-" after an operator negates the number that follows. A
                                     ' "+" is dropped and the number kept.
@@ -692,7 +691,7 @@ Public Class Calculator
                                         Items2(NewItem + 2) = CStr(-(CDblX(Items2(NewItem + 2))))
                                     End If
 
-                                    m_Items2(NumItemsCleaned) = Items2(NewItem + 2)
+                                    CleanedItems(NumItemsCleaned) = Items2(NewItem + 2)
                                     NewItem = NewItem + 3
                                 Else
                                     Exit Function
@@ -706,8 +705,8 @@ Public Class Calculator
                         Case Else
                             If IsNumeric(Items2(NewItem + 1)) Then
                                 NumItemsCleaned = NumItemsCleaned + 1
-                                ReDim Preserve m_Items2(NumItemsCleaned)
-                                m_Items2(NumItemsCleaned) = Items2(NewItem)
+                                ReDim Preserve CleanedItems(NumItemsCleaned)
+                                CleanedItems(NumItemsCleaned) = Items2(NewItem)
 
                                 NewItem = NewItem + 1
                             Else
@@ -718,14 +717,14 @@ Public Class Calculator
                 Case "("
 
                     NumItemsCleaned = NumItemsCleaned + 1
-                    ReDim Preserve m_Items2(NumItemsCleaned)
+                    ReDim Preserve CleanedItems(NumItemsCleaned)
                     ' The position in Items2 is added to startitem to find the set's "(" in
                     ' m_Items.
                     Item = m_ParenthesisSet(ParenSet).startitem + NewItem
                     If GetResult(Item, result, endpoint) = False Then
                         Exit Function
                     End If
-                    m_Items2(NumItemsCleaned) = CStr(result)
+                    CleanedItems(NumItemsCleaned) = CStr(result)
 
                     ItemsOK = False
                     For Item = NewItem To NumItems2
@@ -742,8 +741,8 @@ Public Class Calculator
                 Case Else
                     If IsNumeric(Items2(NewItem)) Then
                         NumItemsCleaned = NumItemsCleaned + 1
-                        ReDim Preserve m_Items2(NumItemsCleaned)
-                        m_Items2(NumItemsCleaned) = Items2(NewItem)
+                        ReDim Preserve CleanedItems(NumItemsCleaned)
+                        CleanedItems(NumItemsCleaned) = Items2(NewItem)
 
                         NewItem = NewItem + 1
                     Else
@@ -754,11 +753,10 @@ Public Class Calculator
 
         NumItems2 = NumItemsCleaned
 
-        ' m_Items2 is a local list despite its prefix. Index 0 is unused, and Items2 is rebuilt
-        ' from it at the cleaned length.
+        ' Index 0 of CleanedItems is unused, and Items2 is rebuilt from it at the cleaned length.
         ReDim Items2(NumItems2)
         For Item = 0 To NumItems2
-            Items2(Item) = m_Items2(Item)
+            Items2(Item) = CleanedItems(Item)
         Next Item
 
         CleanParenthesisSet = True
