@@ -88,13 +88,11 @@ namespace CalvoNex
             {
                 Font currfont = e.Font;
                 string txt = this.Items[e.Index].ToString();
-                // Despite the name, this is the vertical position; text is drawn at the item's top
-                // edge.
-                int x = e.Bounds.Top;
+                int textTop = e.Bounds.Top;
                 // Text starts past the image plus a 3-pixel gap, e.g. 16-pixel images put text at
                 // x = 19.
-                int yoff = myIML.ImageSize.Width + 3;
-                e.Graphics.DrawString(txt, currfont, Brushes.Black, yoff, x);
+                int textLeft = myIML.ImageSize.Width + 3;
+                e.Graphics.DrawString(txt, currfont, Brushes.Black, textLeft, textTop);
                 // Items beyond the image count are drawn as text only, still indented as if an
                 // image were present.
                 if (e.Index <= (myIML.Images.Count - 1))
@@ -106,9 +104,9 @@ namespace CalvoNex
             {
                 Font currfont = e.Font;
                 string txt = this.Items[e.Index].ToString();
-                int x = e.Bounds.Top;
-                int yoff = 1;
-                e.Graphics.DrawString(txt, currfont, Brushes.Black, yoff, x);
+                int textTop = e.Bounds.Top;
+                int textLeft = 1;
+                e.Graphics.DrawString(txt, currfont, Brushes.Black, textLeft, textTop);
             }
         }
 
