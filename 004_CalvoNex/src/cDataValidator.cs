@@ -222,12 +222,12 @@ namespace CalvoNex
         {
             // All offsets are scaled by the current DPI factors so spacing matches the display
             // scale.
-            int lnLeftMargin = (int)Math.Round(4 * cAppGR.CurrDpiScaleY);
+            int lnTopMargin = (int)Math.Round(4 * cAppGR.CurrDpiScaleY);
             int lnGap = (int)Math.Round(3 * cAppGR.CurrDpiScaleY);
             var lnPLeft = (int)Math.Round(6 * cAppGR.CurrDpiScaleX);
             var lnFormW = (int)Math.Round(200 * cAppGR.CurrDpiScaleX);
 
-            int lnItemTop = lnLeftMargin;
+            int lnItemTop = lnTopMargin;
             int lnLabelH = (int)Math.Round(18 * cAppGR.CurrDpiScaleY);
             Font lmyFont = new Font("Arial", 8f);
 
