@@ -441,7 +441,7 @@ using System.Drawing.Drawing2D;
             // previous value.
             myOldCellVal = base[e.ColumnIndex, e.RowIndex].Value;
             base[e.ColumnIndex, e.RowIndex].Tag = RuntimeHelpers.GetObjectValue(myOldCellVal);
-            int i, loopTo;
+            int i;
             // Cancelling here happens before base.OnCellBeginEdit, so the CellBeginEdit event is
             // not raised for locked cells.
             if (myNonEditableCols is object)
@@ -460,9 +460,9 @@ using System.Drawing.Drawing2D;
             if (myNonEditableRows is object)
             {
                 var loopTo2 = myNonEditableRows.GetUpperBound(0);
-                for (loopTo = 1; loopTo <= loopTo2; loopTo++)
+                for (i = 1; i <= loopTo2; i++)
                 {
-                    if (myNonEditableRows[loopTo] == e.RowIndex)
+                    if (myNonEditableRows[i] == e.RowIndex)
                     {
                         e.Cancel = true;
                         return;
@@ -592,11 +592,10 @@ using System.Drawing.Drawing2D;
                             if (cell.Value is null)
                                 cell.Value = "";
                             string curVal = cell.Value.ToString();
-                            int j, loopTo1;
+                            int j;
                             var loopTo2 = checked(myCombo.Items.Count - 1);
-                            for (loopTo1 = 0; loopTo1 <= loopTo2; loopTo1++)
+                            for (j = 0; j <= loopTo2; j++)
                             {
-                                j = loopTo1;
                                 // Case-insensitive match preselects the entry equal to the cell
                                 // text; with no match the selection stays unset.
                                 if (Operators.CompareString(myCombo.Items[j].ToString(), curVal, true) == 0)
