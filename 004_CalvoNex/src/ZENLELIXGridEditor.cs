@@ -605,9 +605,9 @@ using System.Drawing.Drawing2D;
                                 }
                             }
                             // The combo covers the cell's visible rectangle exactly.
-                            var tmpRec = GetCellDisplayRectangle(col, row, false);
-                            myCombo.Location = new Point(tmpRec.X, tmpRec.Y);
-                            myCombo.Size = new Size(tmpRec.Width, tmpRec.Height);
+                            var cellRect = GetCellDisplayRectangle(col, row, false);
+                            myCombo.Location = new Point(cellRect.X, cellRect.Y);
+                            myCombo.Size = new Size(cellRect.Width, cellRect.Height);
                             myCombo.BringToFront();
                             // Remembered so DropDownClosed knows which cell gets the choice.
                             myOldCell = cell;
@@ -776,15 +776,15 @@ using System.Drawing.Drawing2D;
                 }
                 else
                 {
-                    string tmp = inTb.Tag.ToString();
-                    if (Operators.CompareString(tmp, "", true) != 0)
+                    string tagText = inTb.Tag.ToString();
+                    if (Operators.CompareString(tagText, "", true) != 0)
                     {
                         // A Tag with no pipe, such as the value stored at edit start, is
                         // reset to "current|current".
-                        string[] tmp1 = tmp.Split("|".ToCharArray());
-                        if (tmp1.GetUpperBound(0) == 1)
+                        string[] tagParts = tagText.Split("|".ToCharArray());
+                        if (tagParts.GetUpperBound(0) == 1)
                         {
-                            inTb.Tag = tmp1[0] + "|" + currVal;
+                            inTb.Tag = tagParts[0] + "|" + currVal;
                         }
                         else
                         {
@@ -808,20 +808,20 @@ using System.Drawing.Drawing2D;
                     object lowVal, highVal;
                     highVal = null;
                     lowVal = null;
-                    string tmp = inTb.Tag.ToString();
-                    if (Operators.CompareString(tmp, "", true) != 0)
+                    string tagText = inTb.Tag.ToString();
+                    if (Operators.CompareString(tagText, "", true) != 0)
                     {
-                        string[] tmp1 = tmp.Split("|".ToCharArray());
-                        if (tmp1.GetUpperBound(0) == 1)
+                        string[] tagParts = tagText.Split("|".ToCharArray());
+                        if (tagParts.GetUpperBound(0) == 1)
                         {
                             // Both parts present: the first goes in as the low value and the
                             // latest as the high value.
-                            lowVal = tmp1[0];
-                            highVal = tmp1[1];
+                            lowVal = tagParts[0];
+                            highVal = tagParts[1];
                         }
-                        else if (tmp1.GetUpperBound(0) == 0)
+                        else if (tagParts.GetUpperBound(0) == 0)
                         {
-                            highVal = tmp1[0];
+                            highVal = tagParts[0];
                         }
                     }
                     // The arguments are passed as highVal then lowVal, in that order.
