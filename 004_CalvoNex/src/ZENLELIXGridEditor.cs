@@ -621,7 +621,6 @@ using System.Drawing.Drawing2D;
             {
                 ProjectData.SetProjectError(ex);
                 Exception ErrObj = ex;
-                int tmp = 0;
                 ProjectData.ClearProjectError();
             }
         }
@@ -831,7 +830,6 @@ using System.Drawing.Drawing2D;
                 {
                     ProjectData.SetProjectError(ex);
                     Exception ErrObj = ex;
-                    int tmp1 = 0;
                     ProjectData.ClearProjectError();
                 }
             }
