@@ -85,12 +85,12 @@ namespace ZENLELIX.QuickAnalysis
          {
             if (!KeepFiles)
             {
-               string fileName = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(goModel.FileName));
-               string raw = System.IO.Path.GetFileNameWithoutExtension(goModel.FileName);
+               string folder = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(goModel.FileName));
+               string baseName = System.IO.Path.GetFileNameWithoutExtension(goModel.FileName);
 
                // The wildcard also matches the "GOModel.txt" print written next to the model, so
                // it is removed along with the model files.
-               string[] files = System.IO.Directory.GetFiles(fileName, raw + ".*");
+               string[] files = System.IO.Directory.GetFiles(folder, baseName + ".*");
 
                foreach (string file in files)
                {
