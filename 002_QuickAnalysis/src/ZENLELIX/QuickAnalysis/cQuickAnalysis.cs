@@ -162,7 +162,6 @@ namespace ZENLELIX.QuickAnalysis
       protected static int RunQuickAnalysis(cAnalysisModel goModel)
       {
          int numIter = 0, optimizationType = 0, solverType = 0;
-         int rV = -1;
 
          if (PrintGoModel)
          {
@@ -175,9 +174,8 @@ namespace ZENLELIX.QuickAnalysis
 
          goModel.Run();
          goModel.Job.Response(ref numIter, ref optimizationType, ref solverType);
-         rV = optimizationType;
 
-         return rV;
+         return optimizationType;
       }
 
       private static void InitializeAnalysis()
