@@ -42,9 +42,9 @@ Imports System.IO.Compression
 
     Default Public ReadOnly Property GetImage(ByVal w As UInteger, ByVal h As UInteger) As Bitmap
         Get
-            Dim x As Integer = 2
+            Dim imageSource As Integer = 2
             Dim FoundBMP As Bitmap = New Bitmap(CInt(w), CInt(h))
-            Select Case x
+            Select Case imageSource
                 Case 1  'Get from Preview Image (ICO)
                     Dim ICOfilename As String = Strings.Left(Trim(FileName), Len(Trim(FileName)) - 3) & "ico"
                     If FileLen(ICOfilename) > 0 Then
