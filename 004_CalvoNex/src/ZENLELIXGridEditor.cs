@@ -441,7 +441,7 @@ using System.Drawing.Drawing2D;
             // previous value.
             myOldCellVal = base[e.ColumnIndex, e.RowIndex].Value;
             base[e.ColumnIndex, e.RowIndex].Tag = RuntimeHelpers.GetObjectValue(myOldCellVal);
-            int i, loopTo;
+            int i;
             // Cancelling here happens before base.OnCellBeginEdit, so the CellBeginEdit event is
             // not raised for locked cells.
             if (myNonEditableCols is object)
@@ -460,9 +460,9 @@ using System.Drawing.Drawing2D;
             if (myNonEditableRows is object)
             {
                 var loopTo2 = myNonEditableRows.GetUpperBound(0);
-                for (loopTo = 1; loopTo <= loopTo2; loopTo++)
+                for (i = 1; i <= loopTo2; i++)
                 {
-                    if (myNonEditableRows[loopTo] == e.RowIndex)
+                    if (myNonEditableRows[i] == e.RowIndex)
                     {
                         e.Cancel = true;
                         return;
@@ -592,11 +592,10 @@ using System.Drawing.Drawing2D;
                             if (cell.Value is null)
                                 cell.Value = "";
                             string curVal = cell.Value.ToString();
-                            int j, loopTo1;
+                            int j;
                             var loopTo2 = checked(myCombo.Items.Count - 1);
-                            for (loopTo1 = 0; loopTo1 <= loopTo2; loopTo1++)
+                            for (j = 0; j <= loopTo2; j++)
                             {
-                                j = loopTo1;
                                 // Case-insensitive match preselects the entry equal to the cell
                                 // text; with no match the selection stays unset.
                                 if (Operators.CompareString(myCombo.Items[j].ToString(), curVal, true) == 0)
@@ -606,9 +605,9 @@ using System.Drawing.Drawing2D;
                                 }
                             }
                             // The combo covers the cell's visible rectangle exactly.
-                            var tmpRec = GetCellDisplayRectangle(col, row, false);
-                            myCombo.Location = new Point(tmpRec.X, tmpRec.Y);
-                            myCombo.Size = new Size(tmpRec.Width, tmpRec.Height);
+                            var cellRect = GetCellDisplayRectangle(col, row, false);
+                            myCombo.Location = new Point(cellRect.X, cellRect.Y);
+                            myCombo.Size = new Size(cellRect.Width, cellRect.Height);
                             myCombo.BringToFront();
                             // Remembered so DropDownClosed knows which cell gets the choice.
                             myOldCell = cell;
@@ -622,7 +621,6 @@ using System.Drawing.Drawing2D;
             {
                 ProjectData.SetProjectError(ex);
                 Exception ErrObj = ex;
-                int tmp = 0;
                 ProjectData.ClearProjectError();
             }
         }
@@ -777,15 +775,15 @@ using System.Drawing.Drawing2D;
                 }
                 else
                 {
-                    string tmp = inTb.Tag.ToString();
-                    if (Operators.CompareString(tmp, "", true) != 0)
+                    string tagText = inTb.Tag.ToString();
+                    if (Operators.CompareString(tagText, "", true) != 0)
                     {
                         // A Tag with no pipe, such as the value stored at edit start, is
                         // reset to "current|current".
-                        string[] tmp1 = tmp.Split("|".ToCharArray());
-                        if (tmp1.GetUpperBound(0) == 1)
+                        string[] tagParts = tagText.Split("|".ToCharArray());
+                        if (tagParts.GetUpperBound(0) == 1)
                         {
-                            inTb.Tag = tmp1[0] + "|" + currVal;
+                            inTb.Tag = tagParts[0] + "|" + currVal;
                         }
                         else
                         {
@@ -809,20 +807,20 @@ using System.Drawing.Drawing2D;
                     object lowVal, highVal;
                     highVal = null;
                     lowVal = null;
-                    string tmp = inTb.Tag.ToString();
-                    if (Operators.CompareString(tmp, "", true) != 0)
+                    string tagText = inTb.Tag.ToString();
+                    if (Operators.CompareString(tagText, "", true) != 0)
                     {
-                        string[] tmp1 = tmp.Split("|".ToCharArray());
-                        if (tmp1.GetUpperBound(0) == 1)
+                        string[] tagParts = tagText.Split("|".ToCharArray());
+                        if (tagParts.GetUpperBound(0) == 1)
                         {
                             // Both parts present: the first goes in as the low value and the
                             // latest as the high value.
-                            lowVal = tmp1[0];
-                            highVal = tmp1[1];
+                            lowVal = tagParts[0];
+                            highVal = tagParts[1];
                         }
-                        else if (tmp1.GetUpperBound(0) == 0)
+                        else if (tagParts.GetUpperBound(0) == 0)
                         {
-                            highVal = tmp1[0];
+                            highVal = tagParts[0];
                         }
                     }
                     // The arguments are passed as highVal then lowVal, in that order.
@@ -832,7 +830,6 @@ using System.Drawing.Drawing2D;
                 {
                     ProjectData.SetProjectError(ex);
                     Exception ErrObj = ex;
-                    int tmp1 = 0;
                     ProjectData.ClearProjectError();
                 }
             }

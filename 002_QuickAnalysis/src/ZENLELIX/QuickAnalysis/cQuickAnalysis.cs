@@ -85,12 +85,12 @@ namespace ZENLELIX.QuickAnalysis
          {
             if (!KeepFiles)
             {
-               string fileName = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(goModel.FileName));
-               string raw = System.IO.Path.GetFileNameWithoutExtension(goModel.FileName);
+               string folder = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(goModel.FileName));
+               string baseName = System.IO.Path.GetFileNameWithoutExtension(goModel.FileName);
 
                // The wildcard also matches the "GOModel.txt" print written next to the model, so
                // it is removed along with the model files.
-               string[] files = System.IO.Directory.GetFiles(fileName, raw + ".*");
+               string[] files = System.IO.Directory.GetFiles(folder, baseName + ".*");
 
                foreach (string file in files)
                {
@@ -162,7 +162,6 @@ namespace ZENLELIX.QuickAnalysis
       protected static int RunQuickAnalysis(cAnalysisModel goModel)
       {
          int numIter = 0, optimizationType = 0, solverType = 0;
-         int rV = -1;
 
          if (PrintGoModel)
          {
@@ -175,9 +174,8 @@ namespace ZENLELIX.QuickAnalysis
 
          goModel.Run();
          goModel.Job.Response(ref numIter, ref optimizationType, ref solverType);
-         rV = optimizationType;
 
-         return rV;
+         return optimizationType;
       }
 
       private static void InitializeAnalysis()
