@@ -75,8 +75,9 @@ Public Structure sDrawProperties
         LineColor = cXMLFile.FindRGBAttrFromPairList(inList, "LineColor", Color.Black)
         FillColor1 = cXMLFile.FindRGBAttrFromPairList(inList, "FillColor", Color.White)
         LineWidth = cXMLFile.FindDblAttrFromPairList(inList, "LineWidth", 1.0)
-        ' A missing LineStyle reads as 1, which is DashStyle.Dash.
-        LineStyle = cXMLFile.FindIntAttrFromPairList(inList, "LineStyle", 1)
+        ' A missing LineStyle reads as DashStyle.Solid.
+        LineStyle = cXMLFile.FindIntAttrFromPairList(inList, "LineStyle", Drawing2D.DashStyle.Solid)
+        Transparancy = cXMLFile.FindIntAttrFromPairList(inList, "Transparency", 255)
         Outlined = cXMLFile.FindBoolAttrFromPairList(inList, "OutLined", True)
         Filled = cXMLFile.FindBoolAttrFromPairList(inList, "Filled", False)
         TextureFile = cXMLFile.FindStrAttrFromPairList(inList, "TextureFile", "")
@@ -205,6 +206,8 @@ Public Structure sDrawProperties
                 GetTextureBrush = New TextureBrush(BM)
                 GetTextureBrush.WrapMode = Drawing2D.WrapMode.Tile
             Catch ex As Exception
+            Finally
+                If BM IsNot Nothing Then BM.Dispose()
             End Try
         End If
     End Function
