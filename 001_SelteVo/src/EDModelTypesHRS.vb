@@ -388,9 +388,9 @@ Public Structure sEDBeamsHRS
         For i = 1 To sCount
             If Not found(i) Then
                 c1 = c1 + 1
-                ' Beams receives a copy of the structure here. Caption, MasterID and SimilarList
-                ' set on Me.Items(i) below do not reach that copy. Only IsMaster and the appended
-                ' names are written to both.
+                ' Beams receives a copy of the structure here, and again once Caption, MasterID
+                ' and SimilarList are set on Me.Items(i) below. The appended names are written to
+                ' both.
                 Beams(c1) = Me.Items(i)
                 found(i) = True
                 Beams.Items(c1).IsMaster = True
@@ -402,6 +402,7 @@ Public Structure sEDBeamsHRS
                 ' prefix "B" the third group is "B3".
                 Me.Items(i).Caption = iPrefix & c1.ToString()
                 Me.Items(i).SimilarList = Me.Items(i).IDName
+                Beams.Items(c1) = Me.Items(i)
                 ' Scanning from 1 is harmless. Every beam before i is already grouped, and beam i
                 ' itself is marked found.
                 For j = 1 To sCount
