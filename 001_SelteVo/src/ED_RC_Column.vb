@@ -421,7 +421,7 @@ Public Structure sEDColumnStack : Implements IComparable
                     minVal = -1
                 End If
                 ReDim newList(lenItems - minVal)
-                newcount = -minVal
+                newcount = -minVal - 1
                 For index = 0 To lenItems
                     ' Option Compare Text makes this comparison case-insensitive.
                     If tList(index) <> "" AndAlso tList(index) <> IDName Then
@@ -570,9 +570,8 @@ Public Structure sEDColumnStacks
         For masterIndex As Integer = 1 To totItems
             If Not doneBeams(masterIndex) Then
                 masterCount += 1
-                ' The copy is taken before this collection's master gets its MasterID,
-                ' Caption, SimilarList and SimilarCLines. The returned copy only gets IsMaster
-                ' and the appended similar IDs.
+                ' The returned copy is taken again once this collection's master has its
+                ' MasterID, Caption, SimilarList and SimilarCLines.
                 GroupSimilarStacks.Item(masterCount) = Me.items(masterIndex)
                 doneBeams(masterIndex) = True
                 GroupSimilarStacks.items(masterCount).IsMaster = True
@@ -599,6 +598,7 @@ Public Structure sEDColumnStacks
                         doneBeams(compIndex) = True
                     End If
                 Next compIndex
+                GroupSimilarStacks.Item(masterCount) = Me.items(masterIndex)
             End If
         Next masterIndex
         ' Only masters are returned, trimmed so Count equals the number of groups.
