@@ -354,6 +354,7 @@ Public Structure sArrowHead
         myM.Translate(myPt.X, myPt.Y)
         myM.Rotate(CSng(inAngle))
         inPaper.Transform = myM
+        myM.Dispose()
 
         ' Shapes are built with the tip at the origin and the body along +X. The other end is
         ' passed through Rotate(-1, 0).
