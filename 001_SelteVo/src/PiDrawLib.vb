@@ -96,7 +96,7 @@ Public Structure sSelectableList
                 ' Setting past the end grows the array to Index and leaves any gap as empty
                 ' items. A negative index is ignored.
                 If Index >= 0 Then
-                    ReDim Preserve Items(Index)
+                    If Items Is Nothing OrElse Index > Count() Then ReDim Preserve Items(Index)
                     Items(Index) = value
                 End If
             End If
