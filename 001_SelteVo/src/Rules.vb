@@ -327,14 +327,21 @@ Public Structure sDOBarSelectRuleMat
     End Function
 
     ''' <summary>
-    ''' Converts only these four lengths. MaxBarLen and the typical X/Y spacings keep the value read
-    ''' from preferences.
+    ''' Converts the limit lengths, the opening extension and the four typical X/Y spacings. Every
+    ''' other field keeps the value read from preferences.
     ''' </summary>
     Public Sub ConvertToModelUnits()
         MinSpacing = cApp.WorkUnits.ConvertToModelUnits(MinSpacing, DataTypes.Length)
         MaxSpacing = cApp.WorkUnits.ConvertToModelUnits(MaxSpacing, DataTypes.Length)
+        MaxBarLen = cApp.WorkUnits.ConvertToModelUnits(MaxBarLen, DataTypes.Length)
         MinBarLen = cApp.WorkUnits.ConvertToModelUnits(MinBarLen, DataTypes.Length)
         OpeningsBarExtension = cApp.WorkUnits.ConvertToModelUnits(OpeningsBarExtension, DataTypes.Length)
+
+        TopBarXDirSp = cApp.WorkUnits.ConvertToModelUnits(TopBarXDirSp, DataTypes.Length)
+        BotBarXDirSp = cApp.WorkUnits.ConvertToModelUnits(BotBarXDirSp, DataTypes.Length)
+
+        TopBarYDirSp = cApp.WorkUnits.ConvertToModelUnits(TopBarYDirSp, DataTypes.Length)
+        BotBarYDirSp = cApp.WorkUnits.ConvertToModelUnits(BotBarYDirSp, DataTypes.Length)
     End Sub
 
     ''' <summary>
@@ -439,13 +446,21 @@ Public Structure sDOBarSelectRuleFooting
     End Function
 
     ''' <summary>
-    ''' Converts only these four lengths in place. Call it once after UpdateFromPrefs. It acts on
+    ''' Converts the limit lengths, the opening extension and the four typical X/Y spacings in
+    ''' place. Call it once after UpdateFromPrefs. It acts on
     ''' this instance only, so conversions made on a copy do not carry back.
     ''' </summary>
     Public Sub ConvertToModelUnits()
         MinSpacing = cApp.WorkUnits.ConvertToModelUnits(MinSpacing, DataTypes.Length)
         MaxSpacing = cApp.WorkUnits.ConvertToModelUnits(MaxSpacing, DataTypes.Length)
+        MaxBarLen = cApp.WorkUnits.ConvertToModelUnits(MaxBarLen, DataTypes.Length)
         MinBarLen = cApp.WorkUnits.ConvertToModelUnits(MinBarLen, DataTypes.Length)
         OpeningsBarExtension = cApp.WorkUnits.ConvertToModelUnits(OpeningsBarExtension, DataTypes.Length)
+
+        TopBarXDirSp = cApp.WorkUnits.ConvertToModelUnits(TopBarXDirSp, DataTypes.Length)
+        BotBarXDirSp = cApp.WorkUnits.ConvertToModelUnits(BotBarXDirSp, DataTypes.Length)
+
+        TopBarsYDirSp = cApp.WorkUnits.ConvertToModelUnits(TopBarsYDirSp, DataTypes.Length)
+        BotBatYDirSp = cApp.WorkUnits.ConvertToModelUnits(BotBatYDirSp, DataTypes.Length)
     End Sub
 End Structure
