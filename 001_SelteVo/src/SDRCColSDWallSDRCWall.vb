@@ -552,7 +552,7 @@ Public Structure sSDRCWall
       ln.Rotate(ang)
       ' The wall is drawn when its X span in the line's frame overlaps the line and an end lies
       ' strictly between 0 and inViewDepth from it.
-      If (ln.Pt1.X < l And ln.Pt2.X > 0) OrElse (ln.Pt1.X <= 0 And ln.Pt2.X > 0) Then
+      If (ln.Pt1.X < l And ln.Pt2.X > 0) OrElse (ln.Pt2.X < l And ln.Pt1.X > 0) Then
          If (ln.Pt1.Y > 0 And ln.Pt1.Y < inViewDepth) OrElse (ln.Pt2.Y > 0 And ln.Pt2.Y < inViewDepth) Then
             p = GetPolygonsInPlan()
             If p.Count > 0 Then
@@ -593,6 +593,8 @@ Public Structure sSDRCWall
                IDName = inFile.ValString
             Case "Caption"
                Caption = inFile.ValString
+            Case "GroupID"
+               GroupID = inFile.ValInteger
             ' Pt1 and Pt2 set the ends of CLine; a missing one keeps its current value.
             Case "Pt1"
                Me.CLine.Pt1 = New sPoint2D(inFile.AttributesDouble(","))
