@@ -312,8 +312,8 @@ Public Structure sXMLNode
             If Me.Nodes.Items(Index).NodeID = 0 Then
                 Me.SubNodeCeiling += 1
                 Me.Nodes.Items(Index).NodeID = Me.SubNodeCeiling
-                Me.Nodes.Items(Index).AssignNodeIDs()
             End If
+            Me.Nodes.Items(Index).AssignNodeIDs()
         Next
     End Function
     ''' <summary>
@@ -524,7 +524,11 @@ Public Structure sXMLRoot
                         Case XMLLineTypes.NodeStart
                             Me.Nodes.AddNew(myXML, myXML.TagText)
                         Case XMLLineTypes.ValPair
-                            Me.Vals.AddNew(myXML.TagText, myXML.ValString)
+                            If myXML.TagText = "SubNodeCeiling" Then
+                                Me.SubNodeCeiling = myXML.ValInteger
+                            Else
+                                Me.Vals.AddNew(myXML.TagText, myXML.ValString)
+                            End If
                         Case XMLLineTypes.Attributes
                             Me.Attrs.AddNew(myXML.TagText, myXML.ValString)
                     End Select
@@ -540,13 +544,18 @@ Public Structure sXMLRoot
             If Me.Nodes.Items(Index).NodeID = 0 Then
                 Me.SubNodeCeiling += 1
                 Me.Nodes.Items(Index).NodeID = Me.SubNodeCeiling
-                Me.Nodes.Items(Index).AssignNodeIDs()
             End If
+            Me.Nodes.Items(Index).AssignNodeIDs()
         Next
     End Function
     Public Function Compare(ByVal inNode As sXMLRoot) As RevisionCodes
         Dim myThisCount As Integer = Nodes.Count()
         Dim myThatCount As Integer = inNode.Nodes.Count()
+        Me.RevCode = RevisionCodes.UnChanged
+        Me.Vals.RevCode = RevisionCodes.UnChanged
+        Me.Attrs.RevCode = RevisionCodes.UnChanged
+        If Me.Vals.Compare(inNode.Vals) = RevisionCodes.Modified Or _
+            Me.Attrs.Compare(inNode.Attrs) = RevisionCodes.Modified Then Me.RevCode = RevisionCodes.Modified
         If myThisCount = myThatCount Then
             Me.Nodes.Compare(inNode.Nodes)
             For Index As Integer = 1 To myThisCount
@@ -604,8 +613,8 @@ Public Structure sXMLChange
         Dim iFound As Integer = 0
         Dim FastAUsed As Boolean = False
         Dim aChange As String, newModel As String
-        ' If the change file cannot be opened or read, no diff is made and the entry recorded for
-        ' this run is a single space.
+        ' If the change file is missing or empty, no diff is made and the entry recorded for this
+        ' run is a single space. A change file that holds data but cannot be read is an error.
         Try
             FileOpen(fastA, inChangeFile, OpenMode.Random)
             FileGet(fastA, BaseModel, -1, False)
@@ -614,15 +623,16 @@ Public Structure sXMLChange
             FileClose(fastA)
             FastAUsed = True
         Catch ex As Exception
-            ' With no argument, FileClose closes every file this program has open, not only fastA.
-            FileClose()
+            ' Only fastA is closed; other files this program has open stay open.
+            FileClose(fastA)
+            If IO.File.Exists(inChangeFile) AndAlso New IO.FileInfo(inChangeFile).Length > 0 Then Throw
         End Try
         If FastAUsed Then
             Dim TempXML1 As String = cApp.TempPath + "\TempXML1.tmp"
             ' write the base model to a temp file "TempXML1.tmp"
             Dim nFTemp1 As Integer = FreeFile()
             FileOpen(nFTemp1, TempXML1, OpenMode.Output)
-            Write(nFTemp1, BaseModel)
+            Print(nFTemp1, BaseModel)
             FileClose(nFTemp1)
             Dim TempXML2 As String = inNewFile
             ' The stored base model is the older side and inNewFile the newer one, so deleted and
@@ -652,12 +662,15 @@ Public Structure sXMLChange
         Dim aFree As Integer = FreeFile()
         ' The whole change file is rewritten from the start with the updated base, count and list.
         FileOpen(aFree, inChangeFile, OpenMode.Random)
-        FilePut(aFree, BaseModel, -1, False)
-        FilePut(aFree, iFound)
-        For ind As Integer = 1 To iFound
-            FilePut(aFree, Changes(ind), -1, False)
-        Next
-        FileClose(aFree)
+        Try
+            FilePut(aFree, BaseModel, -1, False)
+            FilePut(aFree, iFound)
+            For ind As Integer = 1 To iFound
+                FilePut(aFree, Changes(ind), -1, False)
+            Next
+        Finally
+            FileClose(aFree)
+        End Try
     End Function
 End Structure
 '---------------------------------------------------------------
