@@ -221,6 +221,7 @@ Public Structure sSDRCContBeams
                     End If
                 Next j
 
+                outCBs(lOutCount) = Items(i)
             End If
         Next i
 
@@ -471,12 +472,15 @@ Public Structure sSDAstPeak
         Dim Retval As New sSDAstPeak
         Retval.LimitP1 = Me.LimitP1
         Retval.AtStart = Me.AtStart
+        Retval.AtLeft50High = Me.AtLeft50High
         Retval.High = Me.High
+        Retval.AtRight50High = Me.AtRight50High
         Retval.AtEnd = Me.AtEnd
         Retval.LimitP2 = Me.LimitP2
         Retval.BarExts = Me.BarExts
         Retval.Location = Me.Location
         Retval.RuleLimits = Me.RuleLimits
+        Retval.XMLTag = Me.XMLTag
 
         Return Retval
     End Function
