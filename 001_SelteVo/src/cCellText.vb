@@ -36,7 +36,7 @@ Public Structure sTableRow
                     Filled = cXMLFile.FindBoolAttrFromPairList(AttrList, "Filled", False)
                     NoLine = cXMLFile.FindBoolAttrFromPairList(AttrList, "NoLine", False)
 
-                Case "Cation"
+                Case "Caption"
                     Caption.ReadFromXML(inFile, "/Caption")
 
                 Case "/TableRow", inEndTag
@@ -74,7 +74,7 @@ Public Structure sTableCol
                     Filled = cXMLFile.FindBoolAttrFromPairList(AttrList, "Filled", False)
                     NoLine = cXMLFile.FindBoolAttrFromPairList(AttrList, "NoLine", False)
 
-                Case "Cation"
+                Case "Caption"
                     Caption.ReadFromXML(inFile, "/Caption")
 
                 Case "/TableColumn", inEndTag
