@@ -217,7 +217,7 @@ Public Structure sDODrawingSizesList
     Public Function GetDrawingWidth(inSizesID As Integer, inSizeID As Integer) As Double
 
         If Items(inSizesID).Units = "mm" Then
-            GetDrawingWidth = Items(inSizesID).Items(inSizeID).Width / (25.45)
+            GetDrawingWidth = Items(inSizesID).Items(inSizeID).Width / (25.4)
         Else
             GetDrawingWidth = Items(inSizesID).Items(inSizeID).Width
         End If
@@ -227,7 +227,7 @@ Public Structure sDODrawingSizesList
     Public Function GetDrawingHeight(inSizesID As Integer, inSizeID As Integer) As Double
 
         If Items(inSizesID).Units = "mm" Then
-            GetDrawingHeight = Items(inSizesID).Items(inSizeID).Height / (25.45)
+            GetDrawingHeight = Items(inSizesID).Items(inSizeID).Height / (25.4)
         Else
             GetDrawingHeight = Items(inSizesID).Items(inSizeID).Height
         End If
@@ -256,7 +256,7 @@ Public Structure sDODrawingSizesList
             Case "mm"
                 UnitFactor = 1 / 25.4
             Case "m"
-                UnitFactor = 39.73
+                UnitFactor = 39.37
             Case "in"
                 UnitFactor = 1.0
             Case "ft"
