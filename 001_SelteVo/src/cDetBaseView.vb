@@ -453,6 +453,7 @@ Public Class cDetBaseView
             inFile.WriteNodeEnd("GREntities", inTabs + 1)
         End If
         inFile.WriteNodeEnd(XMLTag, inTabs)
+        Return True
 
     End Function
     ''' <summary>
