@@ -47,6 +47,7 @@ Public Class cDetBaseViews
         ' gets "3".
         If inObj.IDName = "" Then inObj.IDName = List.Count
 
+        Return inObj
     End Function
 
     Public Overloads Sub Remove(ByVal Index As Integer)
