@@ -81,6 +81,7 @@ Inherits cDetailedModel
 		Dim RCounter As Integer
 		RCounter = 0
 
+		Try
 		While Not (myReader.EOF())
 			myReader.ReadNextLine()
 			Select Case myReader.TagText
@@ -92,8 +93,9 @@ Inherits cDetailedModel
 					Exit While
 			End Select
 		End While
-
-		myReader.CloseFile()
+		Finally
+			myReader.CloseFile()
+		End Try
 		If ProgressActText <> "" Then
 			myCurrAct.ChangeStatus(FunctionResponse.OK)
 			cApp.ActivityLog.CurrentActivity = myTempAct
@@ -561,9 +563,9 @@ Inherits cDetailedModel
 		For Cntr = 1 To Tot
 			If inObjList(Cntr) <> "" Then
 				SubCnt += 1
-				mySelBmGrp.Items(Cntr) = mySDModel.ContBeamsRC(inObjList(Cntr))
-				mySelBmGrp.Items(Cntr).IsMaster = False
-				mySelBmGrp.Items(Cntr).SimilarList = ""
+				mySelBmGrp.Items(SubCnt) = mySDModel.ContBeamsRC(inObjList(Cntr))
+				mySelBmGrp.Items(SubCnt).IsMaster = False
+				mySelBmGrp.Items(SubCnt).SimilarList = ""
 			End If
 		Next
 		ReDim Preserve mySelBmGrp.Items(SubCnt)
@@ -581,9 +583,9 @@ Inherits cDetailedModel
 		mySelBmGrp.Items(1).IsMaster = True
 		mySelBmGrp.Items(1).SimilarList = myMasterID
 		For Cntr = 2 To SubCnt
-			' Each non-master's DesignPts is passed through UpdateMaxValues with the master's
+			' The master's DesignPts is passed through UpdateMaxValues with each non-master's
 			' DesignPts. The steel group has no such step.
-			mySelBmGrp.Items(Cntr).DesignPts.UpdateMaxValues(mySelBmGrp.Items(1).DesignPts)
+			mySelBmGrp.Items(1).DesignPts.UpdateMaxValues(mySelBmGrp.Items(Cntr).DesignPts)
 			mySelBmGrp.Items(Cntr).MasterID = mySelBmGrp(1).IDName
 		Next
 
@@ -623,9 +625,9 @@ Inherits cDetailedModel
 		For Cntr = 1 To Tot
 			If inObjList(Cntr) <> "" Then
 				SubCnt += 1
-				mySelBmGrp.Items(Cntr) = mySDModel.BeamsHRS(inObjList(Cntr))
-				mySelBmGrp.Items(Cntr).IsMaster = False
-				mySelBmGrp.Items(Cntr).SimilarList = ""
+				mySelBmGrp.Items(SubCnt) = mySDModel.BeamsHRS(inObjList(Cntr))
+				mySelBmGrp.Items(SubCnt).IsMaster = False
+				mySelBmGrp.Items(SubCnt).SimilarList = ""
 			End If
 		Next
 		ReDim Preserve mySelBmGrp.Items(SubCnt)
