@@ -63,7 +63,7 @@ Public Class cDetObjColumnStackHRS
             ivnHgt = mySDObj.Columns(1).Height() / isz
             ' Tag holds the 1-based column numbers in this view, separated by spaces. Each column
             ' adds its scaled height to a running total. When the total reaches the usable page
-            ' height, a new view starts and the total restarts at zero. For example, with 25
+            ' height, a new view starts and the total restarts at that column's height. For example, with 25
             ' usable and scaled heights 10, 10, 10, the tags are "1 2" and "3".
             For i = 2 To ncols
                 ivnHgt += mySDObj.Columns(i).Height() / isz
@@ -73,7 +73,7 @@ Public Class cDetObjColumnStackHRS
                     ' The new view becomes index iidx+1, so its caption number is iidx+2.
                     ivn = cString.FormatText(Caption) + ":Elevation-" + (iidx + 2).ToString
                     AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), ivn, MemberDetViewTypes.Elevation, isc, isz, ib, il, ip, "")
-                    ivnHgt = 0
+                    ivnHgt = mySDObj.Columns(i).Height() / isz
                     iidx += 1
                     BaseViews.Item(iidx).Tag = i.ToString
                 End If
@@ -96,7 +96,7 @@ Public Class cDetObjColumnStackHRS
         For i = 1 To 1
             Dim inm As String = CStr(i)
 
-            ivn = cString.FormatText(Caption) + ":" + cAppDet.PrefMain.Memb.ColumnRC.DefScales.GetSectionCaption(i)
+            ivn = cString.FormatText(Caption) + ":" + cAppDet.PrefMain.Memb.ColumnHRS.DefScales.GetSectionCaption(i)
             ibv = AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), ivn, MemberDetViewTypes.Section, isc, isz, ib, il, ip, "")
             ibv.IDTag = inm
         Next
