@@ -94,7 +94,7 @@ Public Class cDetObjColumnStackRC
                     aViewText = Caption & ":Elevation-" & CStr(aBaseViewNo + 2)
                     AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), aViewText, MemberDetViewTypes.Elevation, _
                         aScaleX, aScaleY, aBounds, aCL, aRefPt, "")
-                    aFactor = 0
+                    aFactor = mySDObj.Columns(i).Height / aScaleX
                     aBaseViewNo += 1
                     BaseViews(aBaseViewNo).Tag = i.ToString
                 End If
@@ -114,7 +114,7 @@ Public Class cDetObjColumnStackRC
         ' GenerateSectionView reads.
         aEnd1 = 1
         aBaseViewCaption = aEnd1
-        aViewText = Caption & ":" & cAppDet.PrefMain.Memb.ColumnHRS.DefScales.GetSectionCaption(aEnd1)
+        aViewText = Caption & ":" & cAppDet.PrefMain.Memb.ColumnRC.DefScales.GetSectionCaption(aEnd1)
         AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), aViewText, MemberDetViewTypes.Section, _
             aScaleX, aScaleY, aBounds, aCL, aRefPt, "").IDTag = aBaseViewCaption
         ' Called after all views are added, so each of them is given this object.
@@ -327,7 +327,7 @@ Public Class cDetObjColumnStackRC
                             End If
                         Next
                         aCLn = New sLine2D(aX1, aY1, aX2, aY2)
-                        aSectionCut = New sSectionCut2D(cAppDet.PrefMain.Memb.BeamRC.DefScales.GetSectionName(1), DetModelTypes.ColumnsRC, aCallOut, aCLn)
+                        aSectionCut = New sSectionCut2D(cAppDet.PrefMain.Memb.ColumnRC.DefScales.GetSectionName(1), DetModelTypes.ColumnsRC, aCallOut, aCLn)
                         aSectionCut.DisplayTag = RCDetViewItems.SectionMarkCol.ToString
                         aView.Annotations.Add(aSectionCut)
                     End If
@@ -637,7 +637,7 @@ Public Class cDetObjColumnStackRC
         Dim aRow As Integer
         Dim aBar As Integer
         Dim iBar As Integer
-        Dim aBarList As sSelectableList
+        Dim aBarList As New sSelectableList
         Dim aPolys As sPolygons2D
         Dim aDimLines As sDimLines2D
         Dim aPoints As sPoints2D
@@ -665,9 +665,10 @@ Public Class cDetObjColumnStackRC
                 Next
             End If
         Next iBar
-        For iBar = 1 To aCount
+        For iBar = 1 To aListCount
             Dim aBarString As String = aBarList(iBar).Tag
             If aBarString <> "" Then
+                aView = New sView2D("")
                 Dim aBarStrings As String() = aBarString.Split(",".ToCharArray)
                 aRow = CInt(aBarStrings(0))
                 With mySDObj.Columns.Item(aRow)
@@ -720,6 +721,7 @@ Public Class cDetObjColumnStackRC
         Dim aRCColumn As sEDColumnRC
 
         cAppDet.CurrentDetObj = Me
+        myDetPref = cAppDet.PrefMain.Memb.ColumnRC
 
         ' These limits are written into the application-wide cApp.RebarSet, so they stay in
         ' force for later callers.
@@ -907,12 +909,13 @@ Public Class cDetObjColumnStackRC
                 aLengths = aRebarExtentStirrup.CLine.Pt2.X
                 aOffset = aRebarExtentStirrup.Spacing
                 ' The tie count is the zone length divided by the spacing, rounded by CInt (a
-                ' .5 goes to the even number). The spacing is then recomputed so the first tie
+                ' .5 goes to the even number), and a count of one is raised to two. The spacing is then recomputed so the first tie
                 ' sits at the zone start and the last at its end. A zone from 3 to 141 at
                 ' spacing 6 gives 23 ties spaced 138/22 ≈ 6.27 apart. Zero or negative spacing
                 ' gives one tie at each end.
                 If aOffset > 0 Then
                     aFactor = CInt((aLengths - aLen) / aOffset)
+                    If aFactor = 1 Then aFactor = 2
                 Else
                     aFactor = 2
                 End If
