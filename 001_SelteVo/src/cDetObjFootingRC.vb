@@ -210,9 +210,11 @@ Public Class cDetObjFootingRC
         '02) Define the vertical cuts in the footing.
         '---------------------------------------------------------------
         Ymin = iBounds.MinY - iBounds.Height * 0.1
-        ' Vertical cut lines use the same 10% overrun on the height. They pass on the view box
-        ' that the last horizontal cut left in iViewBounds.
+        ' Vertical cut lines use the same 10% overrun on the height. They get their own view box,
+        ' sized along Y to match the vertical cut line.
         Ymax = iBounds.MaxY + iBounds.Height * 0.1
+        iViewBounds = _
+        New sBounds3D(-1, iBounds.Far - cOff, LayerID, Ymax - Ymin + 2, iBounds.Near + cOff, Layer)
         For i = 1 To iNoOfXS
             iLineID += 1
             ' Vertical cuts shift the other way, by +cOff / 3. With MinX 0, Width 90 and 2 cuts:
@@ -330,6 +332,8 @@ Public Class cDetObjFootingRC
         iSlabBars = Nothing
 
         If myUseSimpleDesign Then
+            myAstLayerA = New sBounds2D(0)
+            myAstLayerB = New sBounds2D(0)
             If Me.Parent IsNot Nothing Then
                 '------------------------------------------------------------------
                 'Get all of the similar slabs and work on them.
@@ -362,7 +366,7 @@ Public Class cDetObjFootingRC
                     '-----------------------------------------------------------
                     For iRB As Integer = 1 To iSDSlabObj.RebarStrips.Count
                         ' Strip A goes to layer A, and every other layer type goes to layer B.
-                        ' Neither envelope is reset in this routine before these updates.
+                        ' Both envelopes are reset at the start of the simple design.
                         If iSDSlabObj.RebarStrips(iRB).LayerID = RebarStripLayerTypes.StripA Then
                             '-----------------------------------------------------------------
                             'add the strip A bars to layer A
