@@ -602,7 +602,7 @@ Public Class cDetObjMatRC
                 For PP = 1 To PGCount
                     For JJ = 1 To PCount
                         If CInt(OLsFromPgs(JJ).Tag) <> PP Then
-                            If Math.Abs(ELevs(PP).LevelZ - OLsFromPgs(PP).LevelZ) <= cApp.Tol.PointMerge * 5 Then
+                            If Math.Abs(ELevs(PP).LevelZ - OLsFromPgs(JJ).LevelZ) <= cApp.Tol.PointMerge * 5 Then
                                 Dim MidPoint As sPoint2D = OLsFromPgs(JJ).GetMidPoint
                                 If Not ELevs(PP).CheckPointOnBoundary(MidPoint) Then
                                     If ELevs(PP).CheckPointInside(MidPoint) Then
