@@ -20,7 +20,7 @@ Public Class cDetObjSlabRC
 
     Private myBigPG As sPolygon2D
     ''' <summary>
-    ''' This is the 1-based index of the largest midplane, set by GetLargestSlab.
+    ''' This is the 1-based index of the largest slab midplane (waffles left out), set by GetLargestSlab.
     ''' </summary>
     Private myBigOLID As Integer
     Private myEditingView As cGrView2D
@@ -1134,7 +1134,10 @@ Public Class cDetObjSlabRC
 
         Dim tID As Integer
         tID = 1
-        Dim tA, tA1 As Double
+        Dim tA, tA1, tA2 As Double
+        ' The material is read from Slabs, so myBigOLID is the largest slab proper; waffles carry
+        ' no material.
+        myBigOLID = Math.Min(1, tSize)
         For i As Integer = 1 To tPgCount
             tA = tPgs.Item(i).ComputeArea
             tA = Math.Abs(tA)
@@ -1142,9 +1145,12 @@ Public Class cDetObjSlabRC
                 tA1 = tA
                 tID = i
             End If
+            If i <= tSize AndAlso tA > tA2 Then
+                tA2 = tA
+                myBigOLID = i
+            End If
         Next i
 
-        myBigOLID = tID
         If tID > 0 Then
             tTempPg = tPgs.Item(tID).Duplicate
         End If
@@ -2377,8 +2383,8 @@ Public Class cDetObjSlabRC
 
                         ' Get the largest width of the two adacent strips
 
-                        Dim tPiW As Double = Math.Max(mySDObj.RebarStrips(j).Segments(m).Pt1.WRight, mySDObj.RebarStrips(j).Segments(m + 1).Pt2.WRight)
-                        Dim tPiE As Double = Math.Max(mySDObj.RebarStrips(j).Segments(m).Pt1.WLeft, mySDObj.RebarStrips(j).Segments(m + 1).Pt2.WLeft)
+                        Dim tPiW As Double = Math.Max(mySDObj.RebarStrips(j).Segments(m).Pt2.WRight, mySDObj.RebarStrips(j).Segments(m + 1).Pt1.WRight)
+                        Dim tPiE As Double = Math.Max(mySDObj.RebarStrips(j).Segments(m).Pt2.WLeft, mySDObj.RebarStrips(j).Segments(m + 1).Pt1.WLeft)
 
                         Dim tWidth As Double = (tPiW + tPiE) / 2
                         ' Each arm of a joint region is the smaller of 45% of that segment's
@@ -3241,6 +3247,7 @@ Public Class cDetObjSlabRC
                                 Dim tClipAng As Double = tClipLns(j).AngleDeg()
                                 ' The callout reads "count-size", for example "2-16" for two edge
                                 ' bars of size 16.
+                                tOpenCall = New sLineDotCall
                                 tOpenCall.CallOut = New sCallOut2D(CStr(tBarNo) & "-" & tBarSize, tMidPt.X, tMidPt.Y, 6.0, 6.0, tClipAng)
                                 tOpenCall.Lines.Add(New sPolyLine2D(tClipLns(j)))
                                 tOpenCall.Lines.AssignDispTag(RCDetViewItems.RebarSlabPlanBot.ToString)
@@ -3255,7 +3262,7 @@ Public Class cDetObjSlabRC
 
         '-----------------------------------------------------------------------------------------------
         ' Add the rebar strip outlines and widths
-        For j = 1 To mySDObj.RebarStrips.Count - 1
+        For j = 1 To mySDObj.RebarStrips.Count
             Dim tStrip As sSDRebarStrip = mySDObj.RebarStrips(j)
             For k = 1 To tStrip.Segments.Count
                 tStrip = mySDObj.RebarStrips(j)
@@ -4718,7 +4725,7 @@ Public Class cDetObjSlabRC
                     tTopBars.AssignDispTag(RCDetViewItems.RebarSlabPlanBot.ToString)
                     tTopBars.AssignDispTag(RCDetViewItems.RebarSlabPlanBot.ToString)
 
-                    tTopBars.AddToRebar3DPlines(tPline3DA, tBarCounter, Rebar3DLocation.BotBar, _
+                    tTopBars.AddToRebar3DPlines(tPline3DA, tBarCounter, Rebar3DLocation.TopBar, _
                                           Rebar3DMemberType.WaffleRib, j, tDetR.StripModelID)
 
                 End If
@@ -4729,7 +4736,7 @@ Public Class cDetObjSlabRC
                     tBotBars = tRib.GetAllBotBars
 
                     tBotBars.AssignDispTag(RCDetViewItems.RebarSlabPlanBot.ToString)
-                    tBotBars.AddToRebar3DPlines(tPline3DA, tBarCounter, Rebar3DLocation.TopBar, _
+                    tBotBars.AddToRebar3DPlines(tPline3DA, tBarCounter, Rebar3DLocation.BotBar, _
                                           Rebar3DMemberType.WaffleRib, j, tDetR.StripModelID)
 
                 End If
@@ -5110,11 +5117,11 @@ Public Class cDetObjSlabRC
 
                 For i = 1 To k1
                     If inStripID = myDetRegions.Item(i).StripModelID Then
-                        Dim tSDRS As sSDRebarStrip = mySDObj.RebarStrips(i)
+                        Dim tSDRS As sSDRebarStrip = mySDObj.RebarStrips(myDetRegions.Item(i).StripID)
 
                         Dim tPltn As sPolyLine2D = tSDRS.GetCLPline
 
-                        Dim tDist As Double = tPltn.GetDistAtPoint(New sPoint2D(inX(i), inY(i)))
+                        Dim tDist As Double = tPltn.GetDistAtPoint(New sPoint2D(inX(Math.Min(1, k2)), inY(Math.Min(1, k2))))
 
                         If tDist > System.Single.MinValue Then
 
@@ -5125,6 +5132,7 @@ Public Class cDetObjSlabRC
                             tDetReg.UpdateProvidedProfile()
 
                             For j = 1 To k2
+                                tDist = tPltn.GetDistAtPoint(New sPoint2D(inX(j), inY(j)))
                                 tDetReg = myDetRegions(i)
                                 tTPt = tDetReg.TopProf.GetAstPointForDist(tDist)
                                 tDetReg = myDetRegions(i)
@@ -5240,8 +5248,8 @@ Public Class cDetObjSlabRC
             tCLine = myDetRegions(i).CLOrginal
             tAngle = tCLine.AngleDeg()
 
-            tCheckPt.Rotate(tAngle)
             tCheckPt.Move(-tCLine.Pt1.X, -tCLine.Pt1.Y)
+            tCheckPt.Rotate(tAngle)
 
             Dim tFound As Boolean = False
             For j As Integer = 1 To myDetRegions(i).TopQuads.Count
