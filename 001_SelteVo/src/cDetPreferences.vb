@@ -22,6 +22,7 @@ Public Class cDetPreferences
             ' item gets 3.
             inObj.IDName = Me.List.Count
         End If
+        Return inObj
     End Function
     Public Overloads Sub Remove(ByVal Index As Integer)
         ' An index out of range is ignored, with no error.
