@@ -74,6 +74,7 @@ Public Class cDetRegionMat
 
         '----------------First the slab------------------
         myView = GenerateRebarPlanView(myTBaseView, True, True)
+        myTBaseView.AddToView2D(myView.Duplicate)
         myView.ScaleX = myTBaseView.ScaleX
         myView.ScaleY = myTBaseView.ScaleY
         myView.UpdateEntitiesList()
@@ -352,6 +353,7 @@ Public Class cDetRegionMat
 
         End If
 
+        Return myResp
     End Function
 
 End Class
