@@ -54,6 +54,7 @@ Public Structure sDOPrefBeam
                 RebarEndCode = RebarEndCodes.Bend90
                 RebarCurtailCode = RebarEndCodes.Cut
                 RebarLapCode = RebarEndCodes.Joggle
+                RebarCutCode = RebarEndCodes.Cut
                 RebarStirrupCode = RebarStirrupShapes.Rectangle90
         End Select
 
@@ -333,7 +334,7 @@ Public Structure sDOPrefMat
     End Sub
 
     Public Sub ReSetRebarCallOpts()
-        Dim mainPref As cDetPreferance = PrefSets.Memb.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainSlab)
+        Dim mainPref As cDetPreferance = PrefSets.Memb.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainMat)
         BarCall.UpdateFromPrefs(mainPref)
 
     End Sub
