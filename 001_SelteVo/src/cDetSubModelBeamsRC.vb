@@ -201,9 +201,9 @@ Public Class cDetSubModelBeamsRC
                     ' Option Compare Text makes this match ignore case.
                     If inExpIDList(iEXP) = SDObj.SequenceID Then
                         jObj += 1
-                        ' Replace removes every occurrence of the ID text and leaves the
-                        ' separators in place. Removing "B7" from "B7,B9" gives ",B9".
-                        newSimList = newSimList.Replace(inExpIDList(iEXP), "")
+                        ' Every list entry equal to the ID is emptied and the separators are left
+                        ' in place. Removing "B7" from "B7,B9" gives ",B9".
+                        newSimList = RemoveIDFromList(newSimList, inExpIDList(iEXP))
                         With SDObj
                             .IsMaster = True
                             .ToBeDetailed = True
@@ -221,6 +221,14 @@ Public Class cDetSubModelBeamsRC
             aDetObj.SetSimilarObjList(newSimList)
         End If
         Return FunctionResponse.OK
+    End Function
+
+    Private Function RemoveIDFromList(ByVal inList As String, ByVal inID As String) As String
+        Dim parts() As String = inList.Split(","c)
+        For i As Integer = 0 To parts.Length - 1
+            If parts(i).Trim() = inID Then parts(i) = ""
+        Next
+        Return String.Join(",", parts)
     End Function
 #End Region
 
