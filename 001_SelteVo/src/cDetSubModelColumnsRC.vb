@@ -71,8 +71,8 @@ Public Class cDetSubModelColumnsRC
 #End Region
 
     ''' <summary>
-    ''' For rebar table, rebar schedule and BOQ, the view is filled, but control still reaches the
-    ''' NotOK return. Only framing and the section table return their own result.
+    ''' For BOQ, the view is filled, but control still reaches the NotOK return. Framing, the
+    ''' section table, rebar table and rebar schedule return their own result.
     ''' </summary>
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
 
@@ -82,9 +82,9 @@ Public Class cDetSubModelColumnsRC
             Case MemberDetViewTypes.Table
                 Return GenerateColumnSectionTable(inView)
             Case MemberDetViewTypes.RebarTable
-                GenerateRebarTableView(inView)
+                Return GenerateRebarTableView(inView)
             Case MemberDetViewTypes.RebarSchedule
-                GenerateRebarScheduleView(inView)
+                Return GenerateRebarScheduleView(inView)
             Case MemberDetViewTypes.BOQ
                 GenerateBOQView(inView)
         End Select
@@ -361,9 +361,9 @@ Public Class cDetSubModelColumnsRC
         deltaWidth = 1.0
         iTable = 0
 
-        ' The table has numStorys rows, with row 1 as the header, and totalColumnTypes + 1
+        ' The table has numStorys + 1 rows, with row 1 as the header, and totalColumnTypes + 1
         ' columns, with column 1 holding the story.
-        mySellTable = New sTextTable(deltaX, deltaY, blockWd, blockHt, numStorys, totalColumnTypes + 1, True, True, True, "1111")
+        mySellTable = New sTextTable(deltaX, deltaY, blockWd, blockHt, numStorys + 1, totalColumnTypes + 1, True, True, True, "1111")
 
         mySellTable.HeaderLines = 1
         iTable += 1
@@ -382,8 +382,8 @@ Public Class cDetSubModelColumnsRC
         Next
         ' iTable is 1 at this point, so this formats the header row.
         mySellTable.SetRowFormat(iTable, Drawing.Color.Black, Drawing.Color.White, 20.0, True, False, VerAlignTypes.Mid, False, 0)
-        ' Rows 2 to numStorys take stories 1 to numStorys - 1.
-        For iStory = 1 To numStorys - 1
+        ' Rows 2 to numStorys + 1 take stories 1 to numStorys.
+        For iStory = 1 To numStorys
             mySellTable.DefineRow(iStory + 1, 1.0, VerAlignTypes.Mid, {storyList.Item(iStory).IDName})
             mySellTable.Rows(iStory + 1).NoLine = True
             mySellTable.SetRowFormat(iStory + 1, Drawing.Color.Black, Drawing.Color.White, 14.0, True, False, VerAlignTypes.Top, False, 0)
