@@ -50,8 +50,7 @@ Public Class cDetSubModelFootings
 
 
     ''' <summary>
-    ''' Framing and Table return their generator's response. The rebar table, schedule and BOQ cases
-    ''' store the view on inView and then fall through to NotOK.
+    ''' Each case returns its generator's response.
     ''' </summary>
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
         Select Case inView.ViewType
@@ -60,11 +59,11 @@ Public Class cDetSubModelFootings
             Case MemberDetViewTypes.Table
                 Return GenerateTableView(inView)
             Case MemberDetViewTypes.RebarTable
-                GenerateRebarTableView(inView)
+                Return GenerateRebarTableView(inView)
             Case MemberDetViewTypes.RebarSchedule
-                GenerateRebarScheduleView(inView)
+                Return GenerateRebarScheduleView(inView)
             Case MemberDetViewTypes.BOQ
-                GenerateBOQView(inView)
+                Return GenerateBOQView(inView)
         End Select
 
         Return FunctionResponse.NotOK
@@ -168,8 +167,8 @@ Public Class cDetSubModelFootings
                 End If
             Next
         End With
-        ' The typical detail is built in both branches. It is moved below the table only when the
-        ' table is not split.
+        ' The typical detail is built in both branches. It is moved below the table when the
+        ' table is not split, and beside the last part when it is split.
         Dim TypicalView As sView2D = TypicalFootingView
 
         V.Caption.Visible = False
@@ -187,6 +186,7 @@ Public Class cDetSubModelFootings
                 CV.Tables(I).Border.X1 = (I - 1) * (ColWd + 0.5)
                 Call V.Tables.Add(CV.Tables(I))
             Next I
+            TypicalView.Move(CV.Count * (ColWd + 0.5), 0)
         Else
             Call V.Tables.Add(T.TextTable)
             TypicalView.Move(0, -4)
