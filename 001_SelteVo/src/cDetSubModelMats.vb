@@ -49,17 +49,17 @@ Public Class cDetSubModelMats
 
 
     ''' <summary>
-    ''' Only Framing returns its generator's response. The other handled types store the view and
-    ''' return NotOK.
+    ''' Framing, rebar table and rebar schedule return their generator's response. BOQ builds no
+    ''' view and returns NotOK.
     ''' </summary>
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
         Select Case inView.ViewType
             Case MemberDetViewTypes.Framing
                 Return GenerateFramingView(inView)
             Case MemberDetViewTypes.RebarTable
-                GenerateRebarTableView(inView)
+                Return GenerateRebarTableView(inView)
             Case MemberDetViewTypes.RebarSchedule
-                GenerateRebarScheduleView(inView)
+                Return GenerateRebarScheduleView(inView)
             Case MemberDetViewTypes.BOQ
                 GenerateBOQView(inView)
         End Select
@@ -77,6 +77,9 @@ Public Class cDetSubModelMats
         ' requires at least one mat object.
         Dim BV As New cDetBaseView("ID", "Layout Plan", MemberDetViewTypes.PlanNoBars, inView.ScaleX, inView.ScaleY, Bounds, Me, TL, PLoc, "")
 
+        If Me.DetObjects.Count = 0 Then
+            Return FunctionResponse.NotOK
+        End If
         CType(Me.DetObjects.Item(0), cDetObjMatRC).GenerateNewView(BV)
         Dim PV As sView2D = BV.View2D
 

@@ -46,8 +46,7 @@ Public Class cDetSubModelSlabs
 #End Region
 
     ''' <summary>
-    ''' For rebar table, rebar schedule and BOQ, the view is filled, but control still reaches the
-    ''' NotOK return.
+    ''' Each handled type returns its generator's response; other types return NotOK.
     ''' </summary>
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
 
@@ -55,11 +54,11 @@ Public Class cDetSubModelSlabs
             Case MemberDetViewTypes.Framing
                 Return GenerateFramingView(inView)
             Case MemberDetViewTypes.RebarTable
-                GenerateRebarTableView(inView)
+                Return GenerateRebarTableView(inView)
             Case MemberDetViewTypes.RebarSchedule
-                GenerateRebarScheduleView(inView)
+                Return GenerateRebarScheduleView(inView)
             Case MemberDetViewTypes.BOQ
-                GenerateBOQView(inView)
+                Return GenerateBOQView(inView)
         End Select
 
         Return FunctionResponse.NotOK
