@@ -500,11 +500,11 @@ Public Class cDetSubModelTendons
         inView.View2D = newview
     End Function
     Private Function GenerateBOQ() As sSDTendonBOQList
-        ' Reads items 1 to Count - 1, so item 0 is not included. Every item read must be a
+        ' Reads items 0 to Count - 1. Every item read must be a
         ' cDetObjTendon or the cast throws.
         Dim rfTens As Integer = DetObjects.Count - 1
         Dim boq As New sSDTendonBOQList(0)
-        For i As Int32 = 1 To rfTens
+        For i As Int32 = 0 To rfTens
             Dim rft As sSDTendon = CType(DetObjects.Item(i), cDetObjTendon).SDTendonObject
             Dim mylen As Double = rft.Curve3D.ComputeLength
             Dim vol As New sSDTendonBOQItem(i.ToString, rft.PropType, mylen, rft.StartType, rft.EndType)
@@ -582,6 +582,7 @@ Public Structure sRebarZENLELIX
             .Alive = Me.Alive,
             .Area = Me.Area,
             .Diameter = Me.Diameter,
+            .UnitType = Me.UnitType,
             .RType = Me.RType
             }
 
