@@ -58,6 +58,7 @@ Public Class cDetailedProject
         DetModel.WriteToXML(inFile, inTabs + 1)
         Drawings.WriteToXML(inFile, inTabs + 1)
         inFile.WriteNodeEnd(XMLTag, inTabs)
+        Return True
     End Function
 
 End Class
