@@ -110,7 +110,7 @@ Public Structure sCellView2D
         Try
             ' Any failure, such as a missing or empty ImageFile, ends drawing here without an
             ' error.
-            Dim Image As Image = Image.FromFile(ImageFile)
+            Using Image As Image = Image.FromFile(ImageFile)
             Dim rectX As Single = inViewer.ProjectedToDeviceX(inRect.X1)
             Dim rectY As Single = inViewer.ProjectedToDeviceY(inRect.Y1)
             Dim rectW As Single = inViewer.ProjectedToDeviceW(inRect.Width)
@@ -119,8 +119,8 @@ Public Structure sCellView2D
             Dim imgH As Double = Image.Height
             Dim imgNewX As Single
             Dim imgNewY As Single
-            ' Without aspect ratio the offsets stay zero and the image is stretched over the
-            ' whole rectangle.
+            ' Without aspect ratio the X offset stays zero, the Y offset is the full height and
+            ' the image is stretched over the whole rectangle.
             If KeepAspectRatio = True Then
                 Dim lXScale As Single = rectW / imgW
                 Dim lYScale As Single = rectH / imgH
@@ -138,10 +138,13 @@ Public Structure sCellView2D
                 imgNewY = rectH - 0.5 * (rectH - imgH * ImgScale)
                 rectW = imgW * ImgScale
                 rectH = imgH * ImgScale
+            Else
+                imgNewY = rectH
             End If
             rectX += imgNewX
             rectY -= imgNewY
             inPaper.DrawImage(Image, rectX, rectY, rectW, rectH)
+            End Using
         Catch ex As Exception
 
         End Try
