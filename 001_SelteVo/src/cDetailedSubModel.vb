@@ -953,7 +953,7 @@ Public Class cDetailedSubModel
         Dim newSV As New sView2D("Test")
 
         Dim textGapIn1D As Double
-        cAppDet.PrefMain.Drg.Setup.TextGapInModelUnits()
+        textGapIn1D = cAppDet.PrefMain.Drg.Setup.TextGapInModelUnits()
 
         newSV.GridSystems = cAppDet.DetModel.GetPlanGridSystems()
 
@@ -965,7 +965,7 @@ Public Class cDetailedSubModel
         Dim HRSSubModel As cDetailedSubModel = cAppDet.DetModel.Item(DetModelTypes.ColumnsHRS)
         Dim RCSubModel As cDetailedSubModel = cAppDet.DetModel.Item(DetModelTypes.ColumnsRC)
 
-        Dim iScaleY As Double
+        Dim iScaleY As Double = inView.ScaleY
 
         Dim yOffset As Double = 1
 
