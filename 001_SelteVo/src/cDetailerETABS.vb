@@ -17,7 +17,7 @@ Public Class cDetailerETABS
     ''' </summary>
     Public Overrides Function StartApplication() As FunctionResponse
         SpecializeApplication()
-        MyBase.StartApplication()
+        Return MyBase.StartApplication()
 
     End Function
 
@@ -87,6 +87,7 @@ Public Class cDetailerETABS
         Dim zTag As String = Globals.cAppDet.DetActivation.GetModelXMLTag()
 
         Dim zMFile As New cXMLFile(Globals.cAppDet.DetActivation.PreviousDetFile, OpenMode.Input)
+        Try
         Do Until zMFile.EOF()
             zMFile.ReadNextLine()
             If zMFile.TagText = zTag Then
@@ -94,7 +95,9 @@ Public Class cDetailerETABS
                 Exit Do
             End If
         Loop
-        zMFile.CloseFile()
+        Finally
+            zMFile.CloseFile()
+        End Try
 
         Globals.cAppDet.DetModel.ConnectToPreviousModel(zPrev)
         Return FunctionResponse.OK

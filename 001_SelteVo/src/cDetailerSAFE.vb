@@ -11,7 +11,7 @@ Public Class cDetailerSAFE
 #Region "Application and GUI Methods"
     Public Overrides Function StartApplication() As FunctionResponse
         SpecializeApplication()
-        MyBase.StartApplication()
+        Return MyBase.StartApplication()
     End Function
 #End Region
 
