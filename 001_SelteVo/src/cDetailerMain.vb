@@ -75,6 +75,7 @@ Public Class cDetailerMain
             myMsgFile.CloseFile()
         Catch ex As Exception
         End Try
+        Return If(myDet, FunctionResponse.OK, FunctionResponse.NotOK)
     End Function
 
     ''' <summary>
@@ -247,6 +248,7 @@ Public Class cDetailerMain
                                   ByVal inSaveDrawings As Boolean) As FunctionResponse
         Dim myFile As New cXMLFile(inFile, OpenMode.Output)
         Dim myLev As Integer = 0
+        Dim myWritten As Boolean = True
         ' Nothing is written and NotOK is returned when the file cannot be opened.
         If myFile.IsFileOpen Then
             myFile.WriteHeaderLine("SAFEDetailer-" & Application.ProductVersion & " (" & Application.CompanyName & ")")
@@ -267,18 +269,20 @@ Public Class cDetailerMain
                 Try
                     cAppDet.DetModel.WriteToXML(myFile, myLev + 1)
                 Catch ex As Exception
+                    myWritten = False
                 End Try
             End If
             If inSaveDrawings Then
                 Try
                     cAppDet.Drawings.WriteToXML(myFile, myLev + 1)
                 Catch ex As Exception
+                    myWritten = False
                 End Try
             End If
 
             myFile.WriteNodeEnd("SAFEDetInformation", myLev)
             myFile.CloseFile()
-            Return FunctionResponse.OK
+            Return If(myWritten, FunctionResponse.OK, FunctionResponse.NotOK)
         End If
         Return FunctionResponse.NotOK
     End Function
