@@ -12,7 +12,7 @@ Public Class cDetailerStandAlone
     Public Overrides Function StartApplication() As FunctionResponse
         SpecializeApplication()
         Globals.cAppDet.DetActivation.InitialzePreferences()
-        StartDetailingProcess()
+        Return StartDetailingProcess()
     End Function
 #End Region
 
