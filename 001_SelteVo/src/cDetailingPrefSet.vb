@@ -50,7 +50,6 @@ Public Class cDetailingPrefSet
         count = myPrefs.Count - 1
         For i = 0 To count
             functResponse = myPrefs.Item(i).UpdateForUnitChangeAToB
-            Exit For
         Next
 
         UpdateForUnitChangeAToB = functResponse
