@@ -80,7 +80,7 @@ Public Class cDetailingPrefSets
             ' earlier set in place.
             Throw New Exception("Resource Files Not Found.")
         End If
-        Return FunctionResponse.NotOK
+        Return FunctionResponse.OK
     End Function
 
     Public Function InitializeGenPrefFromSystemFiles() As FunctionResponse
@@ -125,8 +125,12 @@ Public Class cDetailingPrefSets
     ''' </summary>
     Public Function UpdateFromProjectFile(ByVal inFile As String) As FunctionResponse
         Dim myXMLFile As New cXMLFile(inFile, OpenMode.Input)
-        Me.ReadValuesFromXML(myXMLFile, "/" & Me.XMLTag)
-        myXMLFile.CloseFile()
+        If Not myXMLFile.IsFileOpen Then Return FunctionResponse.NotOK
+        Try
+            Me.ReadValuesFromXML(myXMLFile, "/" & Me.XMLTag)
+        Finally
+            myXMLFile.CloseFile()
+        End Try
         Return FunctionResponse.OK
     End Function
 
@@ -164,7 +168,7 @@ Public Class cDetailingPrefSets
         Else
             Throw New Exception("Resource Files Not Found.")
         End If
-        Return FunctionResponse.NotOK
+        Return FunctionResponse.OK
     End Function
 
     Public Function InitializeGenPrefFromSystemFilesInBinary() As FunctionResponse
@@ -235,6 +239,7 @@ Public Class cDetailingPrefSets
         If inObj.IDName = "" Then
             inObj.IDName = Me.List.Count
         End If
+        Return inObj
     End Function
     Public Sub Remove(ByVal Index As Integer)
         If Index > Me.Count - 1 Or Index < 0 Then Exit Sub
