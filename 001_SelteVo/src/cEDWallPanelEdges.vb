@@ -42,10 +42,10 @@ Public Structure sEDWallPanelEdges
     ''' </summary>
     Default Public Property Item(ByVal Index As WallEdgeLocations) As sEDWallPanelEdge
         Get
-            If (Index >= 0 AndAlso Index <= Count()) Then Item = Items(Index)
+            If (Not Items Is Nothing AndAlso Index >= 0 AndAlso Index <= Count()) Then Item = Items(Index)
         End Get
         Set(ByVal Value As sEDWallPanelEdge)
-            If (Index >= 0 AndAlso Index <= Count()) Then Items(Index) = Value
+            If (Not Items Is Nothing AndAlso Index >= 0 AndAlso Index <= Count()) Then Items(Index) = Value
         End Set
     End Property
     ''' <summary>
@@ -92,10 +92,10 @@ Public Structure sEDWallPanelCrossings
     End Function
     Default Public Property Item(ByVal Index As Integer) As sEDWallPanelCross
         Get
-            If (Index >= 0 AndAlso Index <= Count()) Then Item = Items(Index)
+            If (Not Items Is Nothing AndAlso Index >= 0 AndAlso Index <= Count()) Then Item = Items(Index)
         End Get
         Set(ByVal Value As sEDWallPanelCross)
-            If (Index >= 0 AndAlso Index <= Count()) Then Items(Index) = Value
+            If (Not Items Is Nothing AndAlso Index >= 0 AndAlso Index <= Count()) Then Items(Index) = Value
         End Set
     End Property
     Public Sub Add(ByVal inObj As sEDWallPanelCross)
