@@ -110,6 +110,7 @@ Public Class cGrViews2D
         If inKey = "" Then inKey = inObj.IDName
         List.Add(inObj)
         If inObj.IDName = "" Then inObj.IDName = List.Count
+        Return inObj
     End Function
 
     ''' <summary>
