@@ -44,6 +44,7 @@ Public Class cObjectTree
         If inKey = "" Then inKey = inObj.IDName
         List.Add(inObj)
         If inObj.IDName = "" Then inObj.IDName = List.Count
+        Return inObj
     End Function
     Public Overloads Sub Remove(ByVal Index As Integer)
         If (Index > Count - 1 Or Index < 0) Then Exit Sub
@@ -89,6 +90,7 @@ Public Class cObjectTree
                 Case Else
             End Select
         Loop
+        Return True
     End Function
 End Class
 Public Class cTreeNodes
@@ -101,6 +103,7 @@ Public Class cTreeNodes
         If inKey = "" Then inKey = inObj.IDName
         List.Add(inObj)
         If inObj.IDName = "" Then inObj.IDName = List.Count
+        Return inObj
     End Function
 
     Public Overloads Sub Remove(ByVal Index As Integer)
