@@ -77,17 +77,22 @@ Public Class cOperations
     ''' This overload leaves OperationType unset.
     ''' </summary>
     Public Function AddNew(ByVal inID As String, ByVal inObjs As cBaseCollection, ByVal ParamArray inParam() As Object) As cOperation
-        List.Add(New cOperation(inID, inObjs, inParam))
+        Dim newOp As New cOperation(inID, inObjs, inParam)
+        List.Add(newOp)
+        Return newOp
     End Function
 
     Public Function AddNew(ByVal inID As String, ByVal inType As String, ByVal inObjs As cBaseCollection, ByVal ParamArray inParam() As Object) As cOperation
-        List.Add(New cOperation(inID, inType, inObjs, inParam))
+        Dim newOp As New cOperation(inID, inType, inObjs, inParam)
+        List.Add(newOp)
+        Return newOp
     End Function
 
     Public Overloads Function Add(ByVal inObj As cOperation, Optional ByVal inKey As String = "") As cOperation
         If inKey = "" Then inKey = inObj.IDName
         List.Add(inObj)
         If inObj.IDName = "" Then inObj.IDName = List.Count
+        Return inObj
     End Function
 
     ''' <summary>
