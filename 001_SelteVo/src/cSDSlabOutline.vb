@@ -100,8 +100,8 @@ Public Structure sGenNoteMatProp
         aCol = inCol + 2
         If (inRow < aRowMax) Then
             If (Not CompareObjectsMatch(Me, inDefVal)) Then
+                aCap = MembID
                 If (SameCount > 0) Then
-                    aCap = MembID
                     For aI = 1 To SameCount
                         aCap = aCap & ", " & Me.SameList(aI)
                     Next
@@ -353,6 +353,7 @@ Public Structure sGenNotes
                     End If
                 End If
             Next
+            Return True
 
         Catch ex As Exception
 
