@@ -61,6 +61,7 @@ Option Explicit On
     Public Function CloseArray() As Boolean
         ' Cuts the array at the cursor, discarding spare capacity and any lines not yet read.
         ReDim Preserve myArray(CInt(myCurrLineCount))
+        myEstLineCount = myArray.GetUpperBound(0)
     End Function
 
     Public Function GetArray() As String()
