@@ -278,7 +278,7 @@ Public Class cXMLFile
         Dim S2() As String
         Dim tstr As String = ValString
         Dim ch() As Char = inSep.ToCharArray
-        tstr.Trim()
+        tstr = tstr.Trim()
 
         If tstr <> "" Then
             Dim j As Integer = InStr(tstr, "=", CompareMethod.Text)
@@ -525,6 +525,7 @@ Public Class cXMLFile
             ' a long read.
             System.Windows.Forms.Application.DoEvents()
         End If
+        Return myCurrLine
     End Function
 
     Public Function ReadLineFromFile(ByVal inVal As Integer) As String
@@ -569,7 +570,7 @@ Public Class cXMLFile
     Public Function WriteHeaderLine(ByVal inTag As String) As Boolean
         ' Writes the line <?xml version="1.0"?>.
         Dim outStr As String = "<?" & "xml version=" & cApp.Quotes & "1.0" & cApp.Quotes & "?>"
-        WriteLine(outStr)
+        Return WriteLine(outStr)
     End Function
 
     Public Function WriteNodeStart(ByVal inTag As String, ByVal inTabs As Integer) As FunctionResponse
