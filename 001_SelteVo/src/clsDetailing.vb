@@ -349,8 +349,10 @@ Public Class cDetSubModelWallGroups
                 Return GenerateFramingView(inView)
             Case MemberDetViewTypes.RebarTable
                 GenerateRebarTableView(inView)
+                Return FunctionResponse.OK
             Case MemberDetViewTypes.RebarSchedule
                 GenerateRebarScheduleView(inView)
+                Return FunctionResponse.OK
             Case MemberDetViewTypes.BOQ
                 GenerateBOQView(inView)
         End Select
@@ -473,7 +475,7 @@ Public Class cDetSubModelWallStacks
             Case MemberDetViewTypes.Framing
                 Return GenerateFramingView(inView)
             Case MemberDetViewTypes.BOQ
-                Return GenerateRebarTableView(inView)
+                Return GenerateBOQView(inView)
             Case MemberDetViewTypes.RebarSchedule
                 Return GenerateRebarScheduleView(inView)
             Case MemberDetViewTypes.RebarTable
@@ -498,7 +500,7 @@ Public Class cDetSubModelWallStacks
 
         Dim x As Double
         Dim y As Double
-        Dim Dist As Double
+        Dim Dist As Double = aTitleGap
         Dim iStory As Integer = CInt(inView.Tag)
         For i As Integer = 0 To aObjCnt - 1
             Dim aPlanPolys As sPolygons2D
@@ -546,6 +548,7 @@ Public Class cDetSubModelWallStacks
     End Function
 
     Private Function GenerateBOQView(ByRef inView As cDetBaseView) As FunctionResponse
+        inView.View2D = myRebarSched.GenerateRebarBOQ(inView.Caption)
     End Function
 #End Region
 
