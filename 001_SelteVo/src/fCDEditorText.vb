@@ -920,6 +920,7 @@ Public Class fCDEditorText
                 Next
                 myViewer.RefreshDisplay()
             End If
+            frm.Dispose()
 
 
         End If
@@ -946,6 +947,7 @@ Public Class fCDEditorText
                 Next
                 myViewer.RefreshDisplay()
             End If
+            frm.Dispose()
 
         End If
 
@@ -1118,8 +1120,8 @@ Public Class fCDEditorText
 
 
                             Case AlignObjectTypes.Dir45
-                                Ln.Pt2.X = Ln.Pt1.X + L
-                                Ln.Pt2.Y = Ln.Pt1.Y
+                                Ln.Pt2.X = Ln.Pt1.X + L * Cos(PI / 4)
+                                Ln.Pt2.Y = Ln.Pt1.Y + L * Sin(PI / 4)
                         End Select
                         Dim1.Line = Ln
 
@@ -1127,6 +1129,8 @@ Public Class fCDEditorText
 
                     Case "GrEntTextInRect"
                         Txt = O
+                        Dx = 0
+                        Dy = 0
                         Dim P As sPoint2D = Txt.TextBox.RefPoint
                         Select Case inType
                             Case AlignObjectTypes.DirX
