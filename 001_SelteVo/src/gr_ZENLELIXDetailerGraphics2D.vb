@@ -101,6 +101,8 @@ Public Structure sTextBox
                 inPaper.Transform = DrawMtrx
             Catch ex As Exception
                 Exit Function
+            Finally
+                DrawMtrx.Dispose()
             End Try
 
             LText = Text
@@ -129,9 +131,10 @@ Public Structure sTextBox
                 YAdd = tSize.Height / 10
                 drawLoc.X -= XAdd / 2
                 drawLoc.Y -= YAdd / 2
-                tSize.Width += YAdd
+                tSize.Width += XAdd
                 tSize.Height += YAdd
                 ' The outline pen comes from Rectangle.DrawProps, not from this box's DrawProps.
+                TxtPen.Dispose()
                 TxtPen = Rectangle.DrawProps.GetPen()
                 Select Case Outline
                     Case BasicShapeTypes.None
@@ -247,6 +250,7 @@ Public Structure sTextBox
 
         myBrsh.Dispose()
         myFont.Dispose()
+        mySFmt.Dispose()
         Return 0
     End Function
     Public Property DrawProperties() As sDrawProperties Implements iGraphicEntity2D.DrawProperties
@@ -591,8 +595,8 @@ Public Structure sRectangle2D
             Width *= (1 + inDx)
             Height *= (1 + inDy)
         Else
-            X1 -= inDx / 2
-            Y1 -= inDy / 2
+            X1 -= inDx
+            Y1 -= inDy
             Width += 2 * inDx
             Height += 2 * inDy
         End If
