@@ -810,14 +810,14 @@ Partial Module mMeshing
 
         ' Bottom band spans the full width and is DY high. Its inner edge is inset by DX at both
         ' ends, so it is exactly inW1 long.
-        RMesh.Areas = MeshTrepezoidInQuads(inW, DY, DX, DX, inDivX, inDivT)
+        RMesh.Areas = MeshTrepezoidInQuads(inW, DY, DX, DX, inDivX, inDivT, inDispTag)
         RMesh.Move(0, -0.5 * (inH - DY), 0)
         GMAs.AddAreas(RMesh.Duplicate.Areas)
 
         RMesh.RotateAboutZ(-1, 0)
         GMAs.AddAreas(RMesh.Duplicate.Areas)
 
-        RMesh.Areas = MeshTrepezoidInQuads(inH, DX, DY, DY, inDivY, inDivT)
+        RMesh.Areas = MeshTrepezoidInQuads(inH, DX, DY, DY, inDivY, inDivT, inDispTag)
         RMesh.RotateAboutZ(0, 1)
 
         RMesh.Move(-0.5 * (inW - DX), 0, 0)
@@ -829,7 +829,7 @@ Partial Module mMeshing
         If CloseHole Then
             ' The fill uses inDivX and inDivY, the same counts as the band edges, so nodes meet
             ' along the hole.
-            RMesh.Areas = MeshRectangleInQuads(inW1, inH1, inDivX, inDivY, 0)
+            RMesh.Areas = MeshRectangleInQuads(inW1, inH1, inDivX, inDivY, inDispTag)
             GMAs.AddAreas(RMesh.Duplicate.Areas)
         End If
 
@@ -1690,6 +1690,8 @@ Partial Module mMeshing
             End If
 
         End If
+
+        RemeshQuadsForPointsInPlane = inQuads
 
     End Function
 #End Region
