@@ -127,7 +127,7 @@ Public Class cDetObjBeamHRS
                 If .ViewType = MemberDetViewTypes.Section Then
                     Loc = New sLine2D(.ViewLine.Pt1.X, minY, .ViewLine.Pt1.X, MaxY)
                     GridLines.Add(Loc)
-                    sml = cAppDet.PrefMain.Memb.ColumnHRS.DefScales.GetSectionName(.IDTag)
+                    sml = cAppDet.PrefMain.Memb.BeamHRS.DefScales.GetSectionName(.IDTag)
                     Dim SectionCut As New sSectionCut2D(sml, DetModelTypes.BeamsHRS,
                                                                              myBaseViews.Item(i).IDName, Loc)
                     sectionCutLines.Add(SectionCut)
@@ -219,7 +219,7 @@ Public Class cDetObjBeamHRS
         V.ComputeBounds()
         V.ScaleX = s
         V.ScaleY = ss
-        V.Caption.MainText = Me.Caption & "-" & inView.Caption
+        V.Caption.MainText = inView.Caption
         V.Caption.SubDispTag = RCDetViewItems.ViewCaption.ToString
         inView.View2D = V
 
