@@ -185,9 +185,9 @@ Public Class cDetailer
 
             ' Both run-new options rebuild detailing from scratch, and neither uses inPrevModel.
             Case DetailingRunOpts.NewModelRunNew
-                RunNewDetailing()
+                Return RunNewDetailing()
             Case DetailingRunOpts.OldModelRunNew
-                RunNewDetailing()
+                Return RunNewDetailing()
             Case DetailingRunOpts.OldModelSynchronize
 
                 'Connect the previous model to the current
@@ -1165,13 +1165,16 @@ Public Class cDetailer
         AssignObjTextProps(myVO(104), "Arial", 15, True, False, 0)
 
         AssignObjTextProps(myVO(101), "Arial", 12, True, False, 0, False, False)
+        AssignObjTextAlignment(myVO(101), HorAlignTypes.Left, VerAlignTypes.Mid)
         AssignObjTextProps(myVO(102), "Arial", 8, False, False, 0, False, False)
 
         AssignObjTextProps(myVO(62), "Arial", 9, False, False, 0, True, False)
         AssignObjTextProps(myVO(61), "Arial", 8, False, False, 7829367, True, False)
+        AssignObjTextAlignment(myVO(61), HorAlignTypes.FullAuto, VerAlignTypes.Top)
 
         AssignObjTextProps(myVO(50), "Arial", 9, False, False, 0, True, False)
         AssignObjTextProps(myVO(49), "Arial", 8, False, False, 7829367, True, False)
+        AssignObjTextAlignment(myVO(49), HorAlignTypes.FullAuto, VerAlignTypes.Top)
 
         AssignObjTextProps(myVO(53), "Arial", 8, False, False, 7829367, True, False)
         AssignObjTextProps(myVO(54), "Arial", 9, False, False, 0, True, False)
