@@ -313,10 +313,12 @@ Public Structure sBounds2D
             MaxY += inMar.Top
         Else
             'margins specified as fractions of box
-            MinX -= inMar.Left * Me.Width
-            MinY -= inMar.Bottom * Me.Height
-            MaxX += inMar.Right * Me.Width
-            MaxY += inMar.Top * Me.Height
+            Dim W As Double = Me.Width
+            Dim H As Double = Me.Height
+            MinX -= inMar.Left * W
+            MinY -= inMar.Bottom * H
+            MaxX += inMar.Right * W
+            MaxY += inMar.Top * H
         End If
     End Sub
     ''' <summary>
