@@ -292,6 +292,7 @@ Public Structure sCallOut2D
                 Next Cnt
             End If
             inPaper.ResetTransform()
+            CurMat.Dispose()
             'Color arrows
             Dim lpbr As System.Drawing.Brush = DrawProps.GetBrush
             Dim ArrowTail As sArrowHead
@@ -325,6 +326,7 @@ Public Structure sCallOut2D
             Dim lpn As System.Drawing.Pen = DrawProps.GetPen
             Call inPaper.DrawLine(lpn, 0, 0, CType(ndLen, Single), 0)
             inPaper.ResetTransform()
+            CurMat.Dispose()
             Call DrawTextWithLeader(inPaper, inViewer, ln)
             Dim lpbr As System.Drawing.Brush = New SolidBrush(DrawProps.LineColor)
 
@@ -589,6 +591,10 @@ Public Structure sCallOut2D
                     DispTag = inFile.ValString
                 Case "MembTag"
                     MembTag = inFile.ValString
+                Case "IDName"
+                    IDName = inFile.ValString
+                Case "Tag"
+                    Tag = inFile.ValString
                 Case "Edited"
                     Edited = inFile.ValBool
                 Case "CaptionPrev"
@@ -931,7 +937,7 @@ Public Structure sCallOut2D
 
         If indx = 2 Then
             Dim ln As sLine2D = New sLine2D(Points(1), Points(2))
-            Dim Aorig As Double = -ln.AngleDeg
+            Dim Aorig As Double = ln.AngleDeg
             Dim ndLen As Double = ln.Length
             Call inGRF.WriteLine2D(ln)
             With TextPt
@@ -1094,6 +1100,7 @@ Public Structure sCallOut2D
                 For Cnt = 4 To indx
                     PLine = TKLine.Duplicate
                     PLine.Move(Points(Cnt).X - Points(3).X, Points(Cnt).Y - Points(3).Y)
+                    PLine.ExtendToMeet(ALine)
                     inGRF.WriteArrowPointer(PLine.Pt1, PLine.Pt2, PLine.Pt2, Arrow1, DrawProps)
                 Next Cnt
             End If
