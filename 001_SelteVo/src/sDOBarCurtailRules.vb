@@ -135,7 +135,7 @@ Public Structure sDOBarCurtailRulesSlabStrip
                 MidBotWDP = New sDOBarCurtailRulesSpan(ex1L, ex1R, in1L, in1R, True)
             Case DetStandards.BS_8666_05
                 Dim ex1L As New sDOBarCurtailRule(0.3, 0.15, 50, 50, 12, RebarEndCodes.Bend180, RebarEndCodes.Bend180, RebarEndCodes.Curtail, RebarEndCodes.Curtail)
-                Dim ex1R As New sDOBarCurtailRule(0.3, 0.15, 50, 50, 12, RebarEndCodes.Curtail, RebarEndCodes.Curtail, RebarEndCodes.Bend90, RebarEndCodes.Bend180)
+                Dim ex1R As New sDOBarCurtailRule(0.3, 0.15, 50, 50, 12, RebarEndCodes.Curtail, RebarEndCodes.Curtail, RebarEndCodes.Bend180, RebarEndCodes.Bend180)
                 Dim in1L As New sDOBarCurtailRule(0.3, 0.15, 50, 50, 6)
                 Dim in1R As New sDOBarCurtailRule(0.3, 0.15, 50, 50, 6)
                 ColTop = New sDOBarCurtailRulesSpan(ex1L, ex1R, in1L, in1R, True)
