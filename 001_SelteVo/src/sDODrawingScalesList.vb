@@ -31,7 +31,7 @@ Public Structure sDODrawingScalesList
             .AddNew("1''=1'-6''", 18)
             .AddNew("1''=1'-0''", 12)
             .AddNew("1''=0'-6''", 6)
-            .AddNew("1''=0'-3''", 4)
+            .AddNew("1''=0'-3''", 3)
             .AddNew("1''=0'-2''", 2)
             .AddNew("1''=0'-1''", 1)
         End With
@@ -154,6 +154,7 @@ Public Structure sDODrawingScalesList
         For mS As Integer = 1 To mCount
             If Items(ScalesID).Items(mS).Factor < inScaleFact Then Return mS - 1
         Next
+        Return mCount
     End Function
 
     ''' <summary>
@@ -225,7 +226,11 @@ Public Structure sDODrawingScalesList
             Optional inIncludeParenthesis As Boolean = True) As String
         Dim mIndex As Integer = GetIndex(inScaleFact)
         Dim mStr As String = Items(ScalesID).Items(mIndex).Caption
-        mStr = "(Scale = " & mStr & ")"
+        If inIncludeParenthesis Then
+            mStr = "(Scale = " & mStr & ")"
+        Else
+            mStr = "Scale = " & mStr
+        End If
         Return mStr
     End Function
     ''' <summary>
