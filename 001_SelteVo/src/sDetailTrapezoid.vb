@@ -505,7 +505,7 @@ Public Structure sDetailTrapezoid
                                     'check for contiunation
                                     If mX2New >= Bounds.MaxX - CoverSide Then
                                         Select Case ContAtEnd
-                                            Case DetQuadEdgeTypes.QuadSame
+                                            Case DetQuadEdgeTypes.QuadSame, DetQuadEdgeTypes.QuadAbove
                                                 mX2New = Bounds.MaxX + mX1Ext
                                             Case DetQuadEdgeTypes.QuadBelow, DetQuadEdgeTypes.Opening
                                                 mX2New = Bounds.MaxX - CoverSide * CurtFact2
@@ -1062,7 +1062,7 @@ Public Structure sDetailTrapezoid
                                     End If
 
                                     'check for contiunation
-                                    If X2New >= Bounds.MaxX - CoverSide Then
+                                    If X2New >= mCLBounds.MaxX - CoverSide Then
                                         Select Case ContAtEnd
 
                                             Case DetQuadEdgeTypes.QuadSame
@@ -1369,7 +1369,7 @@ Public Structure sDetailTrapezoid
         Next
         Dim mLins2 As sLines2D = inLins.GetLines
         mLins2.DevideForLineIntersections(mLins, False)
-        For i As Integer = 1 To inLins.Count
+        For i As Integer = 1 To mLins2.Count
             mLins2.Lines(i).Alive = False
         Next
         For i As Integer = 1 To mLins2.Count
@@ -1524,7 +1524,7 @@ Public Structure sDetailTrapezoid
                 mPk = AstProf.Peaks(i)
                 mExt = CType(mPk.BarExts(j), sRebarExtentStrip)
                 Dim mLine1 As sLine2D = mExt.GetPlanCLine
-                mRefX += mLine1.Pt1.X
+                mRefX = -inLine.Pt1.X + mLine1.Pt1.X
                 mLine1.Move(-inLine.Pt1.X, -inLine.Pt1.Y)
                 If Not cApp.IsEqual(mAngle, 0) Then
                     mLine1.Rotate(mAngle)
