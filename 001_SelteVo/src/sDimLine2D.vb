@@ -145,6 +145,8 @@ Public Structure sDimLine2D
             Do Until .EOF
                 .ReadNextLine()
                 Select Case .TagText
+                    Case "IDName" : IDName = .ValString
+                    Case "Tag" : Tag = .ValString
                     Case "Caption" : Caption = .ValString
                     Case "DispTag" : DispTag = .ValString
                     Case "MembTag" : MembTag = .ValString
@@ -322,8 +324,8 @@ Public Structure sDimLine2D
             ' DrawnRect.X1 and Y1 hold the text centre mapped back through the same rotation and
             ' offset and converted to projected units.
             Dim lPtCntr As New sPoint2D
-            lPtCntr.X = lOrgin.X + lMsrs.Width / 2
-            lPtCntr.Y = lOrgin.Y + lMsrs.Height / 2
+            lPtCntr.X = lOrgin.X + lMesrW / 2
+            lPtCntr.Y = lOrgin.Y + lMesrH / 2
             lPtCntr.Rotate(-lAngleDeg)
             lPtCntr.Move(lDeviceDimLine.Pt1.X, lDeviceDimLine.Pt1.Y)
             lPtCntr.X = inViewer.DeviceToProjectedX(lPtCntr.X)
@@ -331,8 +333,8 @@ Public Structure sDimLine2D
             With DrawnRect
                 .X1 = lPtCntr.X
                 .Y1 = lPtCntr.Y
-                .Width = inViewer.DeviceToProjectedW(lMsrs.Width)
-                .Height = inViewer.DeviceToProjectedH(lMsrs.Height)
+                .Width = inViewer.DeviceToProjectedW(lMesrW)
+                .Height = inViewer.DeviceToProjectedH(lMesrH)
             End With
             ' The transform must be cleared before the arrows. They get model points and the angle
             ' and map through the viewer themselves, so leaving the matrix in place would rotate
@@ -340,6 +342,7 @@ Public Structure sDimLine2D
             inPaper.ResetTransform()
 
             'NOTE: Arrows have to be drawn outside the rotated rectangle
+            lBrush.Dispose()
             lBrush = New SolidBrush(DrawProps.LineColor)
             ' In the outside case the boolean passed to each arrow is swapped relative to the
             ' inside case, reversing which way each head faces.
