@@ -114,7 +114,7 @@ Public Structure sDimLines2D
         Set(ByVal value As sDimLine2D)
             If Index > 0 And Index <= Count() Then
                 DimLines(Index) = value
-            ElseIf Index >= 0 Then
+            ElseIf Index > Count() Then
                 ReDim Preserve DimLines(Index)
                 DimLines(Index) = value
             End If
