@@ -80,6 +80,7 @@ Public Structure sEDColumnsHRS
                     Items(iCount).ReadFromXML(inFile, inFile.TagTextEnd)
                 Case inEndTag
                     ReDim Preserve Items(iCount)
+                    ReadFromXML = True
                     Exit Do
             End Select
         Loop
@@ -336,11 +337,11 @@ Public Structure sEDColumnStackHRS
             tempRange(XSCount).X2 = Math.Max(Columns.Item(1).CLine.Pt1.Z, Columns.Item(1).CLine.Pt2.Z)
 
             tempInt = 2
-MatchFound:     Do While tempInt < MaxRange
+MatchFound:     Do While tempInt <= MaxRange
                 For cc1 As Integer = tempInt To MaxRange
                     ' Option Compare Text makes this IDName comparison case-insensitive.
                     If Me.Columns.Item(cc1).XSection.IDName = tempRange(XSCount).XS.IDName Then
-                        tempRange(XSCount).X1 = Math.Min(Columns.Item(cc1).CLine.Pt1.Z, Columns.Item(cc1).CLine.Pt2.Z)
+                        tempRange(XSCount).X1 = Math.Min(tempRange(XSCount).X1, Math.Min(Columns.Item(cc1).CLine.Pt1.Z, Columns.Item(cc1).CLine.Pt2.Z))
                         tempRange(XSCount).X2 = Math.Max(Columns.Item(cc1).CLine.Pt1.Z, Columns.Item(cc1).CLine.Pt2.Z)
                     Else
                         tempInt = cc1 + 1
@@ -372,7 +373,7 @@ MatchFound:     Do While tempInt < MaxRange
         tempStacks = New sEDColumnsHRS(num)
         ReDim tempArr(num)
         similarCount = 0
-        Dim tempString As String = cAppDet.PrefSets.GetDetPrefVal(DetPrefOptsMainBeamHRS.MemberIDPrefix)
+        Dim tempString As String = cAppDet.PrefSets.GetDetPrefVal(DetPrefOptsMainColumnHRS.MemberIDPrefix)
         For i As Integer = 1 To num
             tempStacks.Items(i).IDName = cApp.FormatSeqNumber("", i, num)
         Next
@@ -392,7 +393,7 @@ MatchFound:     Do While tempInt < MaxRange
                     If tempArr(idx2) = False Then
                         If cApp.CompareObjectsMatch(Columns.Item(idx1), Columns.Item(idx2), False) = True Then
                             tempStacks.Items(similarCount).SimilarList = tempStacks.Items(similarCount).SimilarList & "," & Columns.Item(idx2).IDName
-                            tempStacks.Items(similarCount).MasterID = tempStacks.Items(idx1).MasterID
+                            tempStacks.Items(similarCount).MasterID = idx1.ToString
                             tempArr(idx2) = True
                         End If
                     End If
@@ -519,8 +520,7 @@ Public Structure sEDColumnStacksHRS
         For idx1 As Integer = 1 To oCount
             If tempArr(idx1) = False Then
                 similarCount = similarCount + 1
-                ' This copy is taken before the Caption and SimilarList updates below, which
-                ' are written to Items and not to the returned entry.
+                ' This copy is taken again once the master has its Caption and SimilarList.
                 tempStacks.Item(similarCount) = Me.Items(idx1)
                 tempArr(idx1) = True
                 tempStacks.Items(similarCount).IsMaster = True
@@ -529,10 +529,11 @@ Public Structure sEDColumnStacksHRS
                 Items(idx1).IsMaster = True
                 Items(idx1).SimilarList = Items(idx1).IDName
                 Items(idx1).Caption = tempString & similarCount.ToString
+                tempStacks.Item(similarCount) = Me.Items(idx1)
                 For idx2 As Integer = 1 To oCount
                     If tempArr(idx2) = False Then
                         If cApp.CompareObjectsMatch(Items(idx1), Items(idx2), False) = True Then
-                            tempStacks.Items(similarCount).SimilarList = tempStacks.Items(similarCount).SimilarList & "," & Items(idx2).IDName
+                            tempStacks.Items(similarCount).SimilarList = Items(idx1).SimilarList & "," & Items(idx2).IDName
                             Items(idx1).SimilarList = tempStacks.Items(similarCount).SimilarList
                             Items(idx2).MasterID = tempStacks.Items(similarCount).MasterID
                             Items(idx2).Caption = Items(idx1).Caption
