@@ -167,6 +167,7 @@ Public Structure sEDColumnRC
             sTieRCT = XSection.GetStirrupRect(dCvr, dCvr, dCvr)
             iCnt = 1 'how many tie curves?
             myTiePlines = New sPolyLines2D(iCnt) 'one layer of ties only
+            myPointCalls = New sLineDotCalls
             d0 = 0.5 'the dia
             ' dD0 is the face-to-bar-centre offset. With cover 1.5, dD0 = 2.0, so a 16 by 20
             ' section gives a circular bar diameter of 16 - 4 = 12.
@@ -848,7 +849,7 @@ Public Structure sEDColumnRC
 
                 Case Else
                     ' Only tags not handled above are checked against inEndTag.
-                    If inFile.TagText = inEndTag Then Exit Do 'normal end
+                    If inFile.TagText = inEndTag Then Return True 'normal end
             End Select
         Loop
 
