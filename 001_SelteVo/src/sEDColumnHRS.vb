@@ -305,6 +305,25 @@ Public Structure sEDColumnStackHRS
         Next i
     End Function
     ''' <summary>
+    ''' Returns Nothing when SimilarList is empty. Blank entries and this stack's own IDName are
+    ''' dropped, as for the concrete column stacks.
+    ''' </summary>
+    Public Function GetSimilarDetObjIDs(ByVal inZeroBased As Boolean) As String()
+        If SimilarList <> "" Then
+            Dim tList() As String = SimilarList.Split(",".ToCharArray)
+            Dim newList(tList.Length - If(inZeroBased, 1, 0)) As String
+            Dim newcount As Integer = If(inZeroBased, -1, 0)
+            For Each tID As String In tList
+                If tID <> "" AndAlso tID <> IDName Then
+                    newcount += 1
+                    newList(newcount) = tID
+                End If
+            Next
+            ReDim Preserve newList(newcount)
+            Return newList
+        End If
+    End Function
+    ''' <summary>
     ''' True only for a non-zero line whose ends coincide in plan and whose Pt2 is above Pt1.
     ''' </summary>
     Public Function IsValid() As Boolean

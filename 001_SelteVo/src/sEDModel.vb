@@ -146,6 +146,7 @@ Public Structure sEDModel
     If cApp.UserAction = UserResponseTypes.Cancel Then
       lWPanelActivity.ChangeStatus(FunctionResponse.Cancelled)
       lWallActivity.ChangeStatus(FunctionResponse.Cancelled)
+      cApp.ActivityLog.CurrentActivity = lHoldAct
       Return FunctionResponse.Cancelled
     Else
       lWPanelActivity.ChangeStatus(FunctionResponse.OK)
@@ -158,11 +159,14 @@ Public Structure sEDModel
     If MeshWallPanelsForDetailing() = FunctionResponse.Cancelled Then
       lWPanelActivity.ChangeStatus(FunctionResponse.Cancelled)
       lWallActivity.ChangeStatus(FunctionResponse.Cancelled)
+      cApp.ActivityLog.CurrentActivity = lHoldAct
       Return FunctionResponse.Cancelled
     Else
       Application.DoEvents()
       If cApp.UserAction = UserResponseTypes.Cancel Then
         lWPanelActivity.ChangeStatus(FunctionResponse.Cancelled)
+        lWallActivity.ChangeStatus(FunctionResponse.Cancelled)
+        cApp.ActivityLog.CurrentActivity = lHoldAct
         Return FunctionResponse.Cancelled
       Else
         lWPanelActivity.ChangeStatus(FunctionResponse.OK)
@@ -189,6 +193,8 @@ Public Structure sEDModel
         Application.DoEvents()
         If cApp.UserAction = UserResponseTypes.Cancel Then
           lWPanelActivity.ChangeStatus(FunctionResponse.Cancelled)
+          lWallActivity.ChangeStatus(FunctionResponse.Cancelled)
+          cApp.ActivityLog.CurrentActivity = lHoldAct
           Return FunctionResponse.Cancelled
         Else
           lWPanelActivity.ChangeStatus(FunctionResponse.OK)
@@ -252,17 +258,17 @@ Public Structure sEDModel
   End Function
 
   Public Function GetLowestStoryIDForHRSColumnStack(inID As Integer) As Integer
-    If WallGroups(inID).IsMaster = True Then
-      Dim lDetObjIDArr() As String = WallGroups(inID).GetSimilarDetObjIDs(False)
+    If ColStacksHRS(inID).IsMaster = True Then
+      Dim lDetObjIDArr() As String = ColStacksHRS(inID).GetSimilarDetObjIDs(False)
       Dim lMax As Integer = lDetObjIDArr.GetUpperBound(0)
-      GetLowestStoryIDForHRSColumnStack = WallGroups(inID).StoryID
+      GetLowestStoryIDForHRSColumnStack = ColStacksHRS(inID).LowestStoryID()
       For lCtr As Integer = 1 To lMax
         Dim lDetObjID As Integer = CInt(lDetObjIDArr(lCtr))
         If lDetObjID = 0 Then Continue For
-        GetLowestStoryIDForHRSColumnStack = Math.Max(GetLowestStoryIDForHRSColumnStack, WallGroups(lDetObjID).StoryID)
+        GetLowestStoryIDForHRSColumnStack = Math.Max(GetLowestStoryIDForHRSColumnStack, ColStacksHRS(lDetObjID).LowestStoryID())
       Next
     Else
-      GetLowestStoryIDForHRSColumnStack = WallGroups(inID).StoryID
+      GetLowestStoryIDForHRSColumnStack = ColStacksHRS(inID).LowestStoryID()
     End If
   End Function
 
@@ -410,6 +416,9 @@ Public Structure sEDModel
           Case GridLineDirections.X, GridLineDirections.Y
             lGPoly = New sPolyLine2D(lDetSystem.GridLines(lLastGCtr).GetRayLine())
             lCaption = lDetSystem.GridLines(lLastGCtr).Caption
+          Case Else
+            lGPoly = Nothing
+            lCaption = ""
         End Select
 
         If lGPoly.Length > 0 And lCaption <> "" Then
