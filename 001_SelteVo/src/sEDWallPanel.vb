@@ -360,7 +360,7 @@ Public Structure sEDWallPanel
                 dQd.Quad.Move(-startPt.X, -startPt.Y)
                 Dim nbnds As New sBounds2D(0.0)
                 dQd.Quad.UpdateBounds(nbnds)
-                dQd.Thickness = Me.FindThicknessAtPoint(nbnds.GetMidPoint())
+                dQd.Thickness = Me.FindThicknessAtPoint(dQd.Bounds.GetMidPoint())
                 dQd.DetType = inDetType
                 dQd.PanelCL = CLine
                 dQd.DesignType = inSect.DesignType
@@ -384,7 +384,7 @@ Public Structure sEDWallPanel
                 dQd.Quad.Move(-startPt.X, -startPt.Y)
                 Dim nbnds As New sBounds2D(0.0)
                 dQd.Quad.UpdateBounds(nbnds)
-                dQd.Thickness = Me.FindThicknessAtPoint(nbnds.GetMidPoint())
+                dQd.Thickness = Me.FindThicknessAtPoint(dQd.Bounds.GetMidPoint())
                 dQd.DetType = inDetType
                 dQd.PanelCL = CLine
                 dQd.DesignType = inSect.DesignType
@@ -455,7 +455,7 @@ Public Structure sEDWallPanel
                 dQd.Quad.Move(-startPt.X, -startPt.Y)
                 Dim nbnds As New sBounds2D(0.0)
                 dQd.Quad.UpdateBounds(nbnds)
-                dQd.Thickness = Me.FindThicknessAtPoint(nbnds.GetMidPoint())
+                dQd.Thickness = Me.FindThicknessAtPoint(dQd.Bounds.GetMidPoint())
                 dQd.DetType = inDetType
                 dQd.PanelCL = CLine
                 DetQuadsHor.Add(dQd)
@@ -473,7 +473,7 @@ Public Structure sEDWallPanel
                 dQd.Quad.Move(-startPt.X, -startPt.Y)
                 Dim nbnds As New sBounds2D(0.0)
                 dQd.Quad.UpdateBounds(nbnds)
-                dQd.Thickness = Me.FindThicknessAtPoint(nbnds.GetMidPoint())
+                dQd.Thickness = Me.FindThicknessAtPoint(dQd.Bounds.GetMidPoint())
                 dQd.DetType = inDetType
                 dQd.PanelCL = CLine
                 DetQuadsVer.Add(dQd)
