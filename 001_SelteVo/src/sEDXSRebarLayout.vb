@@ -51,6 +51,7 @@ Public Structure sEDXSRebarLayout
             End Select
         End While
 
+        Return True
     End Function
 
     ''' <summary>
