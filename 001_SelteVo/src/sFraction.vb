@@ -47,7 +47,7 @@ Public Structure sFraction
 
     Public Overrides Function GetHashCode() As Integer
         '  XOR the LARGE numbers together
-        Return Convert.ToInt32((num Xor den) And &HFFFFFFFF)
+        Return Convert.ToInt32((num Xor den) And &H7FFFFFFFL)
     End Function
 
 
