@@ -129,7 +129,7 @@ Public Structure sGMPlank
                 If cApp.IsEqual((V.X), (0.001)) And cApp.IsEqual((V.Y), (0.001)) Then
                     'No Transformation or rotation is necessary
                 Else
-                    M = GetMatrixForGlobalZToVector(V)
+                    M = GetMatrixForVectorToGlobalZ(V)
                     Solids.TransformByMatrix(M)
                 End If
                 Dx = System.Math.Cos(cApp.DegToRadDouble(A))
@@ -139,7 +139,7 @@ Public Structure sGMPlank
                 If cApp.IsEqual((V.X), (0.001)) And cApp.IsEqual((V.Y), (0.001)) Then
                     'No Transformation or rotation is necessary
                 Else
-                    M = GetMatrixForVectorToGlobalZ(V)
+                    M = GetMatrixForGlobalZToVector(V)
                     Solids.TransformByMatrix(M)
                 End If
 
@@ -154,14 +154,14 @@ Public Structure sGMPlank
                 If cApp.IsEqual((V.X), (0.001)) And cApp.IsEqual((V.Y), (0.001)) Then
                     'No Transformation or rotation is necessary
                 Else
-                    M = GetMatrixForGlobalZToVector(V)
+                    M = GetMatrixForVectorToGlobalZ(V)
                     Solids.TransformByMatrix(M)
                 End If
                 Solids.Move(0.0#, Dy, 0.0#)
                 If cApp.IsEqual((V.X), (0.001)) And cApp.IsEqual((V.Y), (0.001)) Then
                     'No Transformation or rotation is necessary
                 Else
-                    M = GetMatrixForVectorToGlobalZ(V)
+                    M = GetMatrixForGlobalZToVector(V)
                     Solids.TransformByMatrix(M)
                 End If
                 Solids.Move(Movement.RefLine.Pt1.Model.X, Movement.RefLine.Pt1.Model.Y, Movement.RefLine.Pt1.Model.Z)
