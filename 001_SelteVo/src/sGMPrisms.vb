@@ -128,8 +128,8 @@ Public Structure sGMPrisms
     End Function
     Public Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI, Optional ByVal SetDrawProps As Boolean = True, Optional ByVal DrawInvisible As Boolean = False) As Boolean
         Dim i As Integer
-        ' Uses the upper bound directly, so the array must be allocated before drawing.
-        For i = 1 To Prisims.GetUpperBound(0)
+        ' Bounded by Count, so a set with no array allocated draws nothing.
+        For i = 1 To Count()
             If Prisims(i).Alive And Prisims(i).DrawProps.Visible Then
                 Prisims(i).Draw2D(inPaper, inViewer, SetDrawProps, DrawInvisible)
             End If
