@@ -239,6 +239,7 @@ Public Structure sGridLines2D
                     GridLines(ThisObject).ReadFromXML(inFile, "/GridLine2D")
                 Case "Line2D"
                     ThisObject = ThisObject + 1
+                    If ThisObject > GridLines.GetUpperBound(0) Then ReDim Preserve GridLines(ThisObject + 20)
                     xLine.ReadFromXML(inFile, "/Line2D")
                     If xLine.Tag <> "" Then
                         tAttachmentCount = xLine.Tag.Length
