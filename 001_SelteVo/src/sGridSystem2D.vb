@@ -110,12 +110,13 @@ Public Structure sGridSystem2D
     Public Function Duplcate() As sGridSystem2D
 
         ' The constructor regenerates the lines using a zero origin and default flags. Origin
-        ' and the flags are set afterwards, and the dimension and extra lines are then
+        ' and the flags are set afterwards, and the grid, dimension and extra lines are then
         ' replaced with copies of this instance's.
         Dim aRes As New sGridSystem2D(myGLs.Duplicate, myMargins, myType, myScaleFact)
         aRes.Origin = Origin
         aRes.AddDimesions = AddDimesions
         aRes.AddDimMargin = AddDimMargin
+        aRes.SetGridLines(myGLs.Duplicate)
         aRes.SetDimLines(myDLs.Duplicate)
         aRes.SetAddinalLines(myLins.Duplicate)
 
@@ -182,7 +183,7 @@ Public Structure sGridSystem2D
         Next
 
         'shrink array if no length 
-        If (aRes.Count() = 1) Then
+        If (aRes.Count() = 0) Then
 
             ReDim aRes.GridLines(0)
 
@@ -389,7 +390,7 @@ Public Structure sGridSystem2D
 
         'build scale matrix from origin
         Dim aUX As Double = myOrigin.Scale.X
-        Dim aUY As Double = myOrigin.Scale.X
+        Dim aUY As Double = myOrigin.Scale.Y
 
         Dim aMnX As Double = aBnds.MinX - aMgn.Left
         Dim aMnY As Double = aBnds.MinY - aMgn.Bottom
@@ -669,12 +670,12 @@ Public Structure sGridSystem2D
 
             Else
 
-                aRMin -= (aRmax - aRMin) * myMargins.Left
-                ' The relative branch widens the maximum using the minimum that was already
-                ' lowered on the line above, so the span grows twice. For example, with radii
-                ' 10 to 20 and margins of 0.1, aRMin becomes 9 and aRmax becomes 20 + 11 * 0.1
-                ' = 21.1.
-                aRmax += (aRmax - aRMin) * myMargins.Right
+                Dim aSpan As Double = aRmax - aRMin
+                aRMin -= aSpan * myMargins.Left
+                ' The relative branch widens both ends by a fraction of the original span. For
+                ' example, with radii 10 to 20 and margins of 0.1, aRMin becomes 9 and aRmax
+                ' becomes 20 + 10 * 0.1 = 21.
+                aRmax += aSpan * myMargins.Right
 
             End If
             'update the theta cord based on the initial radial coord
@@ -802,7 +803,7 @@ Public Structure sGridSystem2D
 
                 If (aAngRads <> 0) Then
 
-                    myLins.Item(aCnt).Rotate(aAngRads)
+                    myLins.Lines(aCnt).Rotate(aAngRads)
 
                 End If
                 myLins.Lines(aCnt).Move(aDX, aDY)
