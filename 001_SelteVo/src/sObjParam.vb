@@ -36,10 +36,13 @@ Public Structure sObjParam
             Select Case ParamType
                 Case "Length", "L"
                     myVal = cApp.WorkUnits.ConvertLength(Units, inNewLengthUnit, myVal, inApproxFactors)
+                    Units = inNewLengthUnit
                 Case "Force", "F"
                     myVal = cApp.WorkUnits.ConvertForce(Units, inNewForceUnit, myVal, inApproxFactors)
+                    Units = inNewForceUnit
                 Case "Temp", "Temperature", "T"
                     myVal = cApp.WorkUnits.ConvertTemperature(Units, inNewTempUnit, myVal, inApproxFactors)
+                    Units = inNewTempUnit
             End Select
             ' Values of other types are still rewritten through ToString, so their text may change
             ' form, e.g. "1.50" coming back as "1.5".
