@@ -160,7 +160,8 @@ Public Structure sSDBeamXS
         LBy = Depth / 2
       Case RALDARENBeamSectionTypes.angle
         XSShape = New cXSShapeParamL(TopB, Depth, BotB, TopT, False)
-
+        LBx = BotB / 2
+        LBy = Depth / 2
       Case Else
         XSShape = New cXSShapeParamRect(BotB, Depth)
         LBx = BotB / 2
@@ -281,6 +282,7 @@ Public Structure sSDBeamXS
         ' Done at the end tag so a missing BotB takes TopB whatever order the tags came in.
         Case inEndTag
           If BotB = 0 Then BotB = TopB
+          result = True
           Exit While
       End Select
     End While
