@@ -405,8 +405,8 @@ Public Structure sSDModel
         Return ret
     End Function
     ''' <summary>
-    ''' Returns every slab in the group regardless of section type, the same set as
-    ''' GetMats(inGrpID).
+    ''' Returns only the footing slabs in the group, as GetMats(inGrpID) returns only its
+    ''' mats.
     ''' </summary>
     Public Function GetFootings(inGrpID As Integer) As sSDSlabOutlines
         Dim m As Integer = Slabs.Count
@@ -414,7 +414,7 @@ Public Structure sSDModel
         Dim ret As New sSDSlabOutlines
         For i = 1 To m
             If Slabs(i).GroupID = inGrpID Then
-                ret.Add(Slabs(i))
+                If Slabs(i).SectionType = RALDARENSlabSectionTypes.Footing Then ret.Add(Slabs(i))
             End If
         Next
         Return ret
@@ -447,7 +447,7 @@ Public Structure sSDModel
         Dim ret As New sSDSlabOutlines
         For i = 1 To m
             If Slabs(i).GroupID = inGrpID Then
-                ret.Add(Slabs(i))
+                If Slabs(i).SectionType = RALDARENSlabSectionTypes.Mat Then ret.Add(Slabs(i))
             End If
         Next
         Return ret
