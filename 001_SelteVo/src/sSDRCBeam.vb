@@ -114,6 +114,7 @@ Public Structure sSDRCBeam
     With inFile
       .WriteNodeStart(inTag, inTabs)
       .WriteValueLine("ModelID", ModelID, inTabs + 1)
+      .WriteValueLine("IDName", IDName, inTabs + 1)
       .WriteValueLine("Caption", Caption, inTabs + 1)
       .WriteValueLine("OffsetZ", DblToStr(OffsetZ), inTabs + 1)
       .WriteValueLine("NotDesigned", NoDesign.ToString, inTabs + 1)
