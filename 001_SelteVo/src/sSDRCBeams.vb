@@ -70,7 +70,7 @@ Public Structure sSDRCBeams
 
     NCBeams = 0
     For i = 1 To Count()
-      ' NoDesign beams never seed a chain, but the search routines do not check NoDesign.
+      ' NoDesign beams never seed a chain, and the search routines never join them.
       If Not isJoined(i) And
          Not Items(i).NoDesign Then
         isJoined(i) = True
@@ -177,7 +177,7 @@ Public Structure sSDRCBeams
     PtOld = Items(curIndex).CLine.Pt2
 
     For i = 1 To nCBeams
-      If Not isJoined(i) Then
+      If Not isJoined(i) AndAlso Not Items(i).NoDesign Then
         Pt1 = Items(i).CLine.Pt1
         If PtOld.CheckOnPoint(Pt1) Then
           Pt2 = Items(i).CLine.Pt2
@@ -219,7 +219,7 @@ Public Structure sSDRCBeams
     PtOld = Items(curIndex).CLine.Pt2
 
     For i = 1 To nCBeams
-      If Not isJoined(i) Then
+      If Not isJoined(i) AndAlso Not Items(i).NoDesign Then
         Pt2 = Items(i).CLine.Pt2
         If PtNext.CheckOnPoint(Pt2) Then
           Pt1 = Items(i).CLine.Pt1
@@ -266,14 +266,16 @@ Public Structure sSDRCBeams
       Select Case inFile.TagText
         Case "SDRCBeam"
           Cnt += 1
-          ' The array grows 10 slots at a time and is trimmed to Cnt at the end tag.
+          ' The array grows 10 slots at a time and is trimmed to Cnt when reading stops.
           If Cnt > Items.GetUpperBound(0) Then ReDim Preserve Items(Cnt + 10)
           Items(Cnt).ReadFromXML(inFile, inFile.TagTextEnd())
         Case inEndTag
           ReDim Preserve Items(Cnt)
+          result = True
           Exit While
       End Select
     End While
+    ReDim Preserve Items(Cnt)
     Return result
   End Function
 End Structure
