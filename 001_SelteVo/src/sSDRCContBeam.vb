@@ -204,8 +204,9 @@ Public Structure sSDRCContBeam
       End If
       'use the bottom width to determine the near and far bounds
       xsOff = -XSRange(I).XS.BotB / 2.0#
-      maxb = Math.Max(maxb, xsOff)
-      maxb = Math.Max(maxb, -XSRange(I).XS.TopB / 2.0#)
+      If I = 1 Then maxb = xsOff
+      maxb = Math.Min(maxb, xsOff)
+      maxb = Math.Min(maxb, -XSRange(I).XS.TopB / 2.0#)
       minb = -maxb
     Next
     ' With no ranges the loop never runs, which leaves Far at Single.MaxValue and Near at
@@ -277,7 +278,7 @@ Public Structure sSDRCContBeam
             rtnPolys.Polygons(1).LevelZ = OffsetZ
             rtnPolys.Polygons(1).Move(-CLine.Pt1.X, -CLine.Pt1.Y)
             rtnPolys.Polygons(1).Rotate(ang)
-            rtnPolys.Item(2) = New sPolygon2D(plnOff1T.Points.Points)
+            rtnPolys.Item(2) = New sPolygon2D(plnOff2T.Points.Points)
             rtnPolys.Polygons(2).LevelZ = OffsetZ - xs.XS.Depth
             rtnPolys.Polygons(2).Move(-CLine.Pt1.X, -CLine.Pt1.Y)
             rtnPolys.Polygons(2).Rotate(ang)
@@ -294,7 +295,7 @@ Public Structure sSDRCContBeam
             rtnPolys.Polygons(1).LevelZ = OffsetZ
             rtnPolys.Polygons(1).Move(-CLine.Pt1.X, -CLine.Pt1.Y)
             rtnPolys.Polygons(1).Rotate(ang)
-            rtnPolys.Item(2) = New sPolygon2D(plnOff1A.Points.Points)
+            rtnPolys.Item(2) = New sPolygon2D(plnOff2A.Points.Points)
             rtnPolys.Polygons(2).LevelZ = OffsetZ - xs.XS.Depth
             rtnPolys.Polygons(2).Move(-CLine.Pt1.X, -CLine.Pt1.Y)
             rtnPolys.Polygons(2).Rotate(ang)
@@ -319,6 +320,7 @@ Public Structure sSDRCContBeam
             rtnPolys.Polygons(2).Rotate(ang)
           Case Else
         End Select
+        If rtnPolys.Count > 0 Then polys1.Add(rtnPolys)
         GoTo SkipAdd
       End If
       For i = 1 To cnt
@@ -352,6 +354,7 @@ Public Structure sSDRCContBeam
           Dim X As Double = xs.InSlabLins.Lines(j).Pt1.X - p1Off
           Dim Y As Double = xs.InSlabLins.Lines(j).Length + p1Off + p2Off
 
+          rtnPolys = New sPolygons2D(0)
           Select Case XSRange(i).XS.SectionType
             Case RALDARENBeamSectionTypes.Rectangular
               rtnPolys = New sPolygons2D(2)
@@ -400,7 +403,7 @@ Public Structure sSDRCContBeam
               rtnPolys.Polygons(2).LevelZ = OffsetZ + xs.XS.Depth - xs.XS.TopT
             Case RALDARENBeamSectionTypes.Rib
           End Select
-          polys1.Add(rtnPolys)
+          If rtnPolys.Count > 0 Then polys1.Add(rtnPolys)
         Next
 
       Next
@@ -447,6 +450,7 @@ SkipAdd:
         p2Off = 0.0#
       End If
       With XSRange(i)
+        rtnPolys = New sPolygons2D(0)
         Select Case XSRange(i).XS.SectionType
           Case RALDARENBeamSectionTypes.Rectangular
             rtnPolys = New sPolygons2D(1)
@@ -506,7 +510,7 @@ SkipAdd:
           Case RALDARENBeamSectionTypes.angle
           Case RALDARENBeamSectionTypes.Rib
         End Select
-        polys1.Add(rtnPolys)
+        If rtnPolys.Count > 0 Then polys1.Add(rtnPolys)
       End With
     Next
     polys1.Rotate(-ang)
