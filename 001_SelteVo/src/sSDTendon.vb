@@ -275,12 +275,12 @@ Public Structure sSDTendon
                 For j As Integer = i + 1 To kount
                     If Math.Abs(OutPoints.Points(j).X - OutPoints.Points(i).X) <= inDistTol Then
                         OutPoints.Points(j).Alive = False
-                        OutPoints.Points(i).Y = Math.Max(OutPoints.Points(j).Y, OutPoints.Points(i).Y)
                         If Math.Abs(OutPoints.Points(j).Y - OutPoints.Points(i).Y) <= YMax Then
                             OutPoints.Points(i).X = (OutPoints.Points(j).X + OutPoints.Points(i).X) / 2.0
                         ElseIf OutPoints.Points(j).Y > OutPoints.Points(i).Y Then
                             OutPoints.Points(i).X = OutPoints.Points(j).X
                         End If
+                        OutPoints.Points(i).Y = Math.Max(OutPoints.Points(j).Y, OutPoints.Points(i).Y)
                     End If
                 Next
             End If
@@ -289,6 +289,7 @@ Public Structure sSDTendon
         OutPoints.Purge()
         'move it back down to match input
         OutPoints.Move(0.0, PBound.MinY)
+        inPL.Move(0.0, PBound.MinY)
 
         Return OutPoints
     End Function
@@ -473,6 +474,7 @@ Public Structure sSDTendon
         With inFile
             .WriteNodeStart(inTag, inTabs)
             ' Values are written one tab deeper than their node.
+            If Me.ModelID <> "" Then .WriteValueLine("ModelID", Me.ModelID, inTabs + 1)
             .WriteValueLine("IDName", Me.IDName, inTabs + 1)
             .WriteValueLine("Caption", Me.Caption, inTabs + 1)
             .WriteValueLine("GroupID", CDbl(Me.GroupID), inTabs + 1)
