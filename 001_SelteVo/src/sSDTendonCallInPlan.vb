@@ -73,9 +73,9 @@ Public Structure sSDTendonCallInPlan
         Dim force As Double
 
         If (group > 0) And (gYWidth > 0.0) Then
-            ' Spacing divides the width by the tendon count, not by the gaps. For example, 4
-            ' tendons over a width of 12 give 3.
-            spacing = gYWidth / group
+            ' Spacing divides the width by the gaps between tendons. For example, 4
+            ' tendons over a width of 12 give 4.
+            spacing = gYWidth / Math.Max(group - 1, 1)
             force = 0.0
             For tnd As Integer = 1 To group
                 force += Me.Tendons.Items(tnd).JackingForce
