@@ -42,7 +42,7 @@ Public Structure sSDXSBarSlots
             End Select
          End Try
       End If
-      spcx = (inNetWid) / (cols - 1)
+      If cols > 1 Then spcx = (inNetWid) / (cols - 1) Else spcx = 0
       j = rows * cols
       ' Sized rows times cols, so it can exceed inNBars when the last row is not full.
       Slots = New sPoints2D(j)
@@ -109,7 +109,7 @@ Public Structure sSDXSBarSlots
       ldx = inNBars - i
       j = 0
       cnt = 0
-      spcx = (inWebW) / (i - 1)
+      If i > 1 Then spcx = (inWebW) / (i - 1) Else spcx = 0
       For ii As Integer = 1 To i Step 2
          cnt = cnt + 1
          j = j + 1
