@@ -318,6 +318,8 @@ Public Structure sSectionCut2D
                 TmpY = CSng(-CLS(CLX).Pt1.Y)
                 P1 = New PointF(TmpP, TmpY)
                 inPaper.DrawString(RefTag, RIn, RBr, P1)
+                RIn.Dispose()
+                RBr.Dispose()
             End With
         End If
 
@@ -563,11 +565,14 @@ Public Structure sSectionCut2D
                     ' translate the text ins
                     TxtB.RefPoint.Rotate(TmpAng)
                     TxtB.RefPoint.Move(CLine.Pt1.X, CLine.Pt1.Y)
+                    inGRF.WriteTextBox2D(TxtB)
 
 
                 Case SectionMarkTypes.TriLine, SectionMarkTypes.CircTriLine
                     Dim hh As Double = AHB * 2
                     Dim CLine1 As New sLine2D(0, 0, 0, hh)
+                    CLine1.Rotate(TmpAng)
+                    CLine1.Move(CLine.Pt1.X, CLine.Pt1.Y)
 
 
                     WriteToGraphicFileCicleTriangleTextMark(inGRF, CLine1, TmpAng, AHS, SecMarkType)
@@ -604,7 +609,7 @@ Public Structure sSectionCut2D
                         inGRF.WriteLine2D(CLS(i))
                     Next
                     hh = AHB * 2.5
-                    Dim TxtB As New sTextBox(TmpCap, New sPoint2D(hw, hh), TmpAng)
+                    Dim TxtB As New sTextBox(TmpCap, New sPoint2D(Len - hw, hh), TmpAng)
                     With TxtB
                         .TextProps = TextProps
                     End With
@@ -612,6 +617,7 @@ Public Structure sSectionCut2D
                     ' translate the text ins
                     TxtB.RefPoint.Rotate(TmpAng)
                     TxtB.RefPoint.Move(CLine.Pt1.X, CLine.Pt1.Y)
+                    inGRF.WriteTextBox2D(TxtB)
 
                 Case SectionMarkTypes.TriLine, SectionMarkTypes.CircTriLine
                     Dim hh As Double = AHB * 2
@@ -666,7 +672,7 @@ Public Structure sSectionCut2D
                 ' the length must be matched to the text bounds
                 If TLen < 0.5 * TmpA Then TLen = 0.5 * TmpA
                 ' section line end should be at the center of the text box of the text circle
-                CLS(1) = New sLine2D(0, 0, 0, -TLen)
+                CLS(1) = New sLine2D(0, 0, 0, TLen)
 
             Case SectionMarkTypes.Simple
                 ' line only
@@ -719,9 +725,10 @@ Public Structure sSectionCut2D
                 If .Size < 6 Then .Size = 6
 
                 TmpP = TmpP - 0.9 * (TxtSz / 2)
-                TmpA = -CLS(CLX).Pt1.Y
+                TmpA = CLS(CLX).Pt1.Y
                 P1 = New sPoint2D(TmpP, TmpA)
-                TxtB = New sTextBox(RefTag, P1, inAngle)
+                TxtB = New sTextBox(RefTag, P1, -inAngle)
+                TxtB.TextProps = RefProps
                 inGRF.WriteTextBox2D(TxtB)
             End With
         End If
