@@ -527,9 +527,9 @@ Public Structure sSymbol2D
         tLength = tLine.Length()
         tNumLines = 6
         tLines = New sLines2D(tNumLines)
-        ' Only CircTriLine and TriLine set tR and tTriWidth; for any other type both stay 0.
+        ' Only CircTriLine, CircTriangle and TriLine set tR and tTriWidth; for any other type both stay 0.
         Select Case inType
-            Case SectionMarkTypes.CircTriLine
+            Case SectionMarkTypes.CircTriLine, SectionMarkTypes.CircTriangle
                 ' The circle radius encloses half a character width and 1.1 character heights. For
                 ' example, a "Z" 10 wide and 12 high gives tWidth 5, tHeight 13.2 and tR = sqrt(25
                 ' + 174.24), about 14.1.
@@ -543,7 +543,7 @@ Public Structure sSymbol2D
                 End If
                 ' The stem ends on the circle edge, because the circle is centred at (0, -tLength)
                 ' with radius tR.
-                tLines(1) = New sLine2D(0, 0, 0, -(tLength - tR))
+                If inType = SectionMarkTypes.CircTriLine Then tLines(1) = New sLine2D(0, 0, 0, -(tLength - tR))
             Case SectionMarkTypes.TriLine
                 tR = Sqrt(tWidth ^ 2 + tHeight ^ 2)
                 tTriWidth = Sqrt(2 * (tR) ^ 2)
@@ -577,7 +577,7 @@ Public Structure sSymbol2D
         For I = 1 To tNumLines - 2
             inPaper.DrawLine(inPen, tLines(I).Pt1F, tLines(I).Pt2F)
         Next
-        If inType = SectionMarkTypes.CircTriLine Then
+        If inType = SectionMarkTypes.CircTriLine OrElse inType = SectionMarkTypes.CircTriangle Then
             tS = CSng(tLines(tNumLines - 1).Pt1.X - tR)
             tT = CSng(tLines(tNumLines - 1).Pt1.Y - tR)
             inPaper.DrawEllipse(inPen, tS, tT, CSng(tR * 2.0), CSng(tR * 2.0))
@@ -716,8 +716,8 @@ Public Structure sSymbol2D
             ' CLine is written as X1, Y1, X2, Y2 attributes, and ReadFromXML rebuilds the line
             ' from them.
             .WriteAttributeLine("CLine", inTabs + 1, "X1", cApp.DblToStr(CLine.Pt1.X), _
-                "Y1", cApp.DblToStr(cApp.DblToStr(CLine.Pt1.Y)), _
-                "X2", cApp.DblToStr(CLine.Pt2.X), "Y2", cApp.DblToStr(cApp.DblToStr(CLine.Pt2.Y)))
+                "Y1", cApp.DblToStr(CLine.Pt1.Y), _
+                "X2", cApp.DblToStr(CLine.Pt2.X), "Y2", cApp.DblToStr(CLine.Pt2.Y))
 
             .WriteNodeEnd(XMLTag, inTabs)
         End With
@@ -895,13 +895,13 @@ Public Structure sSymbol2D
         tNumLines = 6
         tLines = New sLines2D(tNumLines)
         Select Case inType
-            Case SectionMarkTypes.CircTriLine
+            Case SectionMarkTypes.CircTriLine, SectionMarkTypes.CircTriangle
                 tR = Sqrt(tWidth ^ 2 + tHeight ^ 2)
                 tTriWidth = Sqrt(2 * (tR + tMarkLen) ^ 2)
                 If tLength < tTriWidth Then
                     tLength = tTriWidth
                 End If
-                tLines(1) = New sLine2D(0, 0, 0, -(tLength - tR))
+                If inType = SectionMarkTypes.CircTriLine Then tLines(1) = New sLine2D(0, 0, 0, -(tLength - tR))
             Case SectionMarkTypes.TriLine
                 tR = Sqrt(tWidth ^ 2 + tHeight ^ 2)
                 tTriWidth = Sqrt(2 * (tR) ^ 2)
@@ -922,21 +922,26 @@ Public Structure sSymbol2D
         tLines(5) = New sLine2D(0, -tLength, _
             -tWidth, -(tLength + tHeight))
         tWidth = 0.5 * tTextWidth * 0.75
-        tLines(6) = New sLine2D(-tWidth, tLength, _
+        tLines(6) = New sLine2D(-tWidth, -(tLength + TextProps.GetTextHeight()), _
            0, 0)
         tAngleDeg = inLine.AngleDeg
-        tLines.Move(inLine.Pt1.X, inLine.Pt1.Y)
+        For I = 1 To tNumLines
+            Dim tRotLine As sLine2D = tLines(I)
+            tRotLine.Rotate(-Int(CLine.AngleDeg()))
+            tRotLine.Move(inLine.Pt1.X, inLine.Pt1.Y)
+            tLines(I) = tRotLine
+        Next
         For I = 1 To tNumLines - 2
             inGRF.WriteLine2D(tLines(I))
         Next
-        If inType = SectionMarkTypes.CircTriLine Then
-            tS = CSng(tLines(tNumLines - 1).Pt1.X - tR)
-            tT = CSng(tLines(tNumLines - 1).Pt1.Y - tR)
+        If inType = SectionMarkTypes.CircTriLine OrElse inType = SectionMarkTypes.CircTriangle Then
+            tS = CSng(tLines(tNumLines - 1).Pt1.X)
+            tT = CSng(tLines(tNumLines - 1).Pt1.Y)
             Dim tPoint2 As New sPoint2D(tS, tT)
             inGRF.WriteCircle2D(tPoint2, tR, DrawProps)
         End If
         tS = CSng(tLines(tNumLines).Pt1.X)
-        tT = CSng(-tLines(tNumLines).Pt1.Y - tTextWidth)
+        tT = CSng(tLines(tNumLines).Pt1.Y)
         Dim tPoint3 As New sPoint2D(tS, tT)
         Dim tTB As New sTextBox(Caption, tPoint3, tAngleDeg)
         inGRF.WriteTextBox2D(tTB)
