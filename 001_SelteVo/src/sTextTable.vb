@@ -252,6 +252,7 @@ Public Structure sTextTable
                                Optional ByVal Transparency As Integer = 0)
         With BorderFmt
             .Filled = Filled
+            .FillColor1 = FillColor
             .LineColor = LineColor
             .LineWidth = LineWidth
             .Outlined = Outlined
@@ -370,8 +371,8 @@ Public Structure sTextTable
         Dim iCol As Integer
 
 
-        ' lastrow ends as the last row holding any text, and one more row is kept below it. With
-        ' no text at all, only row 1 is kept.
+        ' lastrow ends as the last row holding any text, and one more row is kept below it when
+        ' the table has one. With no text at all, only row 1 is kept.
         For iRow = 1 To nrow
             For iCol = 1 To ncol
                 If Not Text(iRow, iCol).Text = "" Then
@@ -379,7 +380,7 @@ Public Structure sTextTable
                 End If
             Next
         Next
-        lastrow += 1
+        lastrow = Math.Min(lastrow + 1, nrow)
 
         ReDim Preserve Rows(lastrow)
         ReDim larry(lastrow, ncol)
@@ -441,9 +442,9 @@ Public Structure sTextTable
                 End If
             Next
         Next
-        ' One extra row and one extra column are kept past the last text.
-        lastcol += 1
-        lastrow += 1
+        ' One extra row and one extra column are kept past the last text where the table has them.
+        lastcol = Math.Min(lastcol + 1, ncol)
+        lastrow = Math.Min(lastrow + 1, nrow)
 
         ReDim Preserve Cols(lastcol)
         ReDim Preserve Rows(lastrow)
@@ -772,7 +773,7 @@ Public Structure sTextTable
                     newtbl.Rows(newRow) = Rows(row)
                 Next row
 
-                iFirst = iLast
+                iFirst = iLast + 1
                 For ic = 1 To Me.NCols
                     newtbl.Cols(ic) = Cols(ic)
                 Next
@@ -878,11 +879,12 @@ Public Structure sTextTable
                     For ic = 1 To Me.CellViews.Count
                         Dim cv As sCellView2D
                         ' Only views lying wholly inside the window and starting after its first
-                        ' row are copied. They are renumbered so that iFirst becomes 1.
+                        ' row are copied. They are renumbered so that iFirst becomes 1, or 2 when
+                        ' row 1 has been put in front.
                         If Me.CellViews(ic).Row1 > iFirst And Me.CellViews(ic).Row2 <= iLast Then
                             cv = Me.CellViews(ic)
-                            cv.Row1 = cv.Row1 - iFirst + 1
-                            cv.Row2 = cv.Row2 - iFirst + 1
+                            cv.Row1 = cv.Row1 - iFirst + If(idx > 1, 2, 1)
+                            cv.Row2 = cv.Row2 - iFirst + If(idx > 1, 2, 1)
                             newtbl.CellViews.Add(cv)
                         End If
                     Next
@@ -1006,7 +1008,7 @@ Public Structure sTextTable
             ' NoLine on a column suppresses the line on its right side.
             If Not Cols(icol - 1).NoLine Then
                 x1 = myColX(icol)
-                inViewer.DrawLine(inPaper, HGridFmt, x1, y1, x1, y2)
+                inViewer.DrawLine(inPaper, VGridFmt, x1, y1, x1, y2)
             End If
         Next
 
@@ -1205,6 +1207,7 @@ ErrorHandler:
         Dim tx As Double = Math.Abs(rf.Width / mySize.Width)
         Dim ty As Double = Math.Abs(rf.Height / mySize.Height)
         lfont.Dispose()
+        fmt.Dispose()
 
         mybrush.Dispose()
         Return Math.Min(tx, ty)
@@ -1288,6 +1291,7 @@ ErrorHandler:
         'clean up brushes
         mybrush.Dispose()
         lfont.Dispose()
+        fmt.Dispose()
     End Function
 
     ''' <summary>
@@ -1801,7 +1805,7 @@ ErrorHandler:
             If Not Cols(icol - 1).NoLine Then
                 x1 = myColX(icol)
                 L = New sLine2D(x1, y1, x1, y2)
-                L.DrawProps = HGridFmt
+                L.DrawProps = VGridFmt
                 inGRF.WriteLine2D(L)
             End If
 
