@@ -60,10 +60,11 @@ Public Structure sTransforms2D 'part member instance
         End While
         Dx = tmp2D.X
         Dy = tmp2D.Y
+        ZOffset = tmp2D.Z
         Sx = tmpS.X
         Sy = tmpS.Y
-        ' Rz is taken from the Z component of the Rotation point.
-        Rz = tmpR.Z
+        ' Rz is taken from the first value of the Rotation point.
+        Rz = tmpR.X
         Nx = tmpN.X
         Ny = tmpN.Y
         ' Nz is always 1 after reading, whatever the file holds.
