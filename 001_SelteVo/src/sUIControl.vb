@@ -61,9 +61,9 @@ Public Structure sUIControl
                 .ForeColor = Color.FromKnownColor(KnownColor.ControlText)
                 .DropDownStyle = ComboBoxStyle.DropDownList
 
-                ' GetUpperBound(0) > 0 needs at least two entries. A one-item list leaves the
+                ' GetUpperBound(0) >= 0 needs at least one entry. An empty list leaves the
                 ' combo empty with nothing selected.
-                If Not inList Is Nothing AndAlso inList.GetUpperBound(0) > 0 Then
+                If Not inList Is Nothing AndAlso inList.GetUpperBound(0) >= 0 Then
                     .Items.AddRange(inList)
 
                     Try
@@ -127,7 +127,7 @@ Public Structure sUIControl
 
                 ' Unlike AddComboGroupControls, this combo keeps the default editable style.
                 ' inText goes in through SelectedText rather than by matching an item.
-                If Not inList Is Nothing AndAlso inList.GetUpperBound(0) > 0 Then
+                If Not inList Is Nothing AndAlso inList.GetUpperBound(0) >= 0 Then
                     .Items.AddRange(inList)
 
                     Try
