@@ -172,13 +172,15 @@ Public Structure sView2D
             If Entities(i) IsNot Nothing Then
                 Dim C = Entities(i).Count
                 For ii = 1 To C
-                    Entities(i).Item(ii).IsAlive = False
+                    Dim Prop = Entities(i).Item(ii)
+                    Prop.IsAlive = False
                     For J = 1 To R
-                        If Entities(i).Item(ii).DisplayTag = inLayers(J) Then
-                            Entities(i).Item(ii).IsAlive = True
+                        If Prop.DisplayTag = inLayers(J) Then
+                            Prop.IsAlive = True
                             Exit For
                         End If
                     Next
+                    Entities(i).SetItem(ii, Prop)
                 Next
             End If
         Next
@@ -193,13 +195,15 @@ Public Structure sView2D
             If Entities(i) IsNot Nothing Then
                 Dim C = Entities(i).Count
                 For ii = 1 To C
-                    Entities(i).Item(ii).IsAlive = False
+                    Dim Prop = Entities(i).Item(ii)
+                    Prop.IsAlive = False
                     For J = 1 To R
-                        If Entities(i).Item(ii).EntityType = inTypes(J) Then
-                            Entities(i).Item(ii).IsAlive = True
+                        If Prop.EntityType = inTypes(J) Then
+                            Prop.IsAlive = True
                             Exit For
                         End If
                     Next
+                    Entities(i).SetItem(ii, Prop)
                 Next
             End If
         Next
@@ -272,7 +276,9 @@ Public Structure sView2D
                 Dim C = Entities(i).Count
                 For ii = 1 To C
                     If Entities(i).Item(ii).DisplayTag = inDispTag Then
-                        Entities(i).Item(ii).IsAlive = inVal
+                        Dim Prop = Entities(i).Item(ii)
+                        Prop.IsAlive = inVal
+                        Entities(i).SetItem(ii, Prop)
                     End If
                 Next
             End If
@@ -809,6 +815,7 @@ Public Structure sView2D
                         If cApp.WorkUnits.FormatDrawingScale(Me.ScaleX) <> "" Then
                             ThisCaption = cApp.WorkUnits.FormatDrawingScale(Me.ScaleX)
                             If TxtProp2.AllCaps Then ThisCaption = ThisCaption.ToUpper
+                            TxtF.Dispose()
                             TxtF = TxtProp2.GetFont
                             TxtSz = inPaper.MeasureString(ThisCaption, TxtF)
                             Y1 += TxtSz.Height * 1.25
