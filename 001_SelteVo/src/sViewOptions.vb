@@ -74,7 +74,7 @@ Public Structure sViewOptions
             Duplicate.Items(i) = Items(i)
         Next
         Duplicate.Layers = Layers.Duplicate
-        Duplicate.LayerColors = LayerColors.Clone
+        If LayerColors IsNot Nothing Then Duplicate.LayerColors = LayerColors.Clone
 
     End Function
 
@@ -94,7 +94,7 @@ Public Structure sViewOptions
             End If
         End Get
         Set(ByVal Value As sViewOption)
-            If Index > 0 And Index <= Count() Then
+            If Index >= 0 And Index <= Count() Then
                 Items(Index) = Value
             ElseIf Index >= 0 Then
                 ReDim Preserve Items(Index)
