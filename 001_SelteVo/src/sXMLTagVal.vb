@@ -13,5 +13,6 @@ Public Structure sXMLTagVal
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
         inFile.WriteValueLine(Tag, Value, inTabs)
+        Return True
     End Function
 End Structure
