@@ -143,7 +143,7 @@ Public Class cUndoAboutToModify : Inherits cUndo
     ElseIf m_AboutToModifyType = eAboutToModifyType.ObjectFromProperty Then
       Return System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(m_Original)
     Else
-      Return System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(m_PropertyValue)
+      Return System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(m_Original)
     End If
   End Function
 
