@@ -229,12 +229,13 @@ Public Class Calculator
             For counter = 1 To 2
                 i = 1
                 Do While True
-                    ' An M1 or M2 not followed by "(" gets "()" inserted after it, so a bare
+                    ' An M1 or M2 not followed by "(" or a letter, nor preceded by a letter, gets
+                    ' "()" inserted after it, so a bare
                     ' memory name is solved as an empty set: "(M1+2)" becomes "(M1()+2)".
                     ' CompareMethod.Text makes the match case-insensitive.
                     M1M2Start = InStr(i, Formula, "M" & CStr(counter), CompareMethod.Text)
                     If M1M2Start > 0 Then
-                        If Mid(Formula, M1M2Start + 2, 1) <> "(" Then
+                        If Mid(Formula, M1M2Start + 2, 1) <> "(" And Not (Mid(Formula, M1M2Start + 2, 1) Like "[A-Za-z]") And Not (Mid(Formula, M1M2Start - 1, 1) Like "[A-Za-z]") Then
                             StrToReplace = Microsoft.VisualBasic.Left(Formula, M1M2Start + 1)
                             StrToReplace = StrToReplace & "()"
                             StrToReplace = StrToReplace & Microsoft.VisualBasic.Right(Formula, Microsoft.VisualBasic.Len(Formula) - M1M2Start - 1)
@@ -265,9 +266,6 @@ Public Class Calculator
                 ErrMsg = "Parenthesis"
                 Exit Function
             End If
-
-            ' There is one set per "(", numbered in the order the "(" items appear.
-            m_NumberParenthesisSets = NumberOpenParenthesis
 
             ParseFormula(Formula, m_Items, m_NumberItems)
 
@@ -484,6 +482,9 @@ Public Class Calculator
                         End If
                 End Select
             Next ItemNumber
+
+            ' There is one set per "(", numbered in the order the "(" items appear.
+            m_NumberParenthesisSets = NumberOpenParenthesis
 
             ' Sets from an earlier formula are discarded. Each set's inside array is allocated,
             ' which S_ParenthesisSet.Clone needs.
@@ -1684,7 +1685,7 @@ Public Class Calculator
                                 Exit Function
                             Else
                                 If Items2(NewItem + 1) = "-" Then Items2(NewItem + 2) = CStr(-(CDblX(Items2(NewItem + 2))))
-                                CleanedItems(NumberItemsCleaned) = CStr((System.Math.Pow(CDblX(Items2(NewItem - 1)), CDblX(Items2(NewItem + 2)))))
+                                CleanedItems(NumberItemsCleaned) = CStr((System.Math.Pow(CDblX(CleanedItems(NumberItemsCleaned)), CDblX(Items2(NewItem + 2)))))
                                 NewItem = NewItem + 2
                             End If
                         Else
@@ -1705,7 +1706,7 @@ Public Class Calculator
                     Else
                         ' Math.Pow gives 2^3 = 8. A negative base with a fractional exponent gives
                         ' NaN.
-                        CleanedItems(NumberItemsCleaned) = CStr((System.Math.Pow(CDbl(Items2(NewItem - 1)), CDbl(Items2(NewItem + 1)))))
+                        CleanedItems(NumberItemsCleaned) = CStr((System.Math.Pow(CDbl(CleanedItems(NumberItemsCleaned)), CDbl(Items2(NewItem + 1)))))
                         NewItem = NewItem + 1
                     End If
                 Else
