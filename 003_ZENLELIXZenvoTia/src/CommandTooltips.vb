@@ -198,7 +198,7 @@ Public Class TitlebarToolTip
                     F1MessageSize = New Size(New Point(CInt(tsizef.Width), CInt(tsizef.Height)))
                 End If
                 'find a width the accomodates Title,tooltip and F1 content
-                maxWidth = Math.Max(maxWidth, F1MessageSize.Width)
+                maxWidth = Math.Max(maxWidth, F1MessageSize.Width + 16)
                 hh = hh + F1MessageSize.Height
             End If
 
@@ -210,6 +210,7 @@ Public Class TitlebarToolTip
             ContentSize = New Size(New Point(maxWidth, hh))
 
             Size = ContentSize
+            bf.Dispose()
         End Using
         ' Add padding around the measured content. A 180 x 45 content block gives a 195 x 55
         ' popup, which leaves room for the 5 pixel margins used when painting.
@@ -310,7 +311,7 @@ Public Class TitlebarToolTip
         If img IsNot Nothing Then
             ' The image row sits under the title and text rows. Its width is capped at the
             ' image's own width so the picture is not stretched sideways.
-            imageBounds = Rectangle.FromLTRB(e.Bounds.Left + 5, e.Bounds.Top + 5 + ToolTipTextHeight + ToolTipTitleTextHeight, e.Bounds.Right - 5, e.Bounds.Top + ToolTipTextHeight + ToolTipTitleTextHeight + imgHeight)
+            imageBounds = Rectangle.FromLTRB(e.Bounds.Left + 5, e.Bounds.Top + 5 + ToolTipTextHeight + ToolTipTitleTextHeight, e.Bounds.Right - 5, e.Bounds.Top + 5 + ToolTipTextHeight + ToolTipTitleTextHeight + imgHeight)
             If imageBounds.Width > img.Width Then
                 imageBounds.Width = img.Width
             End If
@@ -394,6 +395,8 @@ Public Class TitlebarToolTip
             ' the constructor.
             e.Graphics.DrawString(Tooltip, f, textBrush, textBounds, textFormat)
         End Using
+        bf.Dispose()
+        textFormat.Dispose()
     End Sub
 
 
