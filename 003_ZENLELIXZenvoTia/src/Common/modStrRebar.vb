@@ -353,6 +353,7 @@ Module modStrRebar
             ' The counter above only counted side triangles. The caps were written to fixed slots,
             ' so this adds them.
             NumberTriangles = NumberTriangles + 24
+            CreateTrianguleMesh = True
 
         End Function
 
@@ -419,7 +420,7 @@ Module modStrRebar
             Dim RefVec As Vector3
             ' When the segment lies in a coordinate plane, that plane's normal is the reference.
             ' Otherwise the bend normal is used, and if that is zero, global Z is used.
-            If x1 = x2 And Not (y1 = y2) And z1 < z2 Then
+            If x1 = x2 And Not (y1 = y2) And Not (z1 = z2) Then
                 RefVec = New Vector3(CSng(1), CSng(0), CSng(0))
             ElseIf y1 = y2 And Not (x1 = x2) And Not (z1 = z2) Then
                 RefVec = New Vector3(CSng(0), CSng(1), CSng(0))
