@@ -343,16 +343,17 @@ Public Class ColorShaderW
     End Function
 
     ''' <summary>
-    ''' Releases only these four, without Nothing checks; the geometry shaders are released only by
-    ''' Shuddown.
+    ''' Releases every resource that is not Nothing, geometry shaders included.
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         'dispose all objects in the class that are not direct copies
         'objects that are copies should be set to nothing
-        Me.m_VertexShader.Dispose()
-        Me.m_PixelShader.Dispose()
-        Me.m_Layout.Dispose()
-        Me.m_ConstantMatrixBuffer.Dispose()
+        If Me.m_VertexShader IsNot Nothing Then Me.m_VertexShader.Dispose()
+        If Me.m_PixelShader IsNot Nothing Then Me.m_PixelShader.Dispose()
+        If Me.m_Layout IsNot Nothing Then Me.m_Layout.Dispose()
+        If Me.m_ConstantMatrixBuffer IsNot Nothing Then Me.m_ConstantMatrixBuffer.Dispose()
+        If Me.m_GeometryShaderWide IsNot Nothing Then Me.m_GeometryShaderWide.Dispose()
+        If Me.m_GeometryShaderDashed IsNot Nothing Then Me.m_GeometryShaderDashed.Dispose()
     End Sub
 End Class
 End Namespace
