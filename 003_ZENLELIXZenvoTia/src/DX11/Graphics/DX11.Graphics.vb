@@ -381,6 +381,7 @@ Namespace DX11.Graphics
                 exportClr = TempColor.ToArgb
             ElseIf clr < 0 Then
                 exportClr = clr
+                TempColor = Global.System.Drawing.Color.FromArgb(clr)
             Else
                 TempColor = ConvertIntegerToColor(clr, Tfactor)
                 exportClr = TempColor.ToArgb
@@ -420,7 +421,7 @@ Namespace DX11.Graphics
                 InColor = Math.Abs(InColor)
                 ' Any part above the low 24 bits becomes the alpha and is written back through
                 ' Tfactor. The default alpha is 255.
-                If InColor > 256 * 256 * 256 Then
+                If InColor >= 256 * 256 * 256 Then
                     Dim TTE As Integer
                     TTE = Int(InColor / 256 / 256 / 256)
                     Dim Tstore As Double = InColor - (TTE * 256 * 256 * 256)
@@ -431,8 +432,7 @@ Namespace DX11.Graphics
                 Dim prevResults As Double = InColor - rBlue * 256 * 256
                 rGreen = Int(prevResults / 256)
                 rRed = prevResults - (rGreen * 256)
-                ' FromArgb throws if a part leaves 0..255. For example, exactly 16777216 gives
-                ' blue 256, and the catch then returns an empty colour.
+                ' FromArgb throws if a part leaves 0..255, and the catch then returns an empty colour.
                 ConvertIntegerToColor = Global.System.Drawing.Color.FromArgb(Tfactor, rRed, rGreen, rBlue)
 
             Catch ex As Exception
@@ -451,7 +451,7 @@ Namespace DX11.Graphics
 
             Try
                 InColor = Math.Abs(InColor)
-                If InColor > 256 * 256 * 256 Then
+                If InColor >= 256 * 256 * 256 Then
                     Dim TTE As Integer
                     TTE = Int(InColor / 256 / 256 / 256)
                     Dim Tstore As Double = InColor - (TTE * 256 * 256 * 256)
@@ -519,6 +519,7 @@ Namespace DX11.Graphics
             Next
             ' Sync flush waits until the queued drawing has been carried out.
             Grap.Flush(Global.System.Drawing.Drawing2D.FlushIntention.Sync)
+            mPen.Dispose()
         End Function
         Public Function DrawOneLine(ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single, ByVal clr As Integer, ByVal width As Single, ByVal isDashed As Boolean) As Boolean
 
@@ -529,6 +530,7 @@ Namespace DX11.Graphics
             End If
             ' No flush happens here, so callers follow with FlushGraphics.
             Grap.DrawLine(mPen, x1, y1, x2, y2)
+            mPen.Dispose()
             Return True
         End Function
         Public Function FlushGraphics() As Boolean
@@ -607,6 +609,10 @@ Namespace DX11.Graphics
                 ' in place for the next label.
                 Grap.Transform = P
                 Grap.ResetTransform()
+                font.Dispose()
+                b.Dispose()
+                StringFormat.Dispose()
+                P.Dispose()
 
             Next
             FlushGraphics()
@@ -652,6 +658,10 @@ Namespace DX11.Graphics
                 Grap.TranslateTransform(-x, -y)
                 Grap.Transform = P
                 Grap.ResetTransform()
+                font.Dispose()
+                b.Dispose()
+                StringFormat.Dispose()
+                P.Dispose()
 
             Next
             FlushGraphics()
