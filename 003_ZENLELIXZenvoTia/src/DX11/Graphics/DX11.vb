@@ -325,7 +325,7 @@ Public Class DX11
             inmodes = monitor.GetDisplayModeList(fformat, DisplayModeEnumerationFlags.Interlaced)
             Return True
         Catch ex As Exception
-            Return True
+            Return False
         End Try
     End Function
 
@@ -631,7 +631,7 @@ Public Class DX11
     End Sub
 
     ''' <summary>
-    ''' Disposes every field with no Nothing check, so all ten resources must exist. Shutdown leaves
+    ''' Disposes every field with no Nothing check, so all eleven resources must exist. Shutdown leaves
     ''' them Nothing, so this method is meant as an alternative to Shutdown, not a call after it.
     ''' </summary>
     Public Sub Dispose() Implements Global.System.IDisposable.Dispose
@@ -641,6 +641,7 @@ Public Class DX11
         Me.m_RenderTargetView.Dispose()
         Me.m_DepthStencilBuffer.Dispose()
         Me.m_DepthStencilState.Dispose()
+        Me.m_DepthStencilView.Dispose()
         Me.m_RasterState.Dispose()
         Me.m_depthDisabledStencilState.Dispose()
         Me.m_alphaEnableBlendingState.Dispose()
