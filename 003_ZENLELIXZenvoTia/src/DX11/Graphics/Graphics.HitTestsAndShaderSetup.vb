@@ -66,7 +66,7 @@ Namespace DX11.Graphics
                                                        ByRef Distance() As Double) As Boolean
             ' The triangles below are moved into screen space by TransformRealToScreen, so this
             ' ray and the vertices are in the same coordinate space as the mouse position.
-            Dim Ray As SharpDX.Ray = New SharpDX.Ray(New Vector3(x, y, -100), New Vector3(x, y, 100))
+            Dim Ray As SharpDX.Ray = New SharpDX.Ray(New Vector3(x, y, -100), New Vector3(0, 0, 1))
 
             Dim NumberOfHits As Integer = 0
 
@@ -132,6 +132,7 @@ Namespace DX11.Graphics
                         ReDim Preserve GuidList(NumberOfHits)
                         ReDim Preserve Distance(NumberOfHits)
                         GuidList(NumberOfHits) = ShaddedNormalAreasNames(TotalNumberOfBreps)
+                        Distance(NumberOfHits) = Vector3.Distance(Ray.Position, intersectionPoint)
                         ' The first triangle that hits ends the search for this area. The
                         ' remaining triangles are not tested.
                         Exit For
@@ -145,6 +146,10 @@ Namespace DX11.Graphics
                             ReDim Preserve GuidList(NumberOfHits)
                             ReDim Preserve Distance(NumberOfHits)
                             GuidList(NumberOfHits) = ShaddedNormalAreasNames(TotalNumberOfBreps)
+                            Dim TrianglePlane As New SharpDX.Plane(v01, v02, v03)
+                            Dim PlaneDistance As Single = 0
+                            Ray.Intersects(TrianglePlane, PlaneDistance)
+                            Distance(NumberOfHits) = PlaneDistance
                             Exit For
                         End If
                     End If
@@ -500,7 +505,7 @@ NextBRep:
 
             If result = False Then
                 MessageBox.Show("Could not initialize the depth shader object.")
-
+                Return (False)
             End If
 
             Return (True)
@@ -516,6 +521,7 @@ NextBRep:
 
             If result = False Then
                 MessageBox.Show("Could not initialize the shadow shader object.")
+                Return (False)
             End If
 
             Return (True)
@@ -689,7 +695,7 @@ NextBRep:
 
                 If result = False Then
                     MsgBox("Could not initialize the texture shader object.")
-
+                    Return (False)
                 End If
 
                 If RenderTexture Is Nothing Then
@@ -708,7 +714,7 @@ NextBRep:
 
                 If result = False Then
                     MsgBox("Could not initialize the Render texture shader object.")
-
+                    Return (False)
                 End If
                 If FloorModel Is Nothing Then
                     FloorModel = New Model()
