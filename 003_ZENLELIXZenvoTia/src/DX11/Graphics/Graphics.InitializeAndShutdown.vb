@@ -18,6 +18,12 @@ Partial Public Class Graphics
     ''' </summary>
     Public Function Initialize(configuration As SystemConfiguration, windowHandle As IntPtr, ByRef inString() As String) As Boolean
         Try
+            If (D3D IsNot Nothing) Then
+                D3D.Shutdown()
+                ' The font batch was built on the old device; it is rebuilt on first use.
+                If FontBatch IsNot Nothing Then FontBatch.Dispose()
+                FontBatch = Nothing
+            End If
             D3D = New DX11(Me)
             If Not D3D.Initialize(configuration, windowHandle, inString) Then
                 Return False
@@ -226,6 +232,12 @@ Partial Public Class Graphics
     ''' </summary>
     Public Function Initialize(configuration As SystemConfiguration, windowHandle As IntPtr, ByRef inString() As String, DoMultiSampling As Boolean) As Boolean
         Try
+            If (D3D IsNot Nothing) Then
+                D3D.Shutdown()
+                ' The font batch was built on the old device; it is rebuilt on first use.
+                If FontBatch IsNot Nothing Then FontBatch.Dispose()
+                FontBatch = Nothing
+            End If
             D3D = New DX11(Me)
             If Not D3D.Initialize(configuration, windowHandle, inString, DoMultiSampling) Then
                 Return False
