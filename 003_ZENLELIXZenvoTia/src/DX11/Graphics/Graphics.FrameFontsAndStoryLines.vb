@@ -409,6 +409,11 @@ Namespace DX11.Graphics
                     End If
                 ElseIf ScrX2 < ScrX1 AndAlso ScrY2 - ScrY1 > 0 Then
                     outAngle = outAngle + Math.PI
+                    If InHAlign = 1 Then
+                        HShift = CSng(Factor * inAsize * TextSize.X)
+                    ElseIf InHAlign = -1 Then
+                        HShift = -CSng(Factor * inAsize * TextSize.X)
+                    End If
                 ElseIf ScrX2 < ScrX1 AndAlso ScrY2 - ScrY1 < 0 Then
                     outAngle = outAngle + Math.PI
                     If InHAlign = 1 Then
