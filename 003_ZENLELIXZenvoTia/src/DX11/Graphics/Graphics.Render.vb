@@ -179,10 +179,9 @@ Namespace DX11.Graphics
                     startModelIndex = StoryLine(j)
                 End If
                 If j = NumberStorys Then
-                    ' The last story ends at the upper bound of the index array, not at the list
-                    ' length. The cap below and the Count check in the loop keep the index inside
-                    ' m_Lines.
-                    endModelIndex = UBound(StoryLine)
+                    ' The last story ends at the last line. The cap below and the Count check in
+                    ' the loop keep the index inside m_Lines.
+                    endModelIndex = m_Lines.Count - 1
                 Else
                     endModelIndex = StoryLine(j + 1) - 1
                 End If
@@ -215,7 +214,7 @@ Namespace DX11.Graphics
                     startModelIndex = StoryUnShaddedFrameArea(j)
                 End If
                 If j = NumberStorys Then
-                    endModelIndex = UBound(StoryUnShaddedFrameArea)
+                    endModelIndex = m_UnShaddedFrameNormalAreas.Count - 1
                 Else
                     endModelIndex = StoryUnShaddedFrameArea(j + 1) - 1
                 End If
@@ -246,7 +245,7 @@ Namespace DX11.Graphics
                     startModelIndex = StoryFrameLine(j)
                 End If
                 If j = NumberStorys Then
-                    endModelIndex = UBound(StoryFrameLine)
+                    endModelIndex = m_FrameLines.Count - 1
                 Else
                     endModelIndex = StoryFrameLine(j + 1) - 1
                 End If
@@ -261,7 +260,7 @@ Namespace DX11.Graphics
                         Dim Line = m_FrameLines(i2)
 
                         'render points
-                        Line.Render(D3D.DeviceContext)
+                        If Not Line Is Nothing Then Line.Render(D3D.DeviceContext)
 
                         'render line using the line shader
                         If Not Line Is Nothing Then
@@ -282,7 +281,7 @@ Namespace DX11.Graphics
                         Dim Line = m_FrameLines(i2)
 
                         'render points
-                        Line.Render(D3D.DeviceContext)
+                        If Not Line Is Nothing Then Line.Render(D3D.DeviceContext)
 
                         'render line using the line shader
                         If Not Line Is Nothing Then
