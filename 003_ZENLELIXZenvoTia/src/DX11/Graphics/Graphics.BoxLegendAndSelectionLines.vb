@@ -547,6 +547,7 @@ Namespace DX11.Graphics
                 Next i
                 ' Sync waits until GDI+ has finished the queued drawing before returning.
                 Grap.Flush(FlushIntention.Sync)
+                myPen.Dispose()
 
             End If
 
