@@ -462,8 +462,8 @@ Public Class System
                 If Mods = 0 Then
                     ' Only a plain middle press saves the mode, and FormMouseUp restores it on the
                     ' middle release. Shift+middle switches to DynamicRotation without saving. Its
-                    ' release restores whatever the last plain middle press saved, or Nothing if
-                    ' there was none.
+                    ' release restores whatever the last plain middle press saved, if there was
+                    ' one.
                     m_PreviousMouseMode = m_CurrentMouseMode
                     m_CurrentMouseMode = "Pan"
                 ElseIf Mods = 1 Then
@@ -654,8 +654,8 @@ Public Class System
             PictureY = MainForm.Height
         End If
 
-        DX = CSng(Me.Graphics.D3D.DX * PictureX)
-        DY = CSng(Me.Graphics.D3D.DY * PictureY)
+        DX = CSng(Me.Graphics.D3D.DX)
+        DY = CSng(Me.Graphics.D3D.DY)
 
         If m_OrthoView = 0 AndAlso m_Perspective Then
             l = CSng((-PictureX / 2 * zoomfact - DX * zoomfact * PictureX) / PictureX)
@@ -678,10 +678,11 @@ Public Class System
         End If
         ' The returned bounds are half the control size times zoom, plus the pan term, around the
         ' camera focus. Example: 800 wide, zoom 1, no pan and focus X 10 give l -390 and r 410.
-        l = (-PictureX / 2 * zoomfact - DX * PictureX) + Me.Graphics.Camera.FocusX
-        r = (PictureX / 2 * zoomfact + DX * PictureX) + Me.Graphics.Camera.FocusX
-        t = (PictureY / 2 * zoomfact + DY * PictureY) + Me.Graphics.Camera.FocusY
-        b = (-PictureY / 2 * zoomfact - DY * PictureY) + Me.Graphics.Camera.FocusY
+        l = (-PictureX / 2 * zoomfact - DX * PictureX * zoomfact) + Me.Graphics.Camera.FocusX
+        r = (PictureX / 2 * zoomfact - DX * PictureX * zoomfact) + Me.Graphics.Camera.FocusX
+        t = (PictureY / 2 * zoomfact + DY * PictureY * zoomfact) + Me.Graphics.Camera.FocusY
+        b = (-PictureY / 2 * zoomfact + DY * PictureY * zoomfact) + Me.Graphics.Camera.FocusY
+        Return True
     End Function
     ''' <summary>
     ''' Pans by moving the off-centre projection window; the camera itself does not move. The
@@ -863,7 +864,7 @@ Public Class System
         ' Fires when the mouse is released inside the picture box
         m_MouseDown = False
         If m_FixedMouseMode = False Then
-            If e.Button = MouseButtons.Middle Then
+            If e.Button = MouseButtons.Middle AndAlso m_PreviousMouseMode IsNot Nothing Then
                 m_CurrentMouseMode = m_PreviousMouseMode
             End If
         End If
@@ -992,12 +993,12 @@ Public Class System
 
             W = CSng(z / 2 * zoomfact + Dy * rTarget2.Height * zoomfact) / rTarget2.Height
             wmax = CSng(-z / 2 * zoomfact + Dy * rTarget2.Height * zoomfact) / rTarget2.Height
+            ' After the fitting step z / DeltaX equals height / width, so this brings the vertical
+            ' bounds to the control aspect.
+            W = W * z / DeltaX
+            wmax = wmax * z / DeltaX
 
         End If
-        ' After the fitting step z / DeltaX equals height / width, so this brings the vertical
-        ' bounds to the control aspect.
-        W = W * z / DeltaX
-        wmax = wmax * z / DeltaX
 
         Dim projectionmatrix As Matrix
         If m_OrthoView = 0 AndAlso m_Perspective Then
@@ -1244,9 +1245,9 @@ Public Class System
                 Dim distancefromcamera As Double = (Me.Graphics.Camera.GetPosition - Me.Graphics.Camera.GetFocus).Length
 
                 ''step2--- find out which one needs a perspective projection
-                If Math.Abs((xmax - xmin) / w) > Math.Abs((ymax - ymin) / W1) Then
+                If Math.Abs((xmax - xmin) / w) < Math.Abs((ymax - ymin) / W1) Then
 
-                    ' This branch runs when X needs more model units per pixel than Y, so the Y
+                    ' This branch runs when Y needs more model units per pixel than X, so the Y
                     ' extent is fitted exactly. Extents at the focus distance are scaled onto the
                     ' near plane by ScreenNear / distance. Example: ymin -10, ymax 10, distance
                     ' 100 and ScreenNear 1 give hBottom -0.1 and wTop 0.1.
@@ -1340,7 +1341,7 @@ Public Class System
             Dim OrthoMatrix As Matrix = OrthoOffCenterRH(OrthoLeft, OrthoRight, OrthoBottom, OrthoTop, Configuration.ScreenNear, Configuration.ScreenDepth)
             ' In ortho the zoom factor is model units per pixel: 40 units over 800 pixels gives
             ' 0.05.
-            m_ZoomFactor = CSng((xmax - xmin) / rTarget2.Width)
+            m_ZoomFactor = CSng((RightBound - LeftBound) / rTarget2.Width)
             Me.Graphics.D3D.DX = 0
             Me.Graphics.D3D.DY = 0
             Call Me.Graphics.D3D.SetProjectMatrix(OrthoMatrix)
@@ -2417,9 +2418,11 @@ Here4:
                     m_TextureForm.sys = Me
                     m_TextureForm.Show()
                 Else
-                    ' When a form already exists, T only closes it and keeps the reference, so
-                    ' later T presses do not create a new one.
+                    ' When a form already exists, T closes it and clears the reference, so
+                    ' the next T press creates a new one.
                     m_TextureForm.Close()
+                    m_TextureForm.Dispose()
+                    m_TextureForm = Nothing
                 End If
 
         End Select
@@ -2488,16 +2491,15 @@ Here4:
 
             RenderFrame()
 
-            ' Bounds is in parent coordinates, while RectangleToScreen maps from the control's own
-            ' client area, so this origin includes the control's Location. A further 20 px is
-            ' added on both axes.
-            Dim PRSConsol1Rectangle = MainPicture.RectangleToScreen(MainPicture.Bounds)
+            ' ClientRectangle is in the control's own client coordinates, so RectangleToScreen
+            ' gives the screen origin of the drawing area.
+            Dim PRSConsol1Rectangle = MainPicture.RectangleToScreen(MainPicture.ClientRectangle)
             Dim X = 0
             Dim y = 0
 
             ' Gets the screen position of the window
-            X = MainPicture.RectangleToScreen(MainPicture.Bounds).X + 20
-            y = MainPicture.RectangleToScreen(MainPicture.Bounds).Y + 20
+            X = PRSConsol1Rectangle.X
+            y = PRSConsol1Rectangle.Y
 
             Dim bmp2 As Global.System.Drawing.Bitmap
             bmp2 = New Global.System.Drawing.Bitmap(MainPicture.Bounds.Width,
@@ -2508,6 +2510,7 @@ Here4:
             Dim grp1 As Global.System.Drawing.Graphics
             grp1 = Global.System.Drawing.Graphics.FromImage(bmp2)
             grp1.CopyFromScreen(X, y, 0, 0, MainPicture.Bounds.Size, Global.System.Drawing.CopyPixelOperation.SourceCopy)
+            grp1.Dispose()
 
             Return bmp2
         Else
@@ -2515,13 +2518,14 @@ Here4:
 
             RenderFrame()
 
-            Dim PRSConsol1Rectangle = MainForm.RectangleToScreen(MainForm.Bounds)
+            ' A form's Bounds are already in screen coordinates.
+            Dim PRSConsol1Rectangle = MainForm.Bounds
             Dim X = 0
             Dim y = 0
 
             ' Gets the screen position of the window
-            X = MainForm.RectangleToScreen(MainForm.Bounds).X + 20
-            y = MainForm.RectangleToScreen(MainForm.Bounds).Y + 20
+            X = PRSConsol1Rectangle.X
+            y = PRSConsol1Rectangle.Y
 
             Dim bmp2 As Global.System.Drawing.Bitmap
             bmp2 = New Global.System.Drawing.Bitmap(MainForm.Bounds.Width,
@@ -2532,6 +2536,7 @@ Here4:
             Dim grp1 As Global.System.Drawing.Graphics
             grp1 = Global.System.Drawing.Graphics.FromImage(bmp2)
             grp1.CopyFromScreen(X, y, 0, 0, MainForm.Bounds.Size, Global.System.Drawing.CopyPixelOperation.SourceCopy)
+            grp1.Dispose()
 
             Return bmp2
 
@@ -2547,13 +2552,13 @@ Here4:
         If UsingPictureBox Then
             RenderFrame()
 
-            Dim PRSConsol1Rectangle = MainPicture.RectangleToScreen(MainPicture.Bounds)
+            Dim PRSConsol1Rectangle = MainPicture.RectangleToScreen(MainPicture.ClientRectangle)
             Dim X = 0
             Dim y = 0
 
             ' Gets the screen position of the window
-            X = MainPicture.RectangleToScreen(MainPicture.Bounds).X + 20
-            y = MainPicture.RectangleToScreen(MainPicture.Bounds).Y + 20
+            X = PRSConsol1Rectangle.X
+            y = PRSConsol1Rectangle.Y
 
             Dim bmp2 As Global.System.Drawing.Bitmap
             bmp2 = New Global.System.Drawing.Bitmap(MainPicture.Bounds.Width,
@@ -2564,8 +2569,10 @@ Here4:
             Dim grp1 As Global.System.Drawing.Graphics
             grp1 = Global.System.Drawing.Graphics.FromImage(bmp2)
             grp1.CopyFromScreen(X, y, 0, 0, MainPicture.Bounds.Size, Global.System.Drawing.CopyPixelOperation.SourceCopy)
+            grp1.Dispose()
 
             bmp2.Save(outputFileName)
+            bmp2.Dispose()
         End If
 
     End Function
@@ -2591,9 +2598,10 @@ Here4:
         Try
             Using memoryStream = New Global.System.IO.MemoryStream(bytes)
 
-                Dim streamImage = Image.FromStream(memoryStream)
+                Using streamImage = Image.FromStream(memoryStream)
 
-                Return CType(streamImage, Bitmap)
+                    Return New Bitmap(streamImage)
+                End Using
             End Using
         Catch ex As Exception
 
