@@ -127,7 +127,7 @@ Public NotInheritable Class Utilities
 
     ''' <summary>
     ''' Adds one sheet to the first workbook of the given or newly created instance and does not
-    ''' show Excel; ShowExcelAndCleanup must be called afterwards. Any error is swallowed.
+    ''' show Excel; ShowExcelAndCleanup must be called afterwards. Any error is shown in a message box.
     ''' </summary>
     Public Shared Sub ExportDataTableToExcel(ByVal tableData As DataTable, Optional ByRef excelInstanceObject As Object = Nothing, Optional ByVal excelName As String = Nothing)
 
@@ -270,6 +270,7 @@ Public NotInheritable Class Utilities
             Next
 
         Catch ex As Exception
+            MessageBox.Show("The following error occurred while exporting to Microsoft Excel." & vbLf & ex.Message, "Error Exporting to Microsoft Excel", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             'Clean up memory
             rangeResult = Nothing
@@ -281,7 +282,7 @@ Public NotInheritable Class Utilities
 
     ''' <summary>
     ''' Exports visible grid columns in display order and then shows Excel through
-    ''' ShowExcelAndCleanup. Any error is swallowed.
+    ''' ShowExcelAndCleanup. Any error is shown in a message box.
     ''' </summary>
     Public Shared Sub ExportDataGridViewToExcel(ByVal dataGridView As DataGridView, ByVal name As String, Optional ByRef excelInstanceObject As Object = Nothing)
         Dim rangeResult As Object
@@ -417,6 +418,7 @@ Public NotInheritable Class Utilities
             ShowExcelAndCleanup(excelApp)
 
         Catch ex As Exception
+            MessageBox.Show("The following error occurred while exporting to Microsoft Excel." & vbLf & ex.Message, "Error Exporting to Microsoft Excel", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             'Clean up memory
             rangeResult = Nothing
@@ -444,7 +446,7 @@ Public NotInheritable Class Utilities
         newName = newName.Replace("*"c, " "c)
         newName = newName.Replace("["c, " "c)
         newName = newName.Replace("]"c, " "c)
-        newName = newName.Replace("_"c, " "c)
+        newName = newName.Replace("\"c, " "c)
         newName = newName.Replace("/"c, " "c)
 
         'Reviews all of the worksheets within the workbook to see if [name] is already being used within the workbook.
@@ -591,6 +593,7 @@ Public NotInheritable Class Utilities
 
         'Obtain connection
         Dim conn As New OleDbConnection(GetConnectionString(filename))
+        Try
         conn.Open()
 
         'Check to see if the table already exists
@@ -698,6 +701,7 @@ Public NotInheritable Class Utilities
                         End If
                     End If
                 Next
+                If Not firstTime Then Continue For
                 sqlInsertValues.Append(")")
 
                 sqlInsertHeader.Append(") ")
@@ -715,6 +719,9 @@ Public NotInheritable Class Utilities
         Catch ex As Exception
             ' The first failing row stops the loop; rows inserted before it stay in the table.
             MsgBox(String.Format("An error occurred while writing the table {0} to the Access database.", tableData.TableName))
+        Finally
+            conn.Close()
+        End Try
         Finally
             conn.Close()
         End Try
