@@ -58,10 +58,10 @@ Public Class cGeneralRTF
         Dim lineStr As String
         lineStr = "{\rtf1\ansi\deff0" & Chr(13) & Chr(10)
         lineStr = lineStr & rtfFontTable(totFonts, FontNames)
-        lineStr = lineStr & rtfColorTable(totColors, inColors)
         ' This brace closes the group left open by rtfFontTable. The {\rtf1 group stays open until
         ' rtfClose.
         lineStr = lineStr & "}"
+        lineStr = lineStr & rtfColorTable(totColors, inColors)
 
         cGeneralRTF.AddContect(lineStr, True)
 
@@ -93,8 +93,8 @@ Public Class cGeneralRTF
         inColors(6) = &H0 'black
         inColors(7) = &HFFFFFF 'white
 
-        FontNames(1) = "froman Times"
-        FontNames(2) = "fswiss Arial"
+        FontNames(1) = "\froman Times"
+        FontNames(2) = "\fswiss Arial"
         FontNames(3) = "\fmodern \fcharset0 Courier New"
         FontNames(4) = "\froman\fprq2\fcharset2 Symbol"
         FontNames(5) = "Courier New"
@@ -104,8 +104,8 @@ Public Class cGeneralRTF
 
         lineStr = "{\rtf1\ansi\deff0" & Chr(13) & Chr(10)
         lineStr = lineStr & cGeneralRTF.rtfFontTable(totFonts, FontNames)
-        lineStr = lineStr & cGeneralRTF.rtfColorTable(totColors, inColors)
         lineStr = lineStr & "}"
+        lineStr = lineStr & cGeneralRTF.rtfColorTable(totColors, inColors)
 
         cGeneralRTF.AddContect(lineStr, True)
 
@@ -216,7 +216,7 @@ Public Class cGeneralRTF
         ' \fs is in half-points, so Fontsize 24 gives 12 pt text. The text goes through AddContect
         ' with DBCS True, so non-Latin characters are escaped but a literal \r\n is not turned
         ' into \par.
-        StrText = StrText & "{\fs" & Trim(Str(Fontsize)) & inText & "}}"
+        StrText = StrText & "{\fs" & Trim(Str(Fontsize)) & " " & inText & "}}"
 
 
         StrText = StrText & "\par}"
@@ -264,7 +264,7 @@ Public Class cGeneralRTF
         StrText = "{\pard" & strPageBreak & Indent & "\q" & Justified & backColor
 
         StrText = StrText & "{\f" & Trim(Str(fontNO))
-        StrText = StrText & "{\fs" & Trim(Str(Fontsize)) & inText & "}}"
+        StrText = StrText & "{\fs" & Trim(Str(Fontsize)) & " " & inText & "}}"
 
 
         StrText = StrText & "\par}"
@@ -511,7 +511,7 @@ Public Class cGeneralRTF
 
 
                 End If
-                line1 = line1 & "\pard\intbl" & rowString & colorText & ConvertTextForChinese(TableText(r, c)) & "\cell" & Chr(13) & Chr(10)
+                line1 = line1 & "\pard\intbl " & rowString & colorText & ConvertTextForChinese(TableText(r, c)) & "\cell" & Chr(13) & Chr(10)
 
             Next c
 
@@ -735,12 +735,12 @@ Public Class cGeneralRTF
 
             'get binary data from image
 
-            rtfText = "{\pict\wmetafile8\picw3888\pich3888\picwgoal2204\pichgoal2204 " & Chr(13) & Chr(10)
+            rtfText = "{\pict\pngblip\picw3888\pich3888\picwgoal2204\pichgoal2204 " & Chr(13) & Chr(10)
 
             ' The picture group declares a fixed 2204 x 2204 twips display size, about 1.53 inches
             ' square, whatever the bitmap's dimensions.
             ms = New System.IO.MemoryStream
-            myBitmap.Save(ms, System.Drawing.Imaging.ImageFormat.Gif)
+            myBitmap.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
             imgData = ms.ToArray
 
             'convert binary data to hexadecimal string
@@ -786,6 +786,7 @@ Public Class cGeneralRTF
 
         rtfBox.Text = ""
         rtfBox.SelectionStart = Len(rtfBox.Rtf) - 1
+        rtfBox.Paste(DataFormats.GetFormat(DataFormats.Bitmap))
 
         StartOfText = InStr(1, rtfBox.Rtf, "{\pict", CompareMethod.Text)
         LengthOfText = InStr(StartOfText, rtfBox.Rtf, "}", CompareMethod.Text)
