@@ -331,11 +331,11 @@ Public Class GraphExampleForm5
 
     Dim Coordinate As Double
 
-    ' Get the coordinate to set the position in Graph1 and Graph2
-    Coordinate = GetCoordinateFromPicBox1Pixels()
-
     ' Show the line in PicBox1
     PicBox1VerticalLinePixels = Cursor.Position.X - picBox1.PointToScreen(New System.Drawing.Point(0, 0)).X
+
+    ' Get the coordinate to set the position in Graph1 and Graph2
+    Coordinate = GetCoordinateFromPicBox1Pixels()
     ' Draw to the screen
     DrawForegroundBitmap()
     ' Draw to the screen
@@ -490,6 +490,7 @@ Public Class GraphExampleForm5
 
     ' A new 32bpp ARGB bitmap starts fully transparent, so the background frame shows through
     ' behind the cursor line.
+    Dim OldForegroundBitmap As Bitmap = m_ForegroundBitmap
     m_ForegroundBitmap = New Bitmap(picBox1.Width, picBox1.Height)
     ' Draw to the bitmap
     Dim g As Graphics
@@ -503,6 +504,7 @@ Public Class GraphExampleForm5
 
     ' The foreground goes in Image, drawn over BackgroundImage.
     picBox1.Image = m_ForegroundBitmap
+    If OldForegroundBitmap IsNot Nothing Then OldForegroundBitmap.Dispose()
 
     ' Dispose of the graphics
     g.Dispose()
