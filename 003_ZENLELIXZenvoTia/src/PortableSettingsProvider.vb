@@ -109,7 +109,7 @@ Public MustInherit Class PortableSettingsProvider
 		' Once all values are updated, Save the Xml file.
 		Try
 			' The whole document is written every time, whether or not any value changed. Errors
-			' are swallowed, and only builds without StackFire show a Debug.Fail.
+			' are rethrown to the caller, and builds without StackFire also show a Debug.Fail.
 			SettingsXML.Save(Path.Combine(AppSettingsPath, AppSettingsFilename))
 		Catch ex As Exception
 			'--------------------------------------------------------------------------------------------
@@ -120,7 +120,7 @@ Public MustInherit Class PortableSettingsProvider
 #Else
 			Debug.Fail(ex.Message)
 #End If
-			' Throwing an exception did not seem to be an option.
+			Throw
 		End Try
 
 	End Sub
