@@ -97,7 +97,7 @@ Public Class CylinderShape
         Dim t As Double
         Dim denominator As Double
 
-        denominator = -Norm.Dot(ray.Direction)
+        denominator = Norm.Dot(ray.Direction)
         ' A ray parallel to the cap plane returns no hit.
         If denominator = 0.0 Then
             Return Info
@@ -107,7 +107,7 @@ Public Class CylinderShape
             Return Info
         End If
         A = ray.Position + ray.Direction * t
-        b = (PositionTop - A).Magnitude()
+        b = (PositionEnd - A).Magnitude()
         If b > Rd Then
             Return Info
         End If
@@ -150,6 +150,12 @@ Public Class CylinderShape
     End Function
 #End Region
 
+    Private Shared Function NearerHit(ByVal first As IntersectInfo, ByVal second As IntersectInfo) As IntersectInfo
+        If Not second.IsHit Then Return first
+        If Not first.IsHit OrElse second.Distance < first.Distance Then Return second
+        Return first
+    End Function
+
     Public Overrides Function Intersect(ByVal ray As Ray) As IntersectInfo
 
         Dim Info As New IntersectInfo()
@@ -161,11 +167,7 @@ Public Class CylinderShape
 
         'Assume the cylinder is infinite and then we check the height
         'Render up and down faces first
-        Info = IntersectTopCap(ray)
-        If Info.IsHit Then Return Info
-
-        Info = IntersectEndCap(ray)
-        If Info.IsHit Then Return Info
+        Dim capInfo As IntersectInfo = NearerHit(IntersectTopCap(ray), IntersectEndCap(ray))
 
         ' Element is set even when the side test below reports no hit.
         Info.Element = Me
@@ -184,7 +186,7 @@ Public Class CylinderShape
         ' caps were tested above.
         If a = 0.0 Then
             Info.IsHit = False
-            Return Info
+            Return NearerHit(Info, capInfo)
         End If
         b = 2 * X.Dot(Y)
         c = X.Dot(X) - InqRd
@@ -198,12 +200,12 @@ Public Class CylinderShape
             u1 = (-b + Math.Sqrt(disc)) / 2 / a
             u2 = (-b - Math.Sqrt(disc)) / 2 / a
         Else
-            Return Info
+            Return NearerHit(Info, capInfo)
         End If
 
         If u1 < 0 AndAlso u2 < 0 Then 'No hit on color cylinder due to view direction
             Info.IsHit = False
-            Return Info
+            Return NearerHit(Info, capInfo)
         End If
 
         ' With both roots ahead the nearer is taken. With one behind, the origin is inside the
@@ -219,7 +221,7 @@ Public Class CylinderShape
         ' this drops hits on the infinite surface beyond the caps.
         If (Info.Position - Position).Magnitude() > MaxDistance Then
             Info.IsHit = False
-            Return Info
+            Return NearerHit(Info, capInfo)
         End If
         Info.IsHit = True
         ' Norm × (v × Norm) is the part of v perpendicular to the axis, so the normal points
@@ -330,7 +332,7 @@ Public Class CylinderShape
             End If
         End If
 
-        Return Info
+        Return NearerHit(Info, capInfo)
 
     End Function
 
@@ -373,15 +375,15 @@ Public Class CylinderShape
         CheckRealLimitsForOnePoint(pt2)
         CheckRealLimitsForOnePoint(pt3)
         CheckRealLimitsForOnePoint(pt4)
-        pt1 = Position - xdir * Rd - ydir * Rd - zdir * Ht / 2.0
-        pt2 = Position + xdir * Rd - ydir * Rd - zdir * Ht / 2.0
-        pt3 = Position + xdir * Rd + ydir * Rd - zdir * Ht / 2.0
-        pt4 = Position - xdir * Rd + ydir * Rd - zdir * Ht / 2.0
         ' CInt rounds ZoomFactor to a whole number, ties to even, so fractional zoom is lost.
         Camera.Global2Screen(pt1.x, pt1.y, pt1.z, p1.x, p1.y, p1.z, viewportW, viewportH, OffsetX, OffsetY, CInt(ZoomFactor))
         Camera.Global2Screen(pt2.x, pt2.y, pt2.z, p2.x, p2.y, p2.z, viewportW, viewportH, OffsetX, OffsetY, CInt(ZoomFactor))
         Camera.Global2Screen(pt3.x, pt3.y, pt3.z, p3.x, p3.y, p3.z, viewportW, viewportH, OffsetX, OffsetY, CInt(ZoomFactor))
         Camera.Global2Screen(pt4.x, pt4.y, pt4.z, p4.x, p4.y, p4.z, viewportW, viewportH, OffsetX, OffsetY, CInt(ZoomFactor))
+        pt1 = Position - xdir * Rd - ydir * Rd - zdir * Ht / 2.0
+        pt2 = Position + xdir * Rd - ydir * Rd - zdir * Ht / 2.0
+        pt3 = Position + xdir * Rd + ydir * Rd - zdir * Ht / 2.0
+        pt4 = Position - xdir * Rd + ydir * Rd - zdir * Ht / 2.0
         CheckRealLimitsForOnePoint(pt1)
         CheckRealLimitsForOnePoint(pt2)
         CheckRealLimitsForOnePoint(pt3)
@@ -457,8 +459,8 @@ Public Class PlaneQuad
         Me.FindPlaneEquation()
 
         Dim outx, outy, outz, outd As Double
-        ' The plane still goes through the p3 passed in, even when pt3 was replaced above.
-        Me.FindPlaneEquation(p1.x, p1.y, p1.z, p2.x, p2.y, p2.z, p3.x, p3.y, p3.z, outx, outy, outz, outd)
+        ' The plane goes through pt1, pt2 and pt3 as chosen above.
+        Me.FindPlaneEquation(pt1.x, pt1.y, pt1.z, pt2.x, pt2.y, pt2.z, pt3.x, pt3.y, pt3.z, outx, outy, outz, outd)
 
         ' FindPlaneEquation gives a, b, c, d of ax+by+cz+d=0 through p1, p2, p3. Position keeps
         ' (a, b, c) and D keeps d, as ToString prints them.
