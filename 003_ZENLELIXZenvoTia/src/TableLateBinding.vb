@@ -309,6 +309,11 @@ Public Module TableLateBinding
                                 oRange.FormatConditions.Add(Type:=xlExpression, Formula1:="=NOT(ISBLANK(A1))")
                         End Select
 
+                        If oRange.FormatConditions.Count < iFormatCol Then
+                            iFormatCol -= 1
+                            Continue For
+                        End If
+
                         '
                         ' Add Formatting
                         '
@@ -351,7 +356,7 @@ Public Module TableLateBinding
         Next
         If bUnique Then Return TableName
         ' TRY TO FIND A UNIQUE WORKSHEET NAME.
-        BaseName = TableName.Substring(0, 28)
+        BaseName = TableName.Substring(0, Math.Min(28, TableName.Length))
         ' Once all 99 suffixes are taken, the method throws.
         For n = 1 To 99
             TableName = BaseName & "-" & n
@@ -472,6 +477,7 @@ Public Module TableLateBinding
             ' The Jet 4.0 provider writes an .mdb file and is only available to 32-bit processes.
             Dim Argument20 As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DatabaseFullPath
             comCat.Create(Argument20)
+            comCat.ActiveConnection.Close()
             Return True
 
         Catch comEx As COMException
@@ -588,6 +594,7 @@ Public Module TableLateBinding
                     End If
                 Next
 
+                If Not ColumnAdded Then Continue For
                 DataText.Append(")")
                 CommandText.Append(") ")
                 CommandText.Append(DataText.ToString)
@@ -604,6 +611,7 @@ Public Module TableLateBinding
             '
         Catch ex As Exception
             cPgmMsgBox.Display(ex.Message.ToString, MsgBoxStyle.Exclamation)
+            DbCon.Close()
             Return False
         End Try
         DbCon.Close()

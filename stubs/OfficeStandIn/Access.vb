@@ -24,6 +24,14 @@ Namespace ADOX
             If File.Exists(fileName) Then Throw New COMException("Database already exists: " & fileName)
             Access.DatabaseFile.Save(New DataSet("Database"), fileName)
         End Sub
+
+        ''' <summary>The file is written whole by Create, so no connection stays open.</summary>
+        Public ReadOnly Property ActiveConnection As New Connection
+    End Class
+
+    Public Class Connection
+        Public Sub Close()
+        End Sub
     End Class
 
 End Namespace
