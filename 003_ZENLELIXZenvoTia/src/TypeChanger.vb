@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports System.Reflection
 Imports System.Runtime.CompilerServices
+Imports System.Linq
 
 ''' --------------------------------------------------------------------------------------------------
 ''' <summary>   Passed an cModelBase object and allows the main object to be changed to one of several types.
@@ -441,7 +442,8 @@ Public Class cTypeChangerBase(Of K As cModelBase)
 						' The property is found by name on the owner's runtime type. If the owner
 						' has no such property, nothing is replaced.
 						If propInfo IsNot Nothing Then
-							propInfo.SetValue(objCollection, GetNewObject(), Nothing)
+							m_Object = GetNewObject()
+							propInfo.SetValue(objCollection, m_Object, Nothing)
 						End If
 					End If
 				ElseIf m_Collection IsNot Nothing Then
@@ -450,7 +452,8 @@ Public Class cTypeChangerBase(Of K As cModelBase)
 					' The collection's default property maps the object to its index. Only a
 					' non-negative index is replaced, at the same position.
 					If index >= 0 Then
-						m_Collection(index) = GetNewObject()
+						m_Object = GetNewObject()
+						m_Collection(index) = m_Object
 					End If
 				End If
 			End If
@@ -584,9 +587,9 @@ Public Class cTypeInfoList
 	''' --------------------------------------------------------------------------------------------------
 	Protected Overridable Sub FillTypeInfoList()
 
-		Dim collection As ValueCollection
+		Dim collection As List(Of System.Type)
 
-		collection = Me.Values
+		collection = New List(Of System.Type)(Me.Values)
 		Me.Clear()
 		For Each aType As System.Type In collection
 			Me.Add(aType)
@@ -847,7 +850,6 @@ Public Class cTypeInfoList
 	''' <summary>Used to refill the list if a language change occurs</summary>
 	''' --------------------------------------------------------------------------------------------------
 	Private Sub LanguageChanged()
-		Me.Clear()
 		Me.FillTypeInfoList()
 	End Sub
 
@@ -976,14 +978,20 @@ Public Class cTypeInfoListAuto
 	Protected Overrides Sub FillTypeInfoList()
 
 		Dim typeInfoList As cTypeInfoListAuto
+		Dim pairs As List(Of KeyValuePair(Of String, Type))
 
-		Me.Clear()
 		typeInfoList = cTypeInfoListAuto.OfType(m_BaseType)
-		For Each aTypeInfo As KeyValuePair(Of String, Type) In typeInfoList
+		pairs = New List(Of KeyValuePair(Of String, Type))(typeInfoList)
+		Me.Clear()
+		For Each aTypeInfo As KeyValuePair(Of String, Type) In pairs
 			' The pair is stored through Dictionary.Add(String, Type), bypassing every attribute
 			' check, so this list becomes a copy of the shared list for m_BaseType. If no list is
 			' registered for it, OfType returns an empty list and this one stays empty.
-			Add(aTypeInfo.Key, aTypeInfo.Value)
+			If typeInfoList Is Me Then
+				AddBase(aTypeInfo.Value)
+			Else
+				Add(aTypeInfo.Key, aTypeInfo.Value)
+			End If
 		Next
 
 	End Sub
@@ -1020,6 +1028,7 @@ Public Class cTypeInfoListAuto
 		Dim classDict As New Dictionary(Of String, Dictionary(Of Integer, List(Of Type)))
 		Dim subClassDict As Dictionary(Of Integer, List(Of Type)) = Nothing
 		Dim tempTypeInfoList As cTypeInfoListAuto
+		Dim baseTypes As New Dictionary(Of String, Type)
 		Dim e As System.Exception
 
 		Try
@@ -1028,8 +1037,8 @@ Public Class cTypeInfoListAuto
 			' find base types in classes exposed in the program and place them in classDict:
 			For Each assemblyType As System.Type In cObjectFactory.AssemblyList
 				' GetTypes can throw for an assembly whose types cannot all be loaded. Any
-				' exception ends the whole build, and only the lists added before it stay in the
-				' registry.
+				' exception ends the whole build, and the registry is left empty so that it is
+				' built again on next use.
 				For Each classType As System.Type In Assembly.GetAssembly(assemblyType).GetTypes
 					If cReflectionHelper.ClassIsExposedInProgram(classType) Then
 
@@ -1044,6 +1053,7 @@ Public Class cTypeInfoListAuto
 								 Not (classDict.ContainsKey(myClassTypeTextAttribute.BaseType.FullName)) Then
 									subClassDict = New Dictionary(Of Integer, List(Of Type))
 									classDict.Add(myClassTypeTextAttribute.BaseType.FullName, subClassDict)
+									baseTypes.Add(myClassTypeTextAttribute.BaseType.FullName, myClassTypeTextAttribute.BaseType)
 								Else
 									subClassDict = classDict(myClassTypeTextAttribute.BaseType.FullName)
 								End If
@@ -1062,11 +1072,11 @@ Public Class cTypeInfoListAuto
 			For Each classDictPair As KeyValuePair(Of String, Dictionary(Of Integer, List(Of Type))) In classDict
 
 				tempTypeInfoList = _
-				 New cTypeInfoListAuto(System.Type.GetType(classDictPair.Key), False)
+				 New cTypeInfoListAuto(baseTypes(classDictPair.Key), False)
 				s_TypeInfoLists.Add(classDictPair.Key, tempTypeInfoList)
 
 				' extract the classlist from the subclassDict in reverse order:
-				For Each sortOrderPair As KeyValuePair(Of Integer, List(Of Type)) In classDictPair.Value.Reverse()
+				For Each sortOrderPair As KeyValuePair(Of Integer, List(Of Type)) In classDictPair.Value.OrderByDescending(Function(p) p.Key)
 
 					' sort the list using ToString to make sure derived types do not take preceedence over base types: 
 					sortOrderPair.Value.Sort(Function(a, b) a.ToString().CompareTo(b.ToString()))
@@ -1083,7 +1093,8 @@ Public Class cTypeInfoListAuto
 				Next
 			Next
 		Catch e
-			' ignore errors while building the lists
+			' discard partly built lists so the registry is built again on next use
+			s_TypeInfoLists.Clear()
 		End Try
 
 	End Sub
