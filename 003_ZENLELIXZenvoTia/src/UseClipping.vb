@@ -13,6 +13,7 @@ Public Class UseClipping
         Dim r As Region = _old.Clone
         r.Intersect(path)
         _g.Clip = r
+        r.Dispose()
     End Sub
     Public Sub New(ByVal g As Graphics, ByVal region As Region)
         _g = g
@@ -20,8 +21,10 @@ Public Class UseClipping
         Dim r As Region = _old.Clone
         r.Intersect(region)
         _g.Clip = r
+        r.Dispose()
     End Sub
     Public Sub Dispose() Implements IDisposable.Dispose
         _g.Clip = _old
+        _old.Dispose()
     End Sub
 End Class
