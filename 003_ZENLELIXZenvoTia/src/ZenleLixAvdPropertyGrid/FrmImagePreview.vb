@@ -67,6 +67,9 @@ Public Class FrmImagePreview
         End If
 
         g.Dispose()
+        myFont.Dispose()
+        foregroundBrush.Dispose()
+        backgroundBrush.Dispose()
     End Sub
 
     ''' <summary>
@@ -120,6 +123,8 @@ Public Class FrmImagePreview
 
         Catch
 
+        Finally
+            app.Dispose()
         End Try
     End Sub
 
