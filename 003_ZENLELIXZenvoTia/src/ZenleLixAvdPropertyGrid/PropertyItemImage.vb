@@ -18,10 +18,11 @@ Public Class PropertyItemImage
 
   Public Sub New(ByVal text As String, ByVal value As Image, ByVal fileName As String)
     Me.Text = text
-    ' The FileName setter already loads that file as the current image; the Value assignment below
-    ' then replaces it with the passed image.
+    ' The FileName setter already loads that file as the current image; it is then disposed and
+    ' the Value assignment below replaces it with the passed image.
     Me.FileName = fileName
-    Me.DefaultValue = value
+    Me.DefaultValue = If(value Is Nothing, Nothing, CType(value.Clone(), Image))
+    If mValue IsNot Nothing Then mValue.Dispose()
     Me.Value = value
   End Sub
 
@@ -29,6 +30,7 @@ Public Class PropertyItemImage
     Me.Text = text
     Me.FileName = fileName
     Me.DefaultValue = defaultValue
+    If mValue IsNot Nothing Then mValue.Dispose()
     Me.Value = value
   End Sub
 #End Region
@@ -172,6 +174,7 @@ Public Class PropertyItemImage
         ' file is reused, with the source's extension.
         fName = System.IO.Path.GetTempFileName()
         fName = System.IO.Path.GetFileNameWithoutExtension(fName)
+        Dim oldTempFileName As String = tempFileName
         tempFileName = fPath & fName & fExtension
         File.Copy(fileName, tempFileName, True)
 
@@ -186,6 +189,7 @@ Public Class PropertyItemImage
           End If
           mValue = Image.FromFile(tempFileName)
         End If
+        If oldTempFileName <> tempFileName Then DeleteTempCopy(oldTempFileName)
         Return True
       Else
         Return False
@@ -202,8 +206,18 @@ Public Class PropertyItemImage
     End Try
   End Function
 
+  Private Sub DeleteTempCopy(ByVal copyName As String)
+    Try
+      If copyName.Length > 0 Then
+        If File.Exists(copyName) Then File.Delete(copyName)
+        File.Delete(System.IO.Path.ChangeExtension(copyName, ".tmp"))
+      End If
+    Catch
+    End Try
+  End Sub
+
   Public Overrides Sub SetDefaultValue()
-    Me.Value = Me.DefaultValue
+    Me.Value = If(Me.DefaultValue Is Nothing, Nothing, CType(Me.DefaultValue.Clone(), Image))
   End Sub
 #End Region
 #Region ".:: PropertyGrid Form Code Extension ::."
@@ -214,9 +228,11 @@ Public Class PropertyItemImage
   Public Sub Refresh()
     If mValue IsNot Nothing Then
       mValue.Dispose()
+      mValue = Nothing
     End If
     If (tempFileName.Length > 0) AndAlso (File.Exists(tempFileName)) Then
       File.Delete(tempFileName)
+      File.Delete(System.IO.Path.ChangeExtension(tempFileName, ".tmp"))
     End If
     ImportImage()
   End Sub
