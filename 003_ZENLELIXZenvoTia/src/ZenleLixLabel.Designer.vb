@@ -31,6 +31,11 @@ End Sub
 			If disposing AndAlso components IsNot Nothing Then
 				components.Dispose()
 			End If
+			If disposing Then
+				NormalFont.Dispose()
+				SubscriptFont.Dispose()
+				SuperScriptFont.Dispose()
+			End If
 		Finally
 			MyBase.Dispose(disposing)
 		End Try
