@@ -405,8 +405,7 @@ Public Class cResetChanges
   Public Function IsSameType(ByVal value As cModelBase) As Boolean
     Return m_BackupObject Is Nothing OrElse
            value Is Nothing OrElse
-           Not value.GetType.Equals(m_BackupObject) OrElse
-           True
+           value.GetType.Equals(m_BackupObject.GetType)
   End Function
 
 End Class
