@@ -44,9 +44,13 @@ Public Class cCalculatorEditor
                 End If
             ElseIf TypeOf CurrentObject Is ZenvoTia.cDesignInteger Then
                 'we have to manufacture the current value of the number, but only if the property is not a text. This could theoretically happen, but none are defined.
-                CheckProp = context.PropertyDescriptor.Name.Substring(0, (context.PropertyDescriptor.Name.Length - ZenvoTia.xApplication.ZenleLixTextSpecified_NoTranslation.Length))
-                value = context.Instance.GetType().GetProperty(CheckProp).GetValue(context.Instance, Nothing)
-                If value Is Nothing Then value = 0
+                If Not context Is Nothing AndAlso Not context.Instance Is Nothing Then
+                    If context.PropertyDescriptor.Name.EndsWith(ZenvoTia.xApplication.ZenleLixTextSpecified_NoTranslation) Then
+                        CheckProp = context.PropertyDescriptor.Name.Substring(0, (context.PropertyDescriptor.Name.Length - ZenvoTia.xApplication.ZenleLixTextSpecified_NoTranslation.Length))
+                        value = context.Instance.GetType().GetProperty(CheckProp).GetValue(context.Instance, Nothing)
+                        If value Is Nothing Then value = 0
+                    End If
+                End If
             Else
                 value = 0
             End If
