@@ -40,7 +40,7 @@ Public Class cCompareNullableItems
 			Return CompareTo(b1, b2)
 		Else
 			'Not implemented because I don't support other types. Easy to add if needed.
-			Dim type1 As Type = Nullable.GetUnderlyingType(obj1.GetType()), type2 As Type = Nullable.GetUnderlyingType(obj2.GetType())
+			Dim type1 As Type = If(Nullable.GetUnderlyingType(obj1.GetType()), obj1.GetType()), type2 As Type = If(Nullable.GetUnderlyingType(obj2.GetType()), obj2.GetType())
 			If type1.IsEnum AndAlso type2.IsEnum AndAlso type1.FullName = type2.FullName Then
 				Dim b1 As Integer? = DirectCast(obj1, Integer?)
 				Dim b2 As Integer? = DirectCast(obj2, Integer?)
