@@ -23,6 +23,7 @@ Public Class cDesignBoolean
     ''' </summary>
     ''' <param name="value">The value to be copied.</param>
     Public Sub New(ByVal value As cDesignBoolean)
+        MyBase.New(value)
         ' Copies the three slots one by one. A Nothing argument throws NullReferenceException
         ' here.
         SpecifiedValue = value.SpecifiedValue

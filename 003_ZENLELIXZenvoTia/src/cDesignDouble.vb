@@ -23,6 +23,7 @@ Public Class cDesignDouble
     ''' </summary>
     ''' <param name="value">The value to be copied.</param>
     Public Sub New(ByVal value As cDesignDouble)
+        MyBase.New(value)
         ' Double? is a value type, so the copy shares nothing with the source. A Nothing
         ' source throws NullReferenceException.
         SpecifiedValue = value.SpecifiedValue

@@ -28,6 +28,7 @@ Public Class cDesignEnum
     ''' </summary>
     ''' <param name="value">The value to be copied.</param>
     Public Sub New(ByVal value As cDesignEnum)
+        MyBase.New(value)
         ' EnumType is taken from the source as is, without the Nothing check of the other
         ' constructor.
         SpecifiedValue = value.SpecifiedValue

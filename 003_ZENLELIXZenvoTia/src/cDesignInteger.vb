@@ -23,6 +23,7 @@ Public Class cDesignInteger
     ''' </summary>
     ''' <param name="value">The value to be copied.</param>
     Public Sub New(ByVal value As cDesignInteger)
+        MyBase.New(value)
         ' Integer? is a value type, so the copy is independent of the source. A Nothing source
         ' throws NullReferenceException.
         SpecifiedValue = value.SpecifiedValue
