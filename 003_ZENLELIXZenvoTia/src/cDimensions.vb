@@ -339,9 +339,9 @@ Imports System.ComponentModel
 
             m_InitializeModelDependentItems = False     ' Since values are just being set, it is no longer valid
             '---Stcode_Iunitsstart
-            If Model.DatabaseUnits.Length = cUnits.eLength.inch Or Model.DatabaseUnits.Length = cUnits.eLength.micron Then
+            If Model.DatabaseUnits.Length = cUnits.eLength.inch Then
                 m_LengthTol = 0.1
-            ElseIf Model.DatabaseUnits.Length = cUnits.eLength.ft Or Model.DatabaseUnits.Length = cUnits.eLength.mm Then
+            ElseIf Model.DatabaseUnits.Length = cUnits.eLength.ft Then
                 m_LengthTol = 0.008333333333333333
             Else
                 ' For example, a template length of 12 would give 0.012.
