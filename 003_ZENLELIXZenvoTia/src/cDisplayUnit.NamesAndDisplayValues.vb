@@ -306,10 +306,7 @@ Partial Public Class cDisplayUnit
             m_Units.Force = xApplication.ObjectModel.DatabaseUnits.Force
             m_Units.Temperature = xApplication.ObjectModel.DatabaseUnits.Temperature
             m_LengthUnitSpecial = eLengthSpecial.NotApplicable
-            m_ConversionFactor = unitTypeData.ConversionFactor(Me, m_Units,
-                                                               xApplication.ObjectModel.DatabaseUnits.Length,
-                                                               xApplication.ObjectModel.DatabaseUnits.Force,
-                                                               xApplication.ObjectModel.DatabaseUnits.Temperature)
+            m_ConversionFactor = 1
 
             Return False
 
