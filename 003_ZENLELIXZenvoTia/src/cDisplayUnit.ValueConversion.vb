@@ -327,8 +327,8 @@ Partial Public Class cDisplayUnit
 
                         'Special case for feet & inches separated by '
 
+                        DecimalPlace = False
                         For j = (i + 1) To Len(Trim(Text))
-                            DecimalPlace = False
                             ss = Mid(Trim(Text), j, 1)
                             If IsNumeric(ss) Then
                                 AllInches = AllInches & ss
