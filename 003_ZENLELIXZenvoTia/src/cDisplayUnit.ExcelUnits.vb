@@ -350,7 +350,7 @@ Partial Public Class cDisplayUnit
                 MyUnits.Length = (eLength.mm)
                 MyUnits.Force = (eForce.tonf)
                 MyUnits.Temperature = (eTemperature.F)
-            Case "TONF,CM", "TONF-CM", "tonfCM", "TONF,CM,C", "CM,TONF", "CM-TONF", "CMtonf", "CM,TONF,C"
+            Case "TONF,CM", "TONF-CM", "TONFCM", "TONF,CM,C", "CM,TONF", "CM-TONF", "CMTONF", "CM,TONF,C"
                 MyUnits.Length = eLength.cm
                 MyUnits.Force = eForce.tonf
                 MyUnits.Temperature = eTemperature.C
@@ -359,7 +359,7 @@ Partial Public Class cDisplayUnit
                 MyUnits.Force = (eForce.tonf)
                 MyUnits.Temperature = (eTemperature.F)
             ' "TONF" alone implies metres and Celsius.
-            Case "TONF,M", "TONF-M", "tonfM", "TONF,M,C", "M,TONF", "M-TONF", "Mtonf", "M,TONF,C", "TONF"
+            Case "TONF,M", "TONF-M", "TONFM", "TONF,M,C", "M,TONF", "M-TONF", "MTONF", "M,TONF,C", "TONF"
                 MyUnits.Length = eLength.m
                 MyUnits.Force = eForce.tonf
                 MyUnits.Temperature = eTemperature.C
@@ -367,7 +367,7 @@ Partial Public Class cDisplayUnit
                 MyUnits.Length = (eLength.m)
                 MyUnits.Force = (eForce.tonf)
                 MyUnits.Temperature = (eTemperature.F)
-            Case "TONF,IN", "TONF-IN", "tonfIN", "TONF,IN,F", "IN,TONF", "IN-TONF", "INtonf", "IN,TONF,F"
+            Case "TONF,IN", "TONF-IN", "TONFIN", "TONF,IN,F", "IN,TONF", "IN-TONF", "INTONF", "IN,TONF,F"
                 MyUnits.Length = eLength.inch
                 MyUnits.Force = eForce.tonf
                 MyUnits.Temperature = eTemperature.F
@@ -375,7 +375,7 @@ Partial Public Class cDisplayUnit
                 MyUnits.Length = (eLength.inch)
                 MyUnits.Force = (eForce.tonf)
                 MyUnits.Temperature = (eTemperature.C)
-            Case "TONF,FT", "TONF-FT", "tonfFT", "TONF,FT,F", "FT,TONF", "FT-TONF", "FTtonf", "FT,TONF,F"
+            Case "TONF,FT", "TONF-FT", "TONFFT", "TONF,FT,F", "FT,TONF", "FT-TONF", "FTTONF", "FT,TONF,F"
                 MyUnits.Length = eLength.ft
                 MyUnits.Force = eForce.tonf
                 MyUnits.Temperature = eTemperature.F
