@@ -114,7 +114,9 @@ Partial Public Class cDisplayUnit
         ' Architectural text never carries a units label, so IncludeUnitsText has no effect here.
         ' The feet-inch mark is written as two apostrophes, for example 3' - 4 1/2''.
         If ArchitecturalDimensionInd = True Then
-            Call GetFeetInchesAndFraction(Objectmodel, Number, lngFeet, lngInches, lngNumerator, lngDenominator, NoConversionFactor)
+            ArchitecturalDimensionInd = GetFeetInchesAndFraction(Objectmodel, Number, lngFeet, lngInches, lngNumerator, lngDenominator, NoConversionFactor)
+        End If
+        If ArchitecturalDimensionInd = True Then
 
             If lngNumerator <> 0 And lngDenominator > 0 Then
                 If lngFeet <> 0 Then
@@ -184,9 +186,9 @@ Partial Public Class cDisplayUnit
                 ' From here on FeetPart holds the fraction of an inch left after the whole inches,
                 ' not a part of a foot.
                 InchesPart = Number * UnitsFactor - (FeetInches * 12)
-                ' This is the only place NoConversionFactor acts. When it is True the inches keep
-                ' their fraction, FeetPart becomes zero so no fraction is produced, and CInt
-                ' rounds the inches later. UnitsFactor is applied either way.
+                ' When NoConversionFactor is True the inches keep
+                ' their fraction, FeetPart becomes zero so no fraction is produced, and the
+                ' inches are rounded before the carry check. UnitsFactor is applied either way.
                 If NoConversionFactor = False Then
                     InchesPart = Int(InchesPart)
                 End If
@@ -220,6 +222,10 @@ Partial Public Class cDisplayUnit
                 InchesPart = InchesPart + 1
                 FeetPart = 0
             End If
+        End If
+
+        If NoConversionFactor = True Then
+            InchesPart = Math.Round(InchesPart)
         End If
 
         ' Carrying an inch can reach 12, which rolls over into one more foot.
