@@ -236,7 +236,7 @@ Public Class cDisplayUnitSet
       Clone.UnitSetType = UnitSetType
       Clone.NumberUnitTypes = NumberUnitTypes
       ReDim Clone.UnitType(NumberUnitTypes)
-      UnitType(0).Initialize()
+      Clone.UnitType(0).Initialize()
       For i As Integer = 1 To NumberUnitTypes
         Clone.UnitType(i) = UnitType(i).Clone
       Next
@@ -640,7 +640,7 @@ Public Class cDisplayUnitSet
     ElseIf IsConsistent(myLengthUnit, myForceUnit, myTemperatureUnit) Then
       DefaultUnitsSetType = eDefaultUnitsSetType.Consistent
     Else
-      DefaultUnitsSetType = eDefaultUnitsSetType.USCustomary
+      DefaultUnitsSetType = eDefaultUnitsSetType.MetricSI
       myLengthUnit = cUnits.eLength.mm
       myForceUnit = cUnits.eForce.N
       myTemperatureUnit = cUnits.eTemperature.C
