@@ -37,6 +37,7 @@ Public MustInherit Class cDefineBaseEditor(Of TObj As {ZenvoTia.cModelBase, Zenv
     End Sub
     Private Function NewEditorForm() As fDefineBase
         ' Model objects get no backup, so a cancel leaves their edits in place.
+        m_BackupObj = Nothing
         If Not Obj.IsModelObject Then
             m_BackupObj = cObjectFactory.Clone(Obj)
         End If

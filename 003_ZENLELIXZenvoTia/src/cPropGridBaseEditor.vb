@@ -26,6 +26,7 @@ Public MustInherit Class cPropGridBaseEditor(Of TObj As cModelBase)
     End Function
 
     Private Function NewEditorForm() As fPropGridBase
+        m_BackupObj = Nothing
         With Obj
             'Items not in the model show a copy of the data when canceled
             If .IsModelObject = False Then
