@@ -66,9 +66,10 @@ Public Class cEnumTypeConverter
             Dim myType As Type = MyEnumItem.GetType()
             Dim ItemName As String = MyEnumItem.ToString()
             Dim ItemInfo As Reflection.FieldInfo = myType.GetField([Enum].GetName(myType, MyEnumItem))
-            ' A member without any DescriptionAttribute makes the (0) index raise, and the catch
-            ' returns an empty string rather than the member name.
-            Dim MyDescriptionAttribute As DescriptionAttribute = CType(ItemInfo.GetCustomAttributes(GetType(DescriptionAttribute), False)(0), DescriptionAttribute)    'the description custom attribute is expected to be first
+            ' A member without any DescriptionAttribute is returned by its name.
+            Dim descAttributes() As Object = ItemInfo.GetCustomAttributes(GetType(DescriptionAttribute), False)
+            Dim MyDescriptionAttribute As DescriptionAttribute = Nothing
+            If descAttributes.Length > 0 Then MyDescriptionAttribute = CType(descAttributes(0), DescriptionAttribute)    'the description custom attribute is expected to be first
 
             If MyDescriptionAttribute IsNot Nothing Then
                 ' Untranslated text is returned only for cDescriptionAttributeBase. A plain
@@ -141,9 +142,10 @@ Public Class cEnumTypeConverter
 					If isExposedInProgram And Not skipItem Then
 						currentElement = currentElement + 1
 
-						' A member without any DescriptionAttribute makes the (0) index raise, so
-						' the whole call throws cException.
-						Dim Description As DescriptionAttribute = TryCast(info.GetCustomAttributes(GetType(System.ComponentModel.DescriptionAttribute), False)(0), DescriptionAttribute)
+						' A member without any DescriptionAttribute is listed by its name.
+						Dim descAttributes() As Object = info.GetCustomAttributes(GetType(System.ComponentModel.DescriptionAttribute), False)
+						Dim Description As DescriptionAttribute = Nothing
+						If descAttributes.Length > 0 Then Description = TryCast(descAttributes(0), DescriptionAttribute)
 						If Description IsNot Nothing Then
 							returnStringArray(currentElement) = Description.Description
 						Else
@@ -179,9 +181,10 @@ Public Class cEnumTypeConverter
 		Dim s As String
 		For Each s In enumNames
 			Dim ItemInfo As Reflection.FieldInfo = MyEnumType.GetField(s)
-			' A member without any DescriptionAttribute raises here, and that exception is not
-			' caught.
-			Dim MyDescriptionAttribute As DescriptionAttribute = CType(ItemInfo.GetCustomAttributes(GetType(DescriptionAttribute), False)(0), DescriptionAttribute)    'the description custom attribute is expected to be first
+			' A member without any DescriptionAttribute is skipped.
+			Dim descAttributes() As Object = ItemInfo.GetCustomAttributes(GetType(DescriptionAttribute), False)
+			Dim MyDescriptionAttribute As DescriptionAttribute = Nothing
+			If descAttributes.Length > 0 Then MyDescriptionAttribute = CType(descAttributes(0), DescriptionAttribute)    'the description custom attribute is expected to be first
 			If MyDescriptionAttribute IsNot Nothing Then
 				Dim sDescription As String = MyDescriptionAttribute.Description
 				If DoNotTranslate Then
