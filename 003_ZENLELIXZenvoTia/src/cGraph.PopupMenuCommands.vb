@@ -342,6 +342,7 @@ Partial Public Class cGraph
         Catch ex As Exception
             m_IsPrinting = False
             m_PrintBitmap = Nothing
+            MessageBox.Show(ex.Message, "Print", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         ' Rebuild the screen background after the preview has drawn pages.
@@ -814,7 +815,9 @@ Partial Public Class cGraph
 
         ' ShowDialog blocks until the resizable form closes. By the time it returns, FormClosing
         ' has restored the original controls, so the next draw goes to the original picture box.
-        m_Form.ShowDialog(m_SavedForm)
+        Dim ExpandedForm As System.Windows.Forms.Form = m_Form
+        ExpandedForm.ShowDialog(m_SavedForm)
+        ExpandedForm.Dispose()
         m_BackgroundImageSet = False
         DrawNow(False, False)
 
