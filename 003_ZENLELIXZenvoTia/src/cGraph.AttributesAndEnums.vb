@@ -427,8 +427,8 @@ Partial Public Class cGraph
                 Exit Sub
             End If
             ' j counts only the alive functions, so the list holds them in collection order with
-            ' no gaps. A blank legend is named from its position in this list, not from its index
-            ' in the collection.
+            ' no gaps. A blank legend is named from its index in the collection, as ConvertTo and
+            ' ConvertFrom expect.
             Dim j As Integer = -1
             ReDim DescriptionList(PlotFunction.Count - 1)
             For Count = 0 To PlotFunction.Count - 1
@@ -438,7 +438,7 @@ Partial Public Class cGraph
                     LegendText = PlotFunction(Count).LegendText
                     Dim TempText As String = Trim(LegendText)
                     If TempText = "" Then
-                        LegendText = "Plot Function" & Space(1) & j
+                        LegendText = "Plot Function" & Space(1) & Count
                     End If
                     DescriptionList(j) = LegendText
                 End If
