@@ -170,4 +170,22 @@ Public Class ModelTests
         If inSameText Then Assert.Equal(File.ReadAllText(F1), File.ReadAllText(F2))
         File.Delete(F1) : File.Delete(F2)
     End Sub
+
+    ' A sub model's base view by caption, generated anew.
+    Private Shared Function SubModelView(ByVal inType As DetModelTypes, ByVal inCap As String) As sView2D
+        Dim S As cDetailedSubModel = cAppDet.DetModel(inType)
+        Dim V As cDetBaseView = Enumerable.Range(0, S.BaseViews.Count).Select(Function(k) S.BaseViews.Item(k)).Single(Function(x) x.Caption = inCap)
+        S.GenerateNewView(V)
+        Return V.View2D
+    End Function
+
+    ' The tendons' bill counts the ends of both tendons of the sample (each jacked at one end,
+    ' anchored at the other).
+    <Fact>
+    Public Sub TendonBillCountsTheEndsOfEveryTendon()
+        DetailNew(Sample("SAFE.csx"))
+        Dim T As sTextTable = SubModelView(DetModelTypes.Tendons, "Tendon Bill of Quantities").Tables.Tables(1)
+        Assert.Equal({"Jacking Ends", "2", "Anchor Ends", "2"}, {T.CellText(T.NRows - 1, 2), T.CellText(T.NRows - 1, 3), T.CellText(T.NRows, 2), T.CellText(T.NRows, 3)})
+    End Sub
+
 End Class
