@@ -188,4 +188,15 @@ Public Class ModelTests
         Assert.Equal({"Jacking Ends", "2", "Anchor Ends", "2"}, {T.CellText(T.NRows - 1, 2), T.CellText(T.NRows - 1, 3), T.CellText(T.NRows, 2), T.CellText(T.NRows, 3)})
     End Sub
 
+    ' Expanding a beam out of a group takes only its own ID off the group's similar list, not the
+    ' IDs that merely start with it.
+    <Fact>
+    Public Sub ExpandedBeamLeavesTheLongerIDsOnTheSimilarList()
+        DetailNew(Sample("SAFE.csx"))
+        Dim S As cDetailedSubModel = cAppDet.DetModel(DetModelTypes.BeamsRC)
+        Dim B0 As cDetObjBeamRC = S.DetObjects.Item(0), ID As String = S.DetObjects.Item(1).SequenceID
+        B0.SetSimilarObjList(ID & "0," & ID)
+        S.ExandObjetGroup(B0, {"", ID})
+        Assert.Equal(ID & "0,", B0.SDBeamObject.SimilarList)
+    End Sub
 End Class
