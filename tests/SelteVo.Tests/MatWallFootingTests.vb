@@ -84,4 +84,21 @@ Public Class MatWallFootingTests
         End Using
     End Sub
 
+    ' With more footing types than leave room under the footings table, the table is set out in
+    ' parts side by side and the typical footing detail stands clear of every part.
+    <Theory>
+    <InlineData(26)>
+    <InlineData(60)>
+    Public Sub TypicalFootingDetailStandsClearOfALongFootingsTable(ByVal inTypes As Integer)
+        SafeSession(Function(t) t.Replace("</SDSlabOutlines>", String.Concat(Enumerable.Range(1, inTypes).Select(Function(i) SlabOutline("Footing", 1200 + 100 * i, 0, 1248 + 100 * i, 24 + i))) & "</SDSlabOutlines>"))
+        Dim V As sView2D = Views("Footings Table")(0).View2D
+        Dim D As New sBounds2D(0)
+        V.Areas.UpdateBounds(D)
+        For I As Integer = 1 To V.Tables.Count
+            Dim B As New sBounds2D(0)
+            V.Tables.Tables(I).UpdateBounds(B)
+            Assert.True(D.MinX >= B.MaxX Or D.MaxX <= B.MinX Or D.MinY >= B.MaxY Or D.MaxY <= B.MinY, $"{I}")
+        Next
+    End Sub
+
 End Class
