@@ -210,4 +210,15 @@ Public Class DrawingTests
         Assert.Equal({"Bar Schedule", "Mark;Bars", "B1;7-#5"}, Lines)
     End Sub
 
+    ' A table with text down to its last row keeps every row when trimmed to its content.
+    <Fact>
+    Public Sub TableFilledToItsLastRowKeepsItsRowsWhenTrimmed()
+        Dim T As New sTextTable(0, 0, 4, 2, 2, 2)
+        T.DefineRow(1, 0.5, VerAlignTypes.Mid, "Mark", "Bars")
+        T.DefineRow(2, 0.5, VerAlignTypes.Mid, "B1", "7-#5")
+        T.TrimRowsWrapContent()
+        Assert.Equal(2, T.NRows)
+        Assert.Equal("7-#5", T.CellText(2, 2))
+    End Sub
+
 End Class

@@ -30,6 +30,10 @@ Public Class ModelTests
         Dim sd As sSDModel = cAppDet.DetModel.GetSDModel()
         Assert.Equal({1, 1, 4, 6, 6, 2}, {sd.Slabs.Count, sd.Openings.Count, sd.Beams.Count, sd.Columns.Count, sd.RebarStrips.Count, sd.Tendons.Count})
         Assert.Equal(5, sd.GridSystems(1).GetPlanGridLinesInBounds(New sBounds2D({0, -10, -10, 500, 400})).Count)
+        ' A window crossed by grid B alone gives that one line.
+        Dim OneLine As sGridLines2D = sd.GridSystems(1).GetPlanGridLinesInBounds(New sBounds2D(200, 100, 300, 200))
+        Assert.Equal(1, OneLine.Count)
+        Assert.Equal("B", OneLine.GridLines(1).Caption)
         ' The tendons (sSDTendons.ReadFromXML): profile, force, ends.
         With sd.Tendons(2)
             Assert.Equal({"T2", "132", "Jack", "Anchor", "3", "7"}, {.IDName, .JackingForce.ToString, .StartType.ToString, .EndType.ToString, .CLPlan.Points.Count.ToString, .Curve3D.Points.Count.ToString})
@@ -164,6 +168,9 @@ Public Class ModelTests
         ' The stations of a slab region's design profile (the first attribute of each AstPoint line).
         Dim Dists = Function(X As cDetailedModel) CType(X(DetModelTypes.Slabs).DetObjects.Item(0), cDetObjectSlab).GetDetRegions()(1).TopProf.Points.Skip(1).Select(Function(P) P.Dist)
         If inSameText Then Assert.Equal(Dists(M), Dists(M2))
+        ' The names of the beams a continuous beam is made of.
+        Dim BeamIDs = Function(X As cDetailedModel) CType(X(DetModelTypes.BeamsRC).DetObjects.Item(0), cDetObjBeamRC).SDBeamObject.Beams.Items.Skip(1).Select(Function(b) b.IDName & "")
+        If inSameText Then Assert.Equal({"B1", "B2"}, BeamIDs(M2))
         W = New cXMLFile(F2, OpenMode.Output)
         M2.WriteToXML(W, 0)
         W.CloseFile()
