@@ -190,6 +190,24 @@ Public Class GeometryTests
         Next
     End Sub
 
+    ' A transform written and read back keeps its shift, Z offset and rotation.
+    <Fact>
+    Public Sub XmlWriteThenReadKeepsATransform()
+        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_geo_" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim t As New sTransforms2D(0)
+        t.Dx = 2 : t.ZOffset = 5 : t.Rz = 30
+        Dim x As New cXMLFile(f, OpenMode.Output)
+        t.WriteToXML(x, 0)
+        x.CloseFile()
+        Dim t2 As New sTransforms2D(0)
+        x = New cXMLFile(f, OpenMode.Input)
+        x.ReadNextLine()
+        t2.ReadFromXML(x, "/Transformation")
+        x.CloseFile()
+        File.Delete(f)
+        Assert.Equal({2.0, 5.0, 30.0}, {t2.Dx, t2.ZOffset, t2.Rz})
+    End Sub
+
     '------------------------------------------------------------------ 3D
     ' A wall face standing on its plan line, from the panel bottom Z 1 to Z 4, is moved to the line's
     ' start and turned by its mid-plane normal onto Z, as sEDWallPanel does for its elevation: the
