@@ -107,6 +107,18 @@ Public Class CoreModelTests
         Assert.IsType(Of cHostWarning)(model.Messages(0))
         Assert.Same(model.Messages, model.Messages(0).Container)
     End Sub
+
+    <Fact>
+    Public Sub DesignValueCopyKeepsTheVariesFlags()
+        Dim source As New cDesignInteger With {.SpecifiedValue = 4, .Varies = True, .AllowVaries = True, .ProgramDeterminedValueVaries = True}
+        Dim copy As New cDesignInteger(source)
+        Assert.Equal(4, copy.SpecifiedValue)
+        Assert.Equal({True, True, True}, {copy.Varies, copy.AllowVaries, copy.ProgramDeterminedValueVaries})
+        Dim d As New cDesignDouble With {.AllowVaries = True}
+        Assert.True(New cDesignDouble(d).AllowVaries)
+        Dim b As New cDesignBoolean With {.Varies = True}
+        Assert.True(New cDesignBoolean(b).Varies)
+    End Sub
 End Class
 
 <Collection("ZenvoTia core")>
