@@ -119,6 +119,18 @@ Public Class CoreModelTests
         Dim b As New cDesignBoolean With {.Varies = True}
         Assert.True(New cDesignBoolean(b).Varies)
     End Sub
+
+    <Fact>
+    Public Sub LengthToleranceInMillimetresFollowsTheTemplateLength()
+        Dim model = CoreFixture.NewModel()
+        model.DatabaseUnits = New cUnits With {.Length = cUnits.eLength.mm, .Force = cUnits.eForce.N, .Temperature = cUnits.eTemperature.C}
+        Dim dimensions As New cDimensions(False)
+        dimensions.Container = model
+        dimensions.Initialize()
+        ' 0.001 x the 1000 mm template length, not the 1/120 ft meant for feet.
+        Assert.Equal(1.0, dimensions.LengthTol, 9)
+        Assert.Equal(100.0, dimensions.CuttingPlaneTol, 9)
+    End Sub
 End Class
 
 <Collection("ZenvoTia core")>
