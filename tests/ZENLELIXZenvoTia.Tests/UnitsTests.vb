@@ -88,6 +88,16 @@ Public Class UnitsTests
     End Sub
 
     <Fact>
+    Public Sub FeetAndInchesWithTwoDecimalPointsInTheInchesAreRejected()
+        Dim model = CoreFixture.NewModel()
+        Dim text = "5'6.5"""
+        Assert.True(CheckCell(model, text))
+        Assert.Equal(66.5, CDbl(text), 9)
+        text = "5'6.5.5"""
+        Assert.False(CheckCell(model, text))
+    End Sub
+
+    <Fact>
     Public Sub UnitsDialogQuickDefaultsChangeTheSetAndCancelRestoresIt()
         Dim model = CoreFixture.NewModel()
         Dim lengths = Function() model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length
