@@ -178,4 +178,17 @@ Public Class UnitsTests
         Assert.Equal(cDisplayUnit.GetDisplayValue(30.0, cDisplayUnit.eType.Length),
                      cDisplayUnit.FormatNumberForScreenDisplay(model, 30.0, cDisplayUnit.eType.Length, False, False, True))
     End Sub
+
+    <Fact>
+    Public Sub ExcelUnitsReadTonfWithAMetricLengthWrittenTogether()
+        CoreFixture.NewModel()
+        Dim units As cUnits = Nothing
+        Dim special As cDisplayUnit.eLengthSpecial
+        Assert.True(cDisplayUnit.GetExcelUnits("tonfCM", cDisplayUnit.eType.Moment, units, special, True))
+        Assert.Equal(cUnits.eLength.cm, units.Length)
+        Assert.Equal(cUnits.eForce.tonf, units.Force)
+        Assert.True(cDisplayUnit.GetExcelUnits("Mtonf", cDisplayUnit.eType.Moment, units, special, True))
+        Assert.Equal(cUnits.eLength.m, units.Length)
+        Assert.Equal(cUnits.eForce.tonf, units.Force)
+    End Sub
 End Class
