@@ -167,4 +167,19 @@ Public Class GraphTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub SnapFunctionListNamesABlankLegendByItsIndexSoItReadsBack()
+        Using host As New GraphHost()
+            Dim dead, blank As Integer
+            host.Graph.AddPlotFunction(dead)
+            host.Graph.PlotFunction(dead).Alive = False
+            host.Graph.AddPlotFunction(blank)
+            host.Graph.PlotFunction(blank).LegendText = ""
+            Dim list() As String = Nothing
+            host.Graph.GetDescriptionList("SnapFunction", list)
+            Assert.Equal({"Blue", "Plot Function 2"}, list)
+            Assert.Equal(blank, CInt(host.Graph.ConvertFrom("SnapFunction", list(1), False)))
+        End Using
+    End Sub
 End Class
