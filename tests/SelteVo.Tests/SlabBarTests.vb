@@ -97,4 +97,14 @@ Public Class SlabBarTests
         Assert.Equal(Laid, Ends(M2))
     End Sub
 
+    ' Both rebar plans outline every one of the six strips, an edge line on each side.
+    <Fact>
+    Public Sub RebarPlansOutlineEveryStrip()
+        DetailNew(Sample("SAFE.csx"))
+        For Each D As String In {"Slab Rebar Plan - Top Bars", "Slab Rebar Plan - Bottom Bars"}
+            Dim L As sLines2D = Views(D).Single().View2D.Lines
+            Assert.Equal(12, Enumerable.Range(1, L.Count).Count(Function(i) L.Item(i).DisplayTag = RCDetViewItems.RebarStripOL.ToString))
+        Next
+    End Sub
+
 End Class
