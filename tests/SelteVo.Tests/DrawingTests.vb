@@ -22,6 +22,14 @@ Public Class DrawingTests
         cApp.UndoList = New cOperations
     End Sub
 
+    ' An ISO sheet is sized in inches at 25.4 mm to the inch: A1, 841 x 594 mm, is 33.11 x 23.39.
+    <Fact>
+    Public Sub MetricSheetIsSizedInInches()
+        Dim S As New sDODrawingSizesList(0.0)
+        Assert.Equal(33.11, S.GetDrawingWidth(2, 4), 2)
+        Assert.Equal(23.39, S.GetDrawingHeight(2, 4), 2)
+    End Sub
+
     ' A plan view in drawing units: a w x h rectangle at the origin, a dimension line under it
     ' and a text in it.
     Private Shared Function PlanView(ByVal w As Double, ByVal h As Double, ByVal cap As String) As cGrView2D
