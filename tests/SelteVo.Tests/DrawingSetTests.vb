@@ -51,6 +51,17 @@ Public Class DrawingSetTests
         Assert.Equal({"SC-1", "SC-2", "SC-3"}, Enumerable.Range(0, S.Count).Select(Function(i) S.Item(i).Caption))
     End Sub
 
+    ' Column C1 with two more bars in its upper story than in its lower one gets two sections for the
+    ' column section table, each with only its own outline and bars.
+    <Fact>
+    Public Sub ColumnSectionTableDrawsEachSectionOnItsOwn()
+        Run("ETABS.csx", Function(t) New Regex("<BarsAlongX>3-#8</BarsAlongX>").Replace(t, "<BarsAlongX>4-#8</BarsAlongX>", 1))
+        Dim V As sViews2D = CType(cAppDet.DetModel(DetModelTypes.ColumnsRC).DetObjects.Item(0), cDetObjColumnStackRC).GenerateSectionViewsForTable()
+        Assert.Equal(2, V.Count)
+        Assert.Equal({1, 1}, {V.Items(1).Areas.Count, V.Items(2).Areas.Count})
+        Assert.Equal({8, 10}, {V.Items(1).Points.Count, V.Items(2).Points.Count})
+    End Sub
+
     ' A mat beside the slab: the slab's opening changes the slab plan, and the mat plan is the same
     ' with or without it.
     <Fact>
