@@ -80,4 +80,33 @@ Public Class RayTracerTests
             Assert.True(untraced > W * W \ 2, "untraced pixels " & untraced)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub CylinderSeenAlongItsAxisIsHitOnTheNearerCap()
+        Dim scene = MakeScene()
+        Dim red As New RT.SolidMaterial(New RT.Color(1, 0, 0), 0, 0, 0)
+        ' Axis z through the origin, r 1, h 4: the caps lie at z = 2 and z = -2.
+        Dim cylinder As New RT.CylinderShape(New RT.Vector(0, 0, 0), New RT.Vector(0, 0, 1), 1, 4, red, red)
+        cylinder.Scene = scene
+        Dim fromBelow = cylinder.Intersect(New RT.Ray(New RT.Vector(0, 0, -10), New RT.Vector(0, 0, 1)))
+        Assert.True(fromBelow.IsHit)
+        Assert.Equal(8.0, fromBelow.Distance, 9)
+        Assert.Equal(-2.0, fromBelow.Position.z, 9)
+        Dim fromAbove = cylinder.Intersect(New RT.Ray(New RT.Vector(0, 0, 10), New RT.Vector(0, 0, -1)))
+        Assert.True(fromAbove.IsHit)
+        Assert.Equal(8.0, fromAbove.Distance, 9)
+        Assert.Equal(2.0, fromAbove.Position.z, 9)
+    End Sub
+
+    <Fact>
+    Public Sub QuadWithTwoEqualCornersIsHitAsATriangle()
+        Dim scene = MakeScene()
+        Dim green As New RT.SolidMaterial(New RT.Color(0, 1, 0), 0, 0, 0)
+        ' Corners 2 and 3 coincide, so the panel is the triangle (-5,-5), (5,-5), (0,5) in the plane x = -2.
+        Dim triangle As New RT.PlaneQuad(New RT.Vector(-2, -5, -5), New RT.Vector(-2, 5, -5), New RT.Vector(-2, 5, -5), New RT.Vector(-2, 0, 5), green, green, scene)
+        triangle.CalculateLimits(scene.Camera3, W, W, 0, 0, 1)
+        Dim info = triangle.Intersect(New RT.Ray(New RT.Vector(10, 0, 0), New RT.Vector(-1, 0, 0)))
+        Assert.True(info.IsHit)
+        Assert.Equal(12.0, info.Distance, 9)
+    End Sub
 End Class
