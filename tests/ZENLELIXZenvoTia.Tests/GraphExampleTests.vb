@@ -106,4 +106,25 @@ Public Class GraphExampleTests
                            Assert.True(black > r3.Height * 0.8, black & " of " & r3.Height)
                        End Sub)
     End Sub
+
+    <Fact>
+    Public Sub CursorLineExampleShowsTheCoordinateUnderTheMouse()
+        OpenExample(5, Sub(f)
+                           Dim pic = Find(Of PictureBox)(f, "picBox1")
+                           Dim label = Find(Of Label)(f, "lblCoordinates1")
+                           Dim onMouseMove = GetType(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance)
+                           Dim seen As New List(Of Integer), home = Cursor.Position
+                           For Each px In {pic.Width \ 4, pic.Width \ 2}
+                               ' The example reads the screen cursor, so the mouse is put there before it moves.
+                               Cursor.Position = pic.PointToScreen(New Point(px, 5))
+                               Dim x = Cursor.Position.X - pic.PointToScreen(Point.Empty).X
+                               seen.Add(x)
+                               onMouseMove.Invoke(pic, {New MouseEventArgs(MouseButtons.None, 0, x, 5, 0)})
+                               Assert.Equal(Format(400.0 * x / pic.Width - 20, "0.######"), label.Text)
+                           Next
+                           ' The pointer goes back, so it moves over no later test's window.
+                           Cursor.Position = home
+                           Assert.NotEqual(seen(0), seen(1))
+                       End Sub)
+    End Sub
 End Class
