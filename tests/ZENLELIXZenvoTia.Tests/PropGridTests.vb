@@ -284,6 +284,16 @@ Public Class PropGridTests
     End Sub
 
     <Fact>
+    Public Sub AvdImageItemResetsToItsDefaultAfterARefresh()
+        ' The item has no file, so Refresh lets go of the current image and loads none.
+        Dim logo As New ZenleLixAvdPropertyGrid.PropertyItemImage("Logo", New Bitmap(4, 4), "")
+        logo.Refresh()
+        Assert.Null(logo.Value)
+        logo.SetDefaultValue()
+        Assert.Equal(4, logo.Value.Width)
+    End Sub
+
+    <Fact>
     Public Sub F1OnAFormOpensTheHelpViewerAtTheTopicTheProgramControlMapsItTo()
         Dim pier = PierInModel(10.0)
         xApplication.ProgramControl = New cPropGridHelpHost
