@@ -113,6 +113,12 @@ Public Class cEditorFooting
     Public Property Unit As cUnits.eLength = cUnits.eLength.inch
 End Class
 
+''' <summary>A host's object with a design integer that the user has not specified yet.</summary>
+Public Class cEditorBay
+    <Editor(GetType(cCalculatorEditor), GetType(UITypeEditor)), cUnit(cDisplayUnit.eType.UnitlessInteger, cUnitAttribute.eCheckMin.CanNotBeLessThan, 0R, 0)>
+    Public Property Bays As New cDesignInteger
+End Class
+
 <Collection("ZenvoTia core")>
 Public Class PropGridEditorTests
     Private Shared Function Context(row As GridItem) As ITypeDescriptorContext
@@ -231,6 +237,25 @@ Public Class PropGridEditorTests
                     Assert.Equal("OK", answer.Answered)
                     Assert.Equal(Of Object)(8, result)
                 End Using
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CalculatorEditorSetsADesignIntegerThatHasNoValueYet()
+        CoreFixture.NewModel()
+        Dim bay As New cEditorBay
+        Using grid As New PropertyGrid With {.SelectedObject = bay}
+            Using dialog = DialogScript.For(Of fCalculator)(
+                Sub(f)
+                    DirectCast(f.Controls.Find("txtFormula", True)(0), TextBox).Text = "3"
+                    DirectCast(f.Controls.Find("cmdCalculate", True)(0), Button).PerformClick()
+                    DirectCast(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                End Sub)
+                Dim result = Edit(PropGridUi.Row(grid, "Bays"), Nothing)
+                dialog.Check()
+                Assert.Same(bay.Bays, result)
+                Assert.Equal(3, bay.Bays.SpecifiedValue)
             End Using
         End Using
     End Sub
