@@ -208,6 +208,32 @@ Public Class GeometryTests
         Assert.Equal({2.0, 5.0, 30.0}, {t2.Dx, t2.ZOffset, t2.Rz})
     End Sub
 
+    ' A dimension line and a callout keep their IDName and Tag through a save and reload.
+    <Fact>
+    Public Sub XmlWriteThenReadKeepsTheIdsOfDimLinesAndCallouts()
+        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_geo_" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim dl As New sDimLine2D("12", 0, 0, 4, 0) With {.IDName = "D7", .Tag = "Top"}
+        Dim co As New sCallOut2D("4-#5", 2, 3, 4, 1) With {.IDName = "C3", .Tag = "Bars"}
+        Dim x As New cXMLFile(f, OpenMode.Output)
+        dl.WriteToXML(x, 0)
+        co.WriteToXML(x, 0)
+        x.CloseFile()
+
+        Dim dl2 As New sDimLine2D(""), co2 As New sCallOut2D("")
+        x = New cXMLFile(f, OpenMode.Input)
+        While Not x.EOF
+            x.ReadNextLine()
+            Select Case x.TagText
+                Case "DimLine" : dl2.ReadFromXML(x, "/DimLine")
+                Case "Callout" : co2.ReadFromXML(x, "/Callout")
+            End Select
+        End While
+        x.CloseFile()
+        File.Delete(f)
+
+        Assert.Equal({"D7", "Top", "C3", "Bars"}, {dl2.IDName, dl2.Tag, co2.IDName, co2.Tag})
+    End Sub
+
     '------------------------------------------------------------------ 3D
     ' A wall face standing on its plan line, from the panel bottom Z 1 to Z 4, is moved to the line's
     ' start and turned by its mid-plane normal onto Z, as sEDWallPanel does for its elevation: the
