@@ -234,6 +234,22 @@ Public Class GeometryTests
         Assert.Equal({"D7", "Top", "C3", "Bars"}, {dl2.IDName, dl2.Tag, co2.IDName, co2.Tag})
     End Sub
 
+    ' A file read into a cXMLArray reads back line by line to its last line, then reports its end.
+    <Fact>
+    Public Sub XmlArrayReadsAFileBackToItsEnd()
+        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_geo_" & Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllLines(f, {"<Shapes>", "<Caption>A</Caption>", "</Shapes>"})
+        Dim a As New cXMLArray
+        a.ReadFromFile(f)
+        File.Delete(f)
+        a.GotoBegining()
+        Dim lines As New List(Of String)
+        While Not a.EOF
+            lines.Add(a.ReadNextLine())
+        End While
+        Assert.Equal({"<Shapes>", "<Caption>A</Caption>", "</Shapes>"}, lines)
+    End Sub
+
     '------------------------------------------------------------------ 3D
     ' A wall face standing on its plan line, from the panel bottom Z 1 to Z 4, is moved to the line's
     ' start and turned by its mid-plane normal onto Z, as sEDWallPanel does for its elevation: the
