@@ -250,6 +250,14 @@ Public Class GeometryTests
         Assert.Equal({"<Shapes>", "<Caption>A</Caption>", "</Shapes>"}, lines)
     End Sub
 
+    ' Fractional margins are taken of the box as it was: 10 x 4 with 10% each side gives 12 x 4.8.
+    <Fact>
+    Public Sub FractionalMarginsUseTheBoxSizeBeforeTheMove()
+        Dim b As New sBounds2D(0.0, 0.0, 10.0, 4.0)
+        b.AdjustByMargins(New sMargins2D(0.1, 0.1, 0.1, 0.1, False))
+        Assert.Equal({-1.0, -0.4, 11.0, 4.4}, {b.MinX, b.MinY, b.MaxX, b.MaxY}.Select(Function(v) Math.Round(v, 9)))
+    End Sub
+
     '------------------------------------------------------------------ 3D
     ' A wall face standing on its plan line, from the panel bottom Z 1 to Z 4, is moved to the line's
     ' start and turned by its mid-plane normal onto Z, as sEDWallPanel does for its elevation: the
