@@ -91,6 +91,15 @@ Public Class PrefsPrintTests
         End With
     End Sub
 
+    ' The engineering scale 1''=0'-3'' is a factor of 3, and the next scale up from the smallest
+    ' (1''=0'-1'') is that scale itself.
+    <Fact>
+    Public Sub EngineeringScalesGiveTheirFactors()
+        Dim L As New sDODrawingScalesList(0)
+        Assert.Equal(3.0, L.GetFactor("1''=0'-3''"))
+        Assert.Equal(1.0, L.FindClosestHigherScaleFact(1))
+    End Sub
+
     ' An ACI model in kN-m gets the metric list; the standard's imperial scale names map onto it.
     <Fact>
     Public Sub ImperialStandardInMetricUnitsDrawsItsPlansAtAMetricScale()
