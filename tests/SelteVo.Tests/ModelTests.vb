@@ -110,6 +110,20 @@ Public Class ModelTests
         Assert.Equal(2 * 3, cAppDet.DetModel(DetModelTypes.BeamsRC).RebarSchedule.Count)
     End Sub
 
+    ' The wall stacks' Bill of Quantities view is the BOQ of their schedule (size, total length,
+    ' weight), not the rebar table.
+    <Fact>
+    Public Sub WallStackBOQViewHoldsTheBillOfQuantities()
+        DetailNew(Sample("ETABS.csx"))
+        Dim S As cDetailedSubModel = cAppDet.DetModel(DetModelTypes.WallStack)
+        Dim BV As cDetBaseView = Enumerable.Range(0, S.BaseViews.Count).Select(Function(i) S.BaseViews.Item(i)).Single(Function(v) v.ViewType = MemberDetViewTypes.BOQ)
+        Dim T As sTextTable = S.GetNewViewCopy(BV.IDName, BV.Caption).View2D.Tables.Tables(1)
+        Dim E As sTextTable = S.RebarSchedule.GenerateRebarBOQ("x").Tables.Tables(1)
+        Assert.True(E.NRows > 1)
+        Assert.Equal({"Size", "Total Length", "Weight"}, {T.CellText(1, 1), T.CellText(1, 2), T.CellText(1, 3)})
+        Assert.Equal(Enumerable.Range(2, E.NRows - 1).Select(Function(r) E.CellText(r, 1)), Enumerable.Range(2, T.NRows - 1).Select(Function(r) T.CellText(r, 1)))
+    End Sub
+
     ' Re-running against the previous detailing: the unchanged slab and beam keep their views; a
     ' moved beam gets new ones.
     <Fact>
