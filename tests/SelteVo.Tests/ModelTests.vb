@@ -124,6 +124,18 @@ Public Class ModelTests
         Assert.Equal(Enumerable.Range(2, E.NRows - 1).Select(Function(r) E.CellText(r, 1)), Enumerable.Range(2, T.NRows - 1).Select(Function(r) T.CellText(r, 1)))
     End Sub
 
+    ' Generating a column stack's bars again gives each column the same bar callouts, not a second set.
+    <Fact>
+    Public Sub ColumnBarCallsAreMadeAfreshWhenTheBarsAreGeneratedAgain()
+        DetailNew(Sample("ETABS.csx"))
+        Dim C As cDetObjColumnStackRC = cAppDet.DetModel(DetModelTypes.ColumnsRC).DetObjects.Item(0)
+        Dim Calls = Function() Enumerable.Range(1, C.SDColumnObject.Columns.Count).Select(Function(i) C.SDColumnObject.Columns.Item(i).GetRebarCalls().Count).ToList()
+        Dim First As List(Of Integer) = Calls()
+        Assert.True(First.Sum() > 0)
+        C.GenerateRebars()
+        Assert.Equal(First, Calls())
+    End Sub
+
     ' Re-running against the previous detailing: the unchanged slab and beam keep their views; a
     ' moved beam gets new ones.
     <Fact>
