@@ -24,6 +24,27 @@ Public Class CalculatorTests
     End Sub
 
     <Fact>
+    Public Sub UnitConversionNamedWithM2AndChainedPowers()
+        Dim calc As New Calculator
+        Dim result As Double, err As String = ""
+        ' M2IN is a function name, not the memory M2 followed by IN.
+        Assert.True(calc.CalculateFormula("M2IN(1)", False, 0, False, result, err))
+        Assert.Equal(1 / 0.0254, result, 6)
+        ' Powers fold left to right: (2^3)^2.
+        Assert.True(calc.CalculateFormula("2^3^2", False, 0, False, result, err))
+        Assert.Equal(64.0, result, 9)
+    End Sub
+
+    <Fact>
+    Public Sub CloneAfterAFormulaWithBadSyntax()
+        Dim calc As New Calculator
+        Dim result As Double, err As String = ""
+        Assert.True(calc.CalculateFormula("1+1", False, 0, False, result, err))
+        Assert.False(calc.CalculateFormula("(1)+(2)*/3", False, 0, False, result, err))
+        Assert.NotNull(calc.Clone())
+    End Sub
+
+    <Fact>
     Public Sub ShiftDoubleClickOnATextBoxOpensTheCalculatorAndWritesItsResult()
         Dim model = CoreFixture.NewModel()
         model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.mm
