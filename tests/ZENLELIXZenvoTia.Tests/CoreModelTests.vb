@@ -74,6 +74,20 @@ Public Class CoreModelTests
     End Sub
 
     <Fact>
+    Public Sub PropertyUndoRecordedTwiceInAGroupKeepsTheFirstValue()
+        CoreFixture.NewModel()
+        Dim assignSet As New cAssignSet With {.Notes = "first"}
+        Dim group As New cUndoGroup("Edit")
+        group.Add(New cUndoAboutToModify(assignSet, "Notes"))
+        assignSet.Notes = "second"
+        group.Add(New cUndoAboutToModify(assignSet, "Notes"))
+        assignSet.Notes = "third"
+        Assert.Equal(1, group.Count)
+        group.Undo()
+        Assert.Equal("first", assignSet.Notes)
+    End Sub
+
+    <Fact>
     Public Sub ResetChangesPutsBackTheEditedItem()
         Dim model = CoreFixture.NewModel()
         Dim sets = model.AssignSets
