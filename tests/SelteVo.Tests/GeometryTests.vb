@@ -190,6 +190,74 @@ Public Class GeometryTests
         Next
     End Sub
 
+    ' A transform written and read back keeps its shift, Z offset and rotation.
+    <Fact>
+    Public Sub XmlWriteThenReadKeepsATransform()
+        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_geo_" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim t As New sTransforms2D(0)
+        t.Dx = 2 : t.ZOffset = 5 : t.Rz = 30
+        Dim x As New cXMLFile(f, OpenMode.Output)
+        t.WriteToXML(x, 0)
+        x.CloseFile()
+        Dim t2 As New sTransforms2D(0)
+        x = New cXMLFile(f, OpenMode.Input)
+        x.ReadNextLine()
+        t2.ReadFromXML(x, "/Transformation")
+        x.CloseFile()
+        File.Delete(f)
+        Assert.Equal({2.0, 5.0, 30.0}, {t2.Dx, t2.ZOffset, t2.Rz})
+    End Sub
+
+    ' A dimension line and a callout keep their IDName and Tag through a save and reload.
+    <Fact>
+    Public Sub XmlWriteThenReadKeepsTheIdsOfDimLinesAndCallouts()
+        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_geo_" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim dl As New sDimLine2D("12", 0, 0, 4, 0) With {.IDName = "D7", .Tag = "Top"}
+        Dim co As New sCallOut2D("4-#5", 2, 3, 4, 1) With {.IDName = "C3", .Tag = "Bars"}
+        Dim x As New cXMLFile(f, OpenMode.Output)
+        dl.WriteToXML(x, 0)
+        co.WriteToXML(x, 0)
+        x.CloseFile()
+
+        Dim dl2 As New sDimLine2D(""), co2 As New sCallOut2D("")
+        x = New cXMLFile(f, OpenMode.Input)
+        While Not x.EOF
+            x.ReadNextLine()
+            Select Case x.TagText
+                Case "DimLine" : dl2.ReadFromXML(x, "/DimLine")
+                Case "Callout" : co2.ReadFromXML(x, "/Callout")
+            End Select
+        End While
+        x.CloseFile()
+        File.Delete(f)
+
+        Assert.Equal({"D7", "Top", "C3", "Bars"}, {dl2.IDName, dl2.Tag, co2.IDName, co2.Tag})
+    End Sub
+
+    ' A file read into a cXMLArray reads back line by line to its last line, then reports its end.
+    <Fact>
+    Public Sub XmlArrayReadsAFileBackToItsEnd()
+        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_geo_" & Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllLines(f, {"<Shapes>", "<Caption>A</Caption>", "</Shapes>"})
+        Dim a As New cXMLArray
+        a.ReadFromFile(f)
+        File.Delete(f)
+        a.GotoBegining()
+        Dim lines As New List(Of String)
+        While Not a.EOF
+            lines.Add(a.ReadNextLine())
+        End While
+        Assert.Equal({"<Shapes>", "<Caption>A</Caption>", "</Shapes>"}, lines)
+    End Sub
+
+    ' Fractional margins are taken of the box as it was: 10 x 4 with 10% each side gives 12 x 4.8.
+    <Fact>
+    Public Sub FractionalMarginsUseTheBoxSizeBeforeTheMove()
+        Dim b As New sBounds2D(0.0, 0.0, 10.0, 4.0)
+        b.AdjustByMargins(New sMargins2D(0.1, 0.1, 0.1, 0.1, False))
+        Assert.Equal({-1.0, -0.4, 11.0, 4.4}, {b.MinX, b.MinY, b.MaxX, b.MaxY}.Select(Function(v) Math.Round(v, 9)))
+    End Sub
+
     '------------------------------------------------------------------ 3D
     ' A wall face standing on its plan line, from the panel bottom Z 1 to Z 4, is moved to the line's
     ' start and turned by its mid-plane normal onto Z, as sEDWallPanel does for its elevation: the

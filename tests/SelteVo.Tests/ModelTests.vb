@@ -30,6 +30,10 @@ Public Class ModelTests
         Dim sd As sSDModel = cAppDet.DetModel.GetSDModel()
         Assert.Equal({1, 1, 4, 6, 6, 2}, {sd.Slabs.Count, sd.Openings.Count, sd.Beams.Count, sd.Columns.Count, sd.RebarStrips.Count, sd.Tendons.Count})
         Assert.Equal(5, sd.GridSystems(1).GetPlanGridLinesInBounds(New sBounds2D({0, -10, -10, 500, 400})).Count)
+        ' A window crossed by grid B alone gives that one line.
+        Dim OneLine As sGridLines2D = sd.GridSystems(1).GetPlanGridLinesInBounds(New sBounds2D(200, 100, 300, 200))
+        Assert.Equal(1, OneLine.Count)
+        Assert.Equal("B", OneLine.GridLines(1).Caption)
         ' The tendons (sSDTendons.ReadFromXML): profile, force, ends.
         With sd.Tendons(2)
             Assert.Equal({"T2", "132", "Jack", "Anchor", "3", "7"}, {.IDName, .JackingForce.ToString, .StartType.ToString, .EndType.ToString, .CLPlan.Points.Count.ToString, .Curve3D.Points.Count.ToString})
@@ -106,6 +110,32 @@ Public Class ModelTests
         Assert.Equal(2 * 3, cAppDet.DetModel(DetModelTypes.BeamsRC).RebarSchedule.Count)
     End Sub
 
+    ' The wall stacks' Bill of Quantities view is the BOQ of their schedule (size, total length,
+    ' weight), not the rebar table.
+    <Fact>
+    Public Sub WallStackBOQViewHoldsTheBillOfQuantities()
+        DetailNew(Sample("ETABS.csx"))
+        Dim S As cDetailedSubModel = cAppDet.DetModel(DetModelTypes.WallStack)
+        Dim BV As cDetBaseView = Enumerable.Range(0, S.BaseViews.Count).Select(Function(i) S.BaseViews.Item(i)).Single(Function(v) v.ViewType = MemberDetViewTypes.BOQ)
+        Dim T As sTextTable = S.GetNewViewCopy(BV.IDName, BV.Caption).View2D.Tables.Tables(1)
+        Dim E As sTextTable = S.RebarSchedule.GenerateRebarBOQ("x").Tables.Tables(1)
+        Assert.True(E.NRows > 1)
+        Assert.Equal({"Size", "Total Length", "Weight"}, {T.CellText(1, 1), T.CellText(1, 2), T.CellText(1, 3)})
+        Assert.Equal(Enumerable.Range(2, E.NRows - 1).Select(Function(r) E.CellText(r, 1)), Enumerable.Range(2, T.NRows - 1).Select(Function(r) T.CellText(r, 1)))
+    End Sub
+
+    ' Generating a column stack's bars again gives each column the same bar callouts, not a second set.
+    <Fact>
+    Public Sub ColumnBarCallsAreMadeAfreshWhenTheBarsAreGeneratedAgain()
+        DetailNew(Sample("ETABS.csx"))
+        Dim C As cDetObjColumnStackRC = cAppDet.DetModel(DetModelTypes.ColumnsRC).DetObjects.Item(0)
+        Dim Calls = Function() Enumerable.Range(1, C.SDColumnObject.Columns.Count).Select(Function(i) C.SDColumnObject.Columns.Item(i).GetRebarCalls().Count).ToList()
+        Dim First As List(Of Integer) = Calls()
+        Assert.True(First.Sum() > 0)
+        C.GenerateRebars()
+        Assert.Equal(First, Calls())
+    End Sub
+
     ' Re-running against the previous detailing: the unchanged slab and beam keep their views; a
     ' moved beam gets new ones.
     <Fact>
@@ -164,10 +194,42 @@ Public Class ModelTests
         ' The stations of a slab region's design profile (the first attribute of each AstPoint line).
         Dim Dists = Function(X As cDetailedModel) CType(X(DetModelTypes.Slabs).DetObjects.Item(0), cDetObjectSlab).GetDetRegions()(1).TopProf.Points.Skip(1).Select(Function(P) P.Dist)
         If inSameText Then Assert.Equal(Dists(M), Dists(M2))
+        ' The names of the beams a continuous beam is made of.
+        Dim BeamIDs = Function(X As cDetailedModel) CType(X(DetModelTypes.BeamsRC).DetObjects.Item(0), cDetObjBeamRC).SDBeamObject.Beams.Items.Skip(1).Select(Function(b) b.IDName & "")
+        If inSameText Then Assert.Equal({"B1", "B2"}, BeamIDs(M2))
         W = New cXMLFile(F2, OpenMode.Output)
         M2.WriteToXML(W, 0)
         W.CloseFile()
         If inSameText Then Assert.Equal(File.ReadAllText(F1), File.ReadAllText(F2))
         File.Delete(F1) : File.Delete(F2)
+    End Sub
+
+    ' A sub model's base view by caption, generated anew.
+    Private Shared Function SubModelView(ByVal inType As DetModelTypes, ByVal inCap As String) As sView2D
+        Dim S As cDetailedSubModel = cAppDet.DetModel(inType)
+        Dim V As cDetBaseView = Enumerable.Range(0, S.BaseViews.Count).Select(Function(k) S.BaseViews.Item(k)).Single(Function(x) x.Caption = inCap)
+        S.GenerateNewView(V)
+        Return V.View2D
+    End Function
+
+    ' The tendons' bill counts the ends of both tendons of the sample (each jacked at one end,
+    ' anchored at the other).
+    <Fact>
+    Public Sub TendonBillCountsTheEndsOfEveryTendon()
+        DetailNew(Sample("SAFE.csx"))
+        Dim T As sTextTable = SubModelView(DetModelTypes.Tendons, "Tendon Bill of Quantities").Tables.Tables(1)
+        Assert.Equal({"Jacking Ends", "2", "Anchor Ends", "2"}, {T.CellText(T.NRows - 1, 2), T.CellText(T.NRows - 1, 3), T.CellText(T.NRows, 2), T.CellText(T.NRows, 3)})
+    End Sub
+
+    ' Expanding a beam out of a group takes only its own ID off the group's similar list, not the
+    ' IDs that merely start with it.
+    <Fact>
+    Public Sub ExpandedBeamLeavesTheLongerIDsOnTheSimilarList()
+        DetailNew(Sample("SAFE.csx"))
+        Dim S As cDetailedSubModel = cAppDet.DetModel(DetModelTypes.BeamsRC)
+        Dim B0 As cDetObjBeamRC = S.DetObjects.Item(0), ID As String = S.DetObjects.Item(1).SequenceID
+        B0.SetSimilarObjList(ID & "0," & ID)
+        S.ExandObjetGroup(B0, {"", ID})
+        Assert.Equal(ID & "0,", B0.SDBeamObject.SimilarList)
     End Sub
 End Class

@@ -74,6 +74,20 @@ Public Class CoreModelTests
     End Sub
 
     <Fact>
+    Public Sub PropertyUndoRecordedTwiceInAGroupKeepsTheFirstValue()
+        CoreFixture.NewModel()
+        Dim assignSet As New cAssignSet With {.Notes = "first"}
+        Dim group As New cUndoGroup("Edit")
+        group.Add(New cUndoAboutToModify(assignSet, "Notes"))
+        assignSet.Notes = "second"
+        group.Add(New cUndoAboutToModify(assignSet, "Notes"))
+        assignSet.Notes = "third"
+        Assert.Equal(1, group.Count)
+        group.Undo()
+        Assert.Equal("first", assignSet.Notes)
+    End Sub
+
+    <Fact>
     Public Sub ResetChangesPutsBackTheEditedItem()
         Dim model = CoreFixture.NewModel()
         Dim sets = model.AssignSets
@@ -106,6 +120,48 @@ Public Class CoreModelTests
         changer.SetCurrentType("Host Warning")
         Assert.IsType(Of cHostWarning)(model.Messages(0))
         Assert.Same(model.Messages, model.Messages(0).Container)
+    End Sub
+
+    <Fact>
+    Public Sub DesignValueCopyKeepsTheVariesFlags()
+        Dim source As New cDesignInteger With {.SpecifiedValue = 4, .Varies = True, .AllowVaries = True, .ProgramDeterminedValueVaries = True}
+        Dim copy As New cDesignInteger(source)
+        Assert.Equal(4, copy.SpecifiedValue)
+        Assert.Equal({True, True, True}, {copy.Varies, copy.AllowVaries, copy.ProgramDeterminedValueVaries})
+        Dim d As New cDesignDouble With {.AllowVaries = True}
+        Assert.True(New cDesignDouble(d).AllowVaries)
+        Dim b As New cDesignBoolean With {.Varies = True}
+        Assert.True(New cDesignBoolean(b).Varies)
+    End Sub
+
+    <Fact>
+    Public Sub LengthToleranceInMillimetresFollowsTheTemplateLength()
+        Dim model = CoreFixture.NewModel()
+        model.DatabaseUnits = New cUnits With {.Length = cUnits.eLength.mm, .Force = cUnits.eForce.N, .Temperature = cUnits.eTemperature.C}
+        Dim dimensions As New cDimensions(False)
+        dimensions.Container = model
+        dimensions.Initialize()
+        ' 0.001 x the 1000 mm template length, not the 1/120 ft meant for feet.
+        Assert.Equal(1.0, dimensions.LengthTol, 9)
+        Assert.Equal(100.0, dimensions.CuttingPlaneTol, 9)
+    End Sub
+
+    <Fact>
+    Public Sub TypeChangerChangesTheReplacedObjectAgainAndKeepsItsTypesAfterALanguageChange()
+        Dim model = CoreFixture.NewModel()
+        If Not cObjectFactory.AssemblyList.Any(Function(t) t.Assembly Is GetType(cHostError).Assembly) Then
+            cObjectFactory.InitializeAssemblyList({GetType(cHostError)})
+        End If
+        model.Messages.Add(New cHostError())
+        Dim changer As New cTypeChanger(Of cMessage)(model.Messages(0))
+        changer.AddType(Of cHostError)()
+        changer.AddType(Of cHostWarning)()
+        changer.SetChangeCollection(model.Messages)
+        changer.SetCurrentType("Host Warning")
+        changer.SetCurrentType("Host Error")
+        Assert.IsType(Of cHostError)(model.Messages(0))
+        xApplication.ChangeLangauge()
+        Assert.Equal({"Host Error", "Host Warning"}, changer.GetDescriptionList())
     End Sub
 End Class
 

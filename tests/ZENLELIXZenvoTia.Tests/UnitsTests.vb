@@ -88,6 +88,16 @@ Public Class UnitsTests
     End Sub
 
     <Fact>
+    Public Sub FeetAndInchesWithTwoDecimalPointsInTheInchesAreRejected()
+        Dim model = CoreFixture.NewModel()
+        Dim text = "5'6.5"""
+        Assert.True(CheckCell(model, text))
+        Assert.Equal(66.5, CDbl(text), 9)
+        text = "5'6.5.5"""
+        Assert.False(CheckCell(model, text))
+    End Sub
+
+    <Fact>
     Public Sub UnitsDialogQuickDefaultsChangeTheSetAndCancelRestoresIt()
         Dim model = CoreFixture.NewModel()
         Dim lengths = Function() model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length
@@ -149,5 +159,36 @@ Public Class UnitsTests
         ' The current set is a copy: changing it leaves the named set as saved.
         model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.ft
         Assert.Equal(cUnits.eLength.m, site(cDisplayUnit.eType.Length).Length)
+    End Sub
+
+    <Fact>
+    Public Sub ArchitecturalInchesThatRoundToTwelveCarryIntoTheNextFoot()
+        Dim model = CoreFixture.NewModel()
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.inch
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.AbsDist).Length = cUnits.eLength.inch
+        ' 35.7 in = 2 ft 11.7 in; whole inches round to 12, which is one more foot.
+        Assert.Equal("3' - 0''", cDisplayUnit.FormatNumberForScreenDisplay(model, 35.7, cDisplayUnit.eType.Length, False, True, True))
+    End Sub
+
+    <Fact>
+    Public Sub ArchitecturalLengthWithMetricAbsDistIsShownAsANumber()
+        Dim model = CoreFixture.NewModel()
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.inch
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.AbsDist).Length = cUnits.eLength.mm
+        Assert.Equal(cDisplayUnit.GetDisplayValue(30.0, cDisplayUnit.eType.Length),
+                     cDisplayUnit.FormatNumberForScreenDisplay(model, 30.0, cDisplayUnit.eType.Length, False, False, True))
+    End Sub
+
+    <Fact>
+    Public Sub ExcelUnitsReadTonfWithAMetricLengthWrittenTogether()
+        CoreFixture.NewModel()
+        Dim units As cUnits = Nothing
+        Dim special As cDisplayUnit.eLengthSpecial
+        Assert.True(cDisplayUnit.GetExcelUnits("tonfCM", cDisplayUnit.eType.Moment, units, special, True))
+        Assert.Equal(cUnits.eLength.cm, units.Length)
+        Assert.Equal(cUnits.eForce.tonf, units.Force)
+        Assert.True(cDisplayUnit.GetExcelUnits("Mtonf", cDisplayUnit.eType.Moment, units, special, True))
+        Assert.Equal(cUnits.eLength.m, units.Length)
+        Assert.Equal(cUnits.eForce.tonf, units.Force)
     End Sub
 End Class
