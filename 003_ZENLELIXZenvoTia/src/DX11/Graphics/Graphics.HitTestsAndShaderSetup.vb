@@ -537,11 +537,7 @@ NextBRep:
             String, ByVal Antialiasing As Boolean, ByVal Multisampling As Boolean) As Boolean
 
             Try
-                If (D3D IsNot Nothing) Then
-                    D3D.Shutdown()
-                    If FontBatch IsNot Nothing Then FontBatch.Dispose()
-                    FontBatch = Nothing
-                End If
+                ShutdownOldDevice()
                 D3D = New DX11(Me)
                 Dim result As Boolean
 

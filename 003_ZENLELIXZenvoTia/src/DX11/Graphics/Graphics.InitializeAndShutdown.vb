@@ -13,17 +13,23 @@ Partial Public Class Graphics
 
 #Region "Public Methods"
     ''' <summary>
+    ''' Shuts down the DX11 wrapper of an earlier Initialize, if there is one, and the font batch
+    ''' built on its device; the batch is rebuilt on first use.
+    ''' </summary>
+    Private Sub ShutdownOldDevice()
+        If D3D Is Nothing Then Return
+        D3D.Shutdown()
+        If FontBatch IsNot Nothing Then FontBatch.Dispose()
+        FontBatch = Nothing
+    End Sub
+
+    ''' <summary>
     ''' Creates a new DX11 wrapper and rebuilds everything that depends on its device. Returns False
     ''' on the first fatal failure. Texture shader and render texture failures are only reported.
     ''' </summary>
     Public Function Initialize(configuration As SystemConfiguration, windowHandle As IntPtr, ByRef inString() As String) As Boolean
         Try
-            If (D3D IsNot Nothing) Then
-                D3D.Shutdown()
-                ' The font batch was built on the old device; it is rebuilt on first use.
-                If FontBatch IsNot Nothing Then FontBatch.Dispose()
-                FontBatch = Nothing
-            End If
+            ShutdownOldDevice()
             D3D = New DX11(Me)
             If Not D3D.Initialize(configuration, windowHandle, inString) Then
                 Return False
@@ -232,12 +238,7 @@ Partial Public Class Graphics
     ''' </summary>
     Public Function Initialize(configuration As SystemConfiguration, windowHandle As IntPtr, ByRef inString() As String, DoMultiSampling As Boolean) As Boolean
         Try
-            If (D3D IsNot Nothing) Then
-                D3D.Shutdown()
-                ' The font batch was built on the old device; it is rebuilt on first use.
-                If FontBatch IsNot Nothing Then FontBatch.Dispose()
-                FontBatch = Nothing
-            End If
+            ShutdownOldDevice()
             D3D = New DX11(Me)
             If Not D3D.Initialize(configuration, windowHandle, inString, DoMultiSampling) Then
                 Return False
