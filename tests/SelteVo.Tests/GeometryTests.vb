@@ -160,15 +160,25 @@ Public Class GeometryTests
         Dim h As sPolygon2D = Pg("4,4 6,4 6,6 4,6")
         h.IsHole = True
         pgs.Add(h)
+        ' A transform keeps its shift, Z offset and rotation; a dimension line and a callout their
+        ' IDName and Tag.
+        Dim t As New sTransforms2D(0)
+        t.Dx = 2 : t.ZOffset = 5 : t.Rz = 30
+        Dim dl As New sDimLine2D("12", 0, 0, 4, 0) With {.IDName = "D7", .Tag = "Top"}
+        Dim co As New sCallOut2D("4-#5", 2, 3, 4, 1) With {.IDName = "C3", .Tag = "Bars"}
         Dim x As New cXMLFile(f, OpenMode.Output)
         x.WriteNodeStart("Shapes", 0)
         ln.WriteToXML(x, 1)
         pl.WriteToXML(x, 1)
         pgs.WriteToXML(x, 1)
+        t.WriteToXML(x, 1)
+        dl.WriteToXML(x, 1)
+        co.WriteToXML(x, 1)
         x.WriteNodeEnd("Shapes", 0)
         x.CloseFile()
 
         Dim ln2 As New sLine2D(0, 0, 0, 0), pg2 As New sPolygon2D(0), pgs2 As New sPolygons2D(0)
+        Dim t2 As New sTransforms2D(0), dl2 As New sDimLine2D(""), co2 As New sCallOut2D("")
         x = New cXMLFile(f, OpenMode.Input)
         While Not x.EOF
             x.ReadNextLine()
@@ -176,6 +186,9 @@ Public Class GeometryTests
                 Case "Line2D" : ln2.ReadFromXML(x, "/Line2D")
                 Case "Polygon2D" : pg2.ReadFromXML(x, "/Polygon2D")
                 Case "Polygons2D" : pgs2.ReadFromXML(x, "/Polygons2D")
+                Case "Transformation" : t2.ReadFromXML(x, "/Transformation")
+                Case "DimLine" : dl2.ReadFromXML(x, "/DimLine")
+                Case "Callout" : co2.ReadFromXML(x, "/Callout")
             End Select
         End While
         x.CloseFile()
@@ -188,49 +201,7 @@ Public Class GeometryTests
             Assert.Equal(ObjectCompareResults.ExactMatch, CType(pgs2.Polygons(i).CompareTo(pgs.Polygons(i)), ObjectCompareResults))
             Assert.Equal(pgs.Polygons(i).IsHole, pgs2.Polygons(i).IsHole)
         Next
-    End Sub
-
-    ' A transform written and read back keeps its shift, Z offset and rotation.
-    <Fact>
-    Public Sub XmlWriteThenReadKeepsATransform()
-        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_geo_" & Guid.NewGuid().ToString("N") & ".xml")
-        Dim t As New sTransforms2D(0)
-        t.Dx = 2 : t.ZOffset = 5 : t.Rz = 30
-        Dim x As New cXMLFile(f, OpenMode.Output)
-        t.WriteToXML(x, 0)
-        x.CloseFile()
-        Dim t2 As New sTransforms2D(0)
-        x = New cXMLFile(f, OpenMode.Input)
-        x.ReadNextLine()
-        t2.ReadFromXML(x, "/Transformation")
-        x.CloseFile()
-        File.Delete(f)
         Assert.Equal({2.0, 5.0, 30.0}, {t2.Dx, t2.ZOffset, t2.Rz})
-    End Sub
-
-    ' A dimension line and a callout keep their IDName and Tag through a save and reload.
-    <Fact>
-    Public Sub XmlWriteThenReadKeepsTheIdsOfDimLinesAndCallouts()
-        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_geo_" & Guid.NewGuid().ToString("N") & ".xml")
-        Dim dl As New sDimLine2D("12", 0, 0, 4, 0) With {.IDName = "D7", .Tag = "Top"}
-        Dim co As New sCallOut2D("4-#5", 2, 3, 4, 1) With {.IDName = "C3", .Tag = "Bars"}
-        Dim x As New cXMLFile(f, OpenMode.Output)
-        dl.WriteToXML(x, 0)
-        co.WriteToXML(x, 0)
-        x.CloseFile()
-
-        Dim dl2 As New sDimLine2D(""), co2 As New sCallOut2D("")
-        x = New cXMLFile(f, OpenMode.Input)
-        While Not x.EOF
-            x.ReadNextLine()
-            Select Case x.TagText
-                Case "DimLine" : dl2.ReadFromXML(x, "/DimLine")
-                Case "Callout" : co2.ReadFromXML(x, "/Callout")
-            End Select
-        End While
-        x.CloseFile()
-        File.Delete(f)
-
         Assert.Equal({"D7", "Top", "C3", "Bars"}, {dl2.IDName, dl2.Tag, co2.IDName, co2.Tag})
     End Sub
 

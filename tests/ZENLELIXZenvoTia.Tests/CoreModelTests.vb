@@ -120,6 +120,11 @@ Public Class CoreModelTests
         changer.SetCurrentType("Host Warning")
         Assert.IsType(Of cHostWarning)(model.Messages(0))
         Assert.Same(model.Messages, model.Messages(0).Container)
+        ' The replaced object changes again, and the type list survives a language change.
+        changer.SetCurrentType("Host Error")
+        Assert.IsType(Of cHostError)(model.Messages(0))
+        xApplication.ChangeLangauge()
+        Assert.Equal({"Host Error", "Host Warning"}, changer.GetDescriptionList())
     End Sub
 
     <Fact>
@@ -144,24 +149,6 @@ Public Class CoreModelTests
         ' 0.001 x the 1000 mm template length, not the 1/120 ft meant for feet.
         Assert.Equal(1.0, dimensions.LengthTol, 9)
         Assert.Equal(100.0, dimensions.CuttingPlaneTol, 9)
-    End Sub
-
-    <Fact>
-    Public Sub TypeChangerChangesTheReplacedObjectAgainAndKeepsItsTypesAfterALanguageChange()
-        Dim model = CoreFixture.NewModel()
-        If Not cObjectFactory.AssemblyList.Any(Function(t) t.Assembly Is GetType(cHostError).Assembly) Then
-            cObjectFactory.InitializeAssemblyList({GetType(cHostError)})
-        End If
-        model.Messages.Add(New cHostError())
-        Dim changer As New cTypeChanger(Of cMessage)(model.Messages(0))
-        changer.AddType(Of cHostError)()
-        changer.AddType(Of cHostWarning)()
-        changer.SetChangeCollection(model.Messages)
-        changer.SetCurrentType("Host Warning")
-        changer.SetCurrentType("Host Error")
-        Assert.IsType(Of cHostError)(model.Messages(0))
-        xApplication.ChangeLangauge()
-        Assert.Equal({"Host Error", "Host Warning"}, changer.GetDescriptionList())
     End Sub
 End Class
 

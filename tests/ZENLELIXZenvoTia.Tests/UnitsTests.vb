@@ -162,18 +162,12 @@ Public Class UnitsTests
     End Sub
 
     <Fact>
-    Public Sub ArchitecturalInchesThatRoundToTwelveCarryIntoTheNextFoot()
+    Public Sub ArchitecturalInchesCarryIntoTheNextFootAndAMetricAbsDistIsShownAsANumber()
         Dim model = CoreFixture.NewModel()
         model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.inch
         model.CurrentDisplayUnitSet(cDisplayUnit.eType.AbsDist).Length = cUnits.eLength.inch
         ' 35.7 in = 2 ft 11.7 in; whole inches round to 12, which is one more foot.
         Assert.Equal("3' - 0''", cDisplayUnit.FormatNumberForScreenDisplay(model, 35.7, cDisplayUnit.eType.Length, False, True, True))
-    End Sub
-
-    <Fact>
-    Public Sub ArchitecturalLengthWithMetricAbsDistIsShownAsANumber()
-        Dim model = CoreFixture.NewModel()
-        model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.inch
         model.CurrentDisplayUnitSet(cDisplayUnit.eType.AbsDist).Length = cUnits.eLength.mm
         Assert.Equal(cDisplayUnit.GetDisplayValue(30.0, cDisplayUnit.eType.Length),
                      cDisplayUnit.FormatNumberForScreenDisplay(model, 30.0, cDisplayUnit.eType.Length, False, False, True))
