@@ -622,7 +622,7 @@ Protected Overrides Sub InitializeMeFrom(ByVal value As cModelBase)
             ' Only the first cross hair item is carried over. The collection itself is always
             ' new, so the two charts never share the collection object.
             If v.m_GraphCrossHairCollection IsNot Nothing AndAlso v.m_GraphCrossHairCollection.Count > 0 Then
-                m_GraphCrossHairCollection.Add(v.m_GraphCrossHairCollection(0))
+                m_GraphCrossHairCollection.Add(New cGraphCrossHairs(v.m_GraphCrossHairCollection(0)))
             End If
             ' Flags and saved zoom values are copied as they stand, so a copied chart keeps
             ' the source's zoom state.
