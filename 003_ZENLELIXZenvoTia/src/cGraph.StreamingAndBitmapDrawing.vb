@@ -46,7 +46,12 @@ Partial Public Class cGraph
     <Browsable(False)>
     Public ReadOnly Property GraphImage As Image
         Get
-            If Not m_BackgroundImageSet Then DrawBackgroundBitmap()
+            If Not m_BackgroundImageSet Then
+                DrawBackgroundBitmap()
+                Dim oldPicBoxImage As Image = m_PicBox.BackgroundImage
+                m_PicBox.BackgroundImage = m_BackgroundBitmap.Clone
+                If oldPicBoxImage IsNot Nothing Then oldPicBoxImage.Dispose()
+            End If
             ' Returns a copy, so callers may change or dispose the image without touching the
             ' stored background. The background is drawn first if it is out of date.
             GraphImage = m_BackgroundBitmap.Clone
@@ -226,7 +231,9 @@ Partial Public Class cGraph
         ' the bitmap that the next DrawBackgroundBitmap call replaces.
         If Not m_BackgroundImageSet Then
             DrawBackgroundBitmap()
+            Dim oldPicBoxImage As Image = m_PicBox.BackgroundImage
             m_PicBox.BackgroundImage = m_BackgroundBitmap.Clone
+            If oldPicBoxImage IsNot Nothing Then oldPicBoxImage.Dispose()
         End If
 
     End Sub
@@ -288,6 +295,7 @@ Partial Public Class cGraph
         ElseIf m_IsDrawingToUserGraphics Then
             g = m_UserGraphics
         Else
+            If m_BackgroundBitmap IsNot Nothing Then m_BackgroundBitmap.Dispose()
             m_BackgroundBitmap = New Bitmap(m_PicBox.Width, m_PicBox.Height)
             g = Graphics.FromImage(m_BackgroundBitmap)
         End If
@@ -342,23 +350,31 @@ Partial Public Class cGraph
         g.Clear(Color.White)
 
         'Background color
-        g.FillRectangle(New SolidBrush(BackColor), axisClipBounds)
+        Using backBrush As New SolidBrush(BackColor)
+            g.FillRectangle(backBrush, axisClipBounds)
+        End Using
 
         'Plot background color
-        g.FillRectangle(New SolidBrush(BackColorPlot), plotRectangle)
+        Using plotBrush As New SolidBrush(BackColorPlot)
+            g.FillRectangle(plotBrush, plotRectangle)
+        End Using
 
         'Legend background color
         If Legend.Visible And (Not Legend.IsOverlappingGraph) Then
-            g.FillRectangle(New SolidBrush(BackColorPlot), legendRectangle)
+            Using legendBrush As New SolidBrush(BackColorPlot)
+                g.FillRectangle(legendBrush, legendRectangle)
+            End Using
         End If
 
         'Draw the cGraph Title
         With Title
             If Title.Visible Then
                 stringFormat.Alignment = Title.Alignment
-                g.DrawString(.Text, .Font, _
-                             New SolidBrush(.TextColor), _
-                             titleRectangle, stringFormat)
+                Using titleBrush As New SolidBrush(.TextColor)
+                    g.DrawString(.Text, .Font, _
+                                 titleBrush, _
+                                 titleRectangle, stringFormat)
+                End Using
             End If
         End With
 
@@ -576,15 +592,17 @@ Partial Public Class cGraph
                 legendY = CInt(labelY + tmpT.Height / 2)
 
                 Dim nameHeight As Integer = CInt(tmpT.Height + m_SpacePixels)
+                Dim legendEntryDrawn As Boolean = False
 
                 'Draw the legend
                 For i = 0 To PlotFunction.Count - 1
                     If PlotFunction(i).Alive And (Not PlotFunction(i).ExcludeFromLegend) Then
 
-                        If i > 0 Then
+                        If legendEntryDrawn Then
                             legendY += nameHeight
                             labelY += CInt(nameHeight)
                         End If
+                        legendEntryDrawn = True
                         g.DrawLine(PlotFunction(i).GetPen, legendX, legendY, legendX + tickReference, legendY)
                         g.DrawString(PlotFunction(i).LegendText, Legend.TextFont, _
                                          New SolidBrush(Legend.TextColor), _
@@ -627,7 +645,8 @@ Partial Public Class cGraph
         ' handler will draw again.
         m_BackgroundImageSet = True
 
-        g.Dispose()
+        stringFormat.Dispose()
+        If Not m_IsDrawingToUserGraphics Then g.Dispose()
 
     End Sub
 
@@ -771,6 +790,7 @@ Partial Public Class cGraph
                                 End If
                             End If
                         End If
+                        pen.Dispose()
                     End If
                 End If
             End With
