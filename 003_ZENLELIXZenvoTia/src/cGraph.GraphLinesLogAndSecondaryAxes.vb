@@ -159,7 +159,6 @@ Partial Public Class cGraph
 
         Dim X As Double
         Dim Y As Double
-        Dim b As New SolidBrush(Me.m_SnapColoredDotColor)
         Dim RadiusPixels As Integer = Me.m_SnapColoredDotRadiusPixels
 
         If m_SavedPlotRectangle.Width = 0 Then Exit Sub
@@ -176,7 +175,9 @@ Partial Public Class cGraph
             If SetMousePixelsFromCoordinates(.CoordinateX, .CoordinateY, X, Y) = True Then
                 ' The ellipse's bounding box is centred on the point: a radius of 4 at (100,
                 ' 50) gives a box at (96, 46) that is 8 by 8.
-                g.FillEllipse(b, CInt(X - RadiusPixels), CInt(Y - RadiusPixels), 2 * RadiusPixels, 2 * RadiusPixels)
+                Using b As New SolidBrush(Me.m_SnapColoredDotColor)
+                    g.FillEllipse(b, CInt(X - RadiusPixels), CInt(Y - RadiusPixels), 2 * RadiusPixels, 2 * RadiusPixels)
+                End Using
             End If
         End With
 
@@ -312,6 +313,7 @@ Partial Public Class cGraph
                     y1_Pixels = y_Pixels + Axis.TicLength
 
                     P = New Pen(Axis.AxisScaleTextColor)
+                    Dim XLabelBrush As New SolidBrush(Axis.AxisScaleTextColor)
                     For i = 0 To NumberIncrements
                         ' Each increment is one decade, so the ticks are evenly spaced.
                         ' NumberIncrements is at least 1 from ScaleAxisLog.
@@ -327,14 +329,17 @@ Partial Public Class cGraph
                         Else
                             s = "1E+" & Format(v, "00")
                         End If
-                        g.DrawString(s, Axis.AxisScaleFont, New SolidBrush(Axis.AxisScaleTextColor), x_Pixels, AxisExponentRect.Y, sf)
+                        g.DrawString(s, Axis.AxisScaleFont, XLabelBrush, x_Pixels, AxisExponentRect.Y, sf)
                     Next
+                    XLabelBrush.Dispose()
+                    P.Dispose()
                 Else
                     sf.Alignment = StringAlignment.Far
                     v = StartValue - Increment
                     x1_Pixels = AxisDataRect.X + AxisDataRect.Width
                     x_Pixels = x1_Pixels - Axis.TicLength
                     P = New Pen(Axis.AxisScaleTextColor)
+                    Dim YLabelBrush As New SolidBrush(Axis.AxisScaleTextColor)
 
                     ' One fixed label height is used so that every label is centred the same
                     ' way on its tick.
@@ -348,9 +353,11 @@ Partial Public Class cGraph
                         Else
                             s = "1E+" & Format(v, "00")
                         End If
-                        g.DrawString(s, Axis.AxisScaleFont, New SolidBrush(Axis.AxisScaleTextColor), CInt(x_Pixels - m_SpacePixels / 2), CInt(y_Pixels - sz.Height / 2), sf)
+                        g.DrawString(s, Axis.AxisScaleFont, YLabelBrush, CInt(x_Pixels - m_SpacePixels / 2), CInt(y_Pixels - sz.Height / 2), sf)
 
                     Next
+                    YLabelBrush.Dispose()
+                    P.Dispose()
                 End If
             End If
             If Axis.GridVisible = True Then
@@ -394,6 +401,7 @@ Partial Public Class cGraph
                         Next
                     Next
                 End If
+                P.Dispose()
             End If
         End If
         Return True
@@ -555,7 +563,7 @@ Partial Public Class cGraph
                     y_Pixels = CInt(AxisSecondaryDataRect.Y + AxisSecondaryDataRect.Height - ((System.Math.Log10(SecondaryAxisData.AxisValue) - System.Math.Log10(MinValue)) / (System.Math.Log10(MaxValue) - System.Math.Log10(MinValue))) * AxisSecondaryDataRect.Height)
                 End If
                 g.DrawLine(P, x_Pixels, y_Pixels, x1_Pixels, y_Pixels)
-                sz = g.MeasureString(SecondaryAxisData.TextValue, Axis.AxisScaleFont)
+                sz = g.MeasureString(SecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont)
                 g.DrawString(SecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, New SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor), CInt(x1_Pixels + m_SpacePixels / 2), CInt(y_Pixels - sz.Height / 2), sf)
             Next
         End If
@@ -582,7 +590,9 @@ Partial Public Class cGraph
                     Rect.Width = Rect.Width - 2 * LineWidthOffset
                     Rect.Height = Rect.Height - 2 * LineWidthOffset
                 End If
-                g.DrawRectangle(New Pen(.LineColor, .LineWidth), Rect)
+                Using BorderPen As New Pen(.LineColor, .LineWidth)
+                    g.DrawRectangle(BorderPen, Rect)
+                End Using
             End If
         End With
         Return True
