@@ -268,7 +268,9 @@ Partial Public Class cGraph
                                 ' Slots left unused by skipped segments are dropped, so
                                 ' FillPolygon receives only the points that were written.
                                 ReDim Preserve PolygonPoint(NumPolygonPoints)
-                                g.FillPolygon(New SolidBrush(FunctionPen.Color), PolygonPoint)
+                                Using FillBrush As New SolidBrush(FunctionPen.Color)
+                                    g.FillPolygon(FillBrush, PolygonPoint)
+                                End Using
                             End If
                         End If
 
@@ -419,10 +421,14 @@ Partial Public Class cGraph
                         r.Width = CInt(s.Width) + 1
                         r.Height = s.Height
 
-                        g.FillRectangle(New SolidBrush(W.BackColor), r)
+                        Using BackBrush As New SolidBrush(W.BackColor)
+                            g.FillRectangle(BackBrush, r)
+                        End Using
 
                         sf.Alignment = W.Alignment
-                        g.DrawString(W.Text, W.Font, New SolidBrush(W.TextColor), r, sf)
+                        Using TextBrush As New SolidBrush(W.TextColor)
+                            g.DrawString(W.Text, W.Font, TextBrush, r, sf)
+                        End Using
 
                         If W.BorderLineVisible And W.BorderLineWidth > 1 Then
                             ' This is the ceiling of (width − 1) / 2. For example, a width of 4
@@ -436,7 +442,9 @@ Partial Public Class cGraph
                             r.Height = r.Height + 2 * iOutline
                         End If
                         If W.BorderLineVisible Then
-                            g.DrawRectangle(New Pen(W.BorderLineColor, W.BorderLineWidth), r)
+                            Using BorderPen As New Pen(W.BorderLineColor, W.BorderLineWidth)
+                                g.DrawRectangle(BorderPen, r)
+                            End Using
                         End If
 
                         'Save affected rectangle
@@ -502,7 +510,9 @@ Partial Public Class cGraph
                                 EndCoord_Y = pr.Y + pr.Height - ((Math.Log10(W.AttachLineFreeEndVerticalCoordinate) - Math.Log10(StartY)) / (Math.Log10(EndY) - Math.Log10(StartY))) * pr.Height
                             End If
 
-                            g.DrawLine(New Pen(W.AttachLineColor, W.AttachLineWidth), CornerX, CornerY, EndCoord_X, EndCoord_Y)
+                            Using AttachPen As New Pen(W.AttachLineColor, W.AttachLineWidth)
+                                g.DrawLine(AttachPen, CornerX, CornerY, EndCoord_X, EndCoord_Y)
+                            End Using
                         End If
 
                         'Save AttachmentLineFreeEndRectangle
@@ -522,6 +532,7 @@ Partial Public Class cGraph
                 End If
             Next i
 
+            sf.Dispose()
             Return True
         Catch ex As Exception
 
@@ -553,6 +564,8 @@ Partial Public Class cGraph
                 rec.Height = rec.Width
                 g.FillEllipse(BackBrush, rec)
                 g.DrawEllipse(BorderPen, rec)
+                BackBrush.Dispose()
+                BorderPen.Dispose()
             Case eMarkerShapeType.Square
                 BackBrush1 = New SolidBrush(MarkerColor)
                 s = 3
@@ -561,6 +574,7 @@ Partial Public Class cGraph
                 rec1.Width = 2 * s
                 rec1.Height = rec1.Width
                 g.FillRectangle(BackBrush1, rec1)
+                BackBrush1.Dispose()
             Case eMarkerShapeType.Diamond
                 Dim BackBrush3 As New SolidBrush(MarkerColor)
                 ' The diamond and the triangle reach 4 pixels from the centre, so they end up a
@@ -576,6 +590,7 @@ Partial Public Class cGraph
                 PolyLine(3).X = x
                 PolyLine(3).Y = y + shMarkerSize
                 g.FillPolygon(BackBrush3, PolyLine)
+                BackBrush3.Dispose()
             Case eMarkerShapeType.Triangle
                 Dim BackBrush2 As New SolidBrush(MarkerColor)
                 Dim shMarkerSize As Integer = 4
@@ -587,6 +602,7 @@ Partial Public Class cGraph
                 PolyLine(2).X = x - shMarkerSize
                 PolyLine(2).Y = y + shMarkerSize
                 g.FillPolygon(BackBrush2, PolyLine)
+                BackBrush2.Dispose()
 
             Case eMarkerShapeType.X
                 ' The arms reach 3 pixels along each diagonal, and the width-2 pen keeps the X
@@ -595,12 +611,14 @@ Partial Public Class cGraph
                 Dim r3 As Integer = 3
                 g.DrawLine(BorderPen3, x - r3, y - r3, x + r3, y + r3)
                 g.DrawLine(BorderPen3, x - r3, y + r3, x + r3, y - r3)
+                BorderPen3.Dispose()
 
             Case eMarkerShapeType.Cross
                 Dim BorderPen4 As New Pen(MarkerColor, 2) 'Linewidth 2
                 Dim r4 As Integer = 4
                 g.DrawLine(BorderPen4, x - r4, y, x + r4, y)
                 g.DrawLine(BorderPen4, x, y + r4, x, y - r4)
+                BorderPen4.Dispose()
 
         End Select
 
