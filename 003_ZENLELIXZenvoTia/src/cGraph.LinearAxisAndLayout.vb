@@ -29,6 +29,7 @@ Partial Public Class cGraph
         Dim IncrementAxisText As Double
         Dim i As Integer
         Dim Pen As Drawing.Pen
+        Dim Brush As Drawing.SolidBrush
         Dim Str As String
         Dim X As Integer
         Dim Y As Integer
@@ -69,6 +70,7 @@ Partial Public Class cGraph
                     Y = AxisDataRect.Y
                     Y1D = CInt(Y + Axis.SecondaryAxis.TicLength)
                     Pen = New Drawing.Pen(Axis.SecondaryAxis.AxisScaleTextColor)
+                    Brush = New Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor)
                     ' Iterate through the list of secondary axis data and draw a line on the scale and associated text value 
                     ' based on the tick length and fonts provided by the user.  
                     For i = 0 To Axis.SecondaryAxis.AxisData.Count - 1
@@ -82,9 +84,11 @@ Partial Public Class cGraph
                             TextSize = g.MeasureString(AxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont)
                             ' Secondary X labels are bottom-aligned in AxisDataRect, below ticks
                             ' that start at its top.
-                            g.DrawString(AxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, New Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor), CSng(X), CSng(AxisDataRect.Y + AxisDataRect.Height - TextSize.Height), sf)
+                            g.DrawString(AxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, Brush, CSng(X), CSng(AxisDataRect.Y + AxisDataRect.Height - TextSize.Height), sf)
                         End If
                     Next i
+                    Pen.Dispose()
+                    Brush.Dispose()
                 Else
                     sf.Alignment = Drawing.StringAlignment.Far
                     X = CInt(AxisDataRect.X + AxisDataRect.Width)
@@ -92,6 +96,7 @@ Partial Public Class cGraph
                     ' lines up with PlotRect.X.
                     X1D = CInt(X - Axis.SecondaryAxis.TicLength)
                     Pen = New Drawing.Pen(Axis.SecondaryAxis.AxisScaleTextColor)
+                    Brush = New Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor)
                     ' Iterate through the list of secondary axis data and draw a line on the scale and associated text value 
                     ' based on the tick length and font styles provided by the user.  
                     For j = 0 To Axis.SecondaryAxis.AxisData.Count - 1
@@ -103,9 +108,11 @@ Partial Public Class cGraph
                             Y = CInt(AxisDataRect.Y + AxisDataRect.Height - ((AxisData.AxisValue - Y1) / (X1 - Y1)) * AxisDataRect.Height)
                             g.DrawLine(Pen, CInt(X1D), CInt(Y), CInt(X), CInt(Y))
                             TextSize = g.MeasureString(AxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont)
-                            g.DrawString(AxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, New Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor), CSng(CInt(X1D - m_SpacePixels / 2)), CSng(CInt(Y - TextSize.Height / 2)), sf)
+                            g.DrawString(AxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, Brush, CSng(CInt(X1D - m_SpacePixels / 2)), CSng(CInt(Y - TextSize.Height / 2)), sf)
                         End If
                     Next j
+                    Pen.Dispose()
+                    Brush.Dispose()
                 End If
             End If
             '#########################################################################################################
@@ -138,6 +145,7 @@ Partial Public Class cGraph
                         End If
                     Next j
                 End If
+                Pen.Dispose()
             End If
         Else
             ' Draw exponent from linear scale.
@@ -154,7 +162,9 @@ Partial Public Class cGraph
                         AxisText = "E" & CStr(Exponent)
                     End If
                     sf.Alignment = Drawing.StringAlignment.Near
-                    g.DrawString(AxisText, Axis.AxisScaleFont, New Drawing.SolidBrush(Axis.AxisScaleTextColor), AxisExponentRect, sf)
+                    Brush = New Drawing.SolidBrush(Axis.AxisScaleTextColor)
+                    g.DrawString(AxisText, Axis.AxisScaleFont, Brush, AxisExponentRect, sf)
+                    Brush.Dispose()
                 End If
             End If
             '#########################################################################################################
@@ -171,6 +181,7 @@ Partial Public Class cGraph
                     Y = AxisDataRect.Y
                     Y1D = CInt(Y + Axis.TicLength)
                     Pen = New Drawing.Pen(Axis.AxisScaleTextColor)
+                    Brush = New Drawing.SolidBrush(Axis.AxisScaleTextColor)
                     ' Runs NumberIncrements + 1 times so that both ends of the axis get a tick.
                     For i = 0 To NumberIncrements
                         X = CInt(AxisDataRect.X + CDbl(i) / CDbl(NumberIncrements) * AxisDataRect.Width)
@@ -184,14 +195,17 @@ Partial Public Class cGraph
                         ' X labels share the exponent's row. FillDrawingRectangles puts
                         ' AxisExponentRect at the bottom of the X data strip, so each label sits
                         ' under its tick, centred on X.
-                        g.DrawString(Str, Axis.AxisScaleFont, New Drawing.SolidBrush(Axis.AxisScaleTextColor), CSng(X), CSng(AxisExponentRect.Y), sf)
+                        g.DrawString(Str, Axis.AxisScaleFont, Brush, CSng(X), CSng(AxisExponentRect.Y), sf)
                     Next i
+                    Pen.Dispose()
+                    Brush.Dispose()
                 Else
                     sf.Alignment = Drawing.StringAlignment.Far
                     IncrementAxisText = StartValue - Increment
                     X = CInt(AxisDataRect.X + AxisDataRect.Width)
                     X1D = CInt(X - Axis.TicLength)
                     Pen = New Drawing.Pen(Axis.AxisScaleTextColor)
+                    Brush = New Drawing.SolidBrush(Axis.AxisScaleTextColor)
                     ' Measured once only for its height, which centres each label vertically on
                     ' its tick.
                     TextSize = g.MeasureString("0.00", Axis.AxisScaleFont)
@@ -205,8 +219,10 @@ Partial Public Class cGraph
                         Str = Format(IncrementAxisText / Math.Pow(10, Exponent), AxisFormatString)
                         ' Far alignment ends the text at this point, half a spacing left of where
                         ' the tick starts.
-                        g.DrawString(Str, Axis.AxisScaleFont, New Drawing.SolidBrush(Axis.AxisScaleTextColor), CSng(CInt(X1D - m_SpacePixels / 2)), CSng(CInt(Y - TextSize.Height / 2)), sf)
+                        g.DrawString(Str, Axis.AxisScaleFont, Brush, CSng(CInt(X1D - m_SpacePixels / 2)), CSng(CInt(Y - TextSize.Height / 2)), sf)
                     Next i
+                    Pen.Dispose()
+                    Brush.Dispose()
                 End If
             End If
             '#########################################################################################################
@@ -265,9 +281,11 @@ Partial Public Class cGraph
                         End If
                     End If
                 End If
+                Pen.Dispose()
             End If
         End If
 
+        sf.Dispose()
         Return True
     End Function
 #End Region
