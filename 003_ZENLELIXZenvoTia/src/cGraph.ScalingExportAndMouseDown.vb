@@ -431,20 +431,24 @@ Partial Public Class cGraph
         picBox.Height = HeightInPixels
         Dim g As Graphics = picBox.CreateGraphics()
         Dim hdc As System.IntPtr = g.GetHdc()
+        Try
 
-        'Create the metafile.
-        Dim emf As New Imaging.Metafile(filename, hdc)
+            'Create the metafile.
+            Dim emf As New Imaging.Metafile(filename, hdc)
 
-        'Draw to the metafile
-        m_CurrentMetaFileGraphics = Drawing.Graphics.FromImage(emf)
-        DrawToUserGraphics(m_CurrentMetaFileGraphics, 0, 0, WidthInPixels, HeightInPixels)
-        ' The metafile Graphics is disposed before the metafile so the recorded drawing is
-        ' complete when the file closes. The HDC is released only after both, because g cannot be
-        ' drawn with while it holds the HDC.
-        m_CurrentMetaFileGraphics.Dispose()
-        emf.Dispose()
-        g.ReleaseHdc(hdc)
-        g.Dispose()
+            'Draw to the metafile
+            m_CurrentMetaFileGraphics = Drawing.Graphics.FromImage(emf)
+            DrawToUserGraphics(m_CurrentMetaFileGraphics, 0, 0, WidthInPixels, HeightInPixels)
+            ' The metafile Graphics is disposed before the metafile so the recorded drawing is
+            ' complete when the file closes. The HDC is released only after both, because g cannot be
+            ' drawn with while it holds the HDC.
+            m_CurrentMetaFileGraphics.Dispose()
+            emf.Dispose()
+        Finally
+            g.ReleaseHdc(hdc)
+            g.Dispose()
+            picBox.Dispose()
+        End Try
 
     End Sub
 
@@ -477,14 +481,18 @@ Partial Public Class cGraph
         DrawBackgroundBitmap()
         ' The PictureBox is given a clone, so later redraws of m_BackgroundBitmap do not change
         ' the displayed image until this is called again.
+        Dim oldImage As Image = m_PicBox.BackgroundImage
         m_PicBox.BackgroundImage = m_BackgroundBitmap.Clone
+        If oldImage IsNot Nothing AndAlso oldImage IsNot m_BackgroundBitmap Then oldImage.Dispose()
     End Sub
     ''' <summary>
     ''' The PictureBox gets a clone, so it holds its own copy separate from InPic.
     ''' </summary>
     Public Sub ReplaceBackgroundBitmapDirect(ByVal InPic As Bitmap)
         ' This is called when a new background bitmap is to be used by graph 
+        Dim oldImage As Image = m_PicBox.BackgroundImage
         m_PicBox.BackgroundImage = InPic.Clone
+        If oldImage IsNot Nothing AndAlso oldImage IsNot m_BackgroundBitmap AndAlso oldImage IsNot InPic Then oldImage.Dispose()
     End Sub
 
     ''' <summary>
