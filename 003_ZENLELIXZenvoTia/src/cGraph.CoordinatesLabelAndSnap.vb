@@ -727,7 +727,7 @@ Partial Public Class cGraph
                            StartY) / (StopY - StartY) * m_SavedPlotRectangle.Height)
 
               ElseIf m_YAxis.AxisType = cGraphAxis.eAxisType.Log Then
-                If PlotFunction.PlotPoints.Item(k).Y * PlotFunction.ScaleFactorY <= 0.0# Then
+                If PlotFunction.PlotPoints.Item(k - 1).Y * PlotFunction.ScaleFactorY <= 0.0# Then
                   ' This should never happen, but just continue if it does happen.
                   Continue For
                 End If
