@@ -26,6 +26,7 @@ Public Class cGraphAnnotationEditor
             Me.DoEditorFormOKCancel()
 
             ParentObj.DrawNow(False, False)
+            f.Dispose()
 
             ' The value passed in is returned as is. The dialog works on ParentObj.Annotation
             ' rather than on a returned copy.
