@@ -221,9 +221,9 @@ Public Class cGraphBorder
     End Function
 
     ''' <summary>
-    ''' Only the first character counts, compared without regard to case. "True" or "t" shows the
-    ''' border, and any other first letter hides it. The border already held by the graph is
-    ''' changed in place and returned, not a copy.
+    ''' Case is ignored. Text starting with "T" (such as "True" or "t") or equal to the row's own
+    ''' yes text shows the border. Any other text, empty included, hides it. The border already
+    ''' held by the graph is changed in place and returned, not a copy.
     ''' </summary>
     Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
 
@@ -251,7 +251,8 @@ Public Class cGraphBorder
             Border = GraphItem.LegendBorder
         End Select
 
-        If StrComp("T", BorderString.Substring(0, 1), CompareMethod.Text) = 0 Then
+        If BorderString.StartsWith("T", StringComparison.OrdinalIgnoreCase) OrElse _
+          StrComp(BorderString, fFormBaseZero.DBYesNo(True), CompareMethod.Text) = 0 Then
           Border.Visible = True
         Else
           Border.Visible = False
