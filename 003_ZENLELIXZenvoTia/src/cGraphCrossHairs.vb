@@ -352,7 +352,7 @@ Public Class cGraphCrossHairs
             CHair = GraphItem.MouseCrossHairs
         End Select
 
-        If StrComp("N", CrossHairString.Substring(0, 1), CompareMethod.Text) = 0 Then
+        If CrossHairString.Length = 0 OrElse StrComp("N", CrossHairString.Substring(0, 1), CompareMethod.Text) = 0 Then
           CHair.CrossHairType = cGraph.eMouseCrossHairType.None
         ElseIf StrComp("H", CrossHairString.Substring(0, 1), CompareMethod.Text) = 0 Then
           CHair.CrossHairType = cGraph.eMouseCrossHairType.Horizontal
