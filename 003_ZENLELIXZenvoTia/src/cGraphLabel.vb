@@ -256,14 +256,15 @@ Public Class cGraphLabel
         ' Alignment and wrapping apply only when MaxWidth is above 0. For example, MaxWidth 150
         ' wraps the text at a layout width of 150, while 0 or a negative value measures it
         ' unwrapped and without this format.
-        Dim myStringFormat As New StringFormat
-        myStringFormat.Alignment = m_Alignment
         Dim mySize As SizeF
-        If MaxWidth > 0 Then
-            mySize = g.MeasureString(m_Text, Me.Font, MaxWidth, myStringFormat)
-        Else
-            mySize = g.MeasureString(m_Text, Me.Font)
-        End If
+        Using myStringFormat As New StringFormat
+            myStringFormat.Alignment = m_Alignment
+            If MaxWidth > 0 Then
+                mySize = g.MeasureString(m_Text, Me.Font, MaxWidth, myStringFormat)
+            Else
+                mySize = g.MeasureString(m_Text, Me.Font)
+            End If
+        End Using
         Return mySize
     End Function
 
