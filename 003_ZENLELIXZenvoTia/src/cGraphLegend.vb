@@ -409,10 +409,10 @@ Public Class cGraphLegend
                 myCGraph = CType(context.Instance, cGraph)
                 Dim myLegend As New cGraphLegend
                 myLegend = myCGraph.Legend
-                ' Only the first character decides, compared without case. "True" or "t" make the
-                ' legend visible, while "Yes" or "False" hide it. An empty string makes Substring
-                ' throw.
-                If StrComp("T", s.Substring(0, 1), CompareMethod.Text) = 0 Then
+                ' A first character of T, compared without case, or the displayed yes text make
+                ' the legend visible; other text, empty included, hides it.
+                If s.StartsWith("T", StringComparison.OrdinalIgnoreCase) OrElse
+                   StrComp(fFormBaseZero.DBYesNo(True), s, CompareMethod.Text) = 0 Then
                     myLegend.Visible = True
                 Else
                     myLegend.Visible = False
@@ -428,7 +428,7 @@ Public Class cGraphLegend
         Public Overrides Function ConvertTo(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As System.Type) As Object
 
             ' This ignores destinationType and shows Visible through fFormBaseZero.DBYesNo.
-            ' ConvertFrom reads back only whether the first letter of the typed text is T.
+            ' ConvertFrom reads back this yes text, or a typed text whose first letter is T.
             If context Is Nothing Then Return value
             Dim myValue As cGraphLegend = CType(value, cGraphLegend)
             Return fFormBaseZero.DBYesNo(myValue.Visible)
