@@ -24,6 +24,7 @@ Public Class cGraphLineEditor
             f.ShowDialog()
 
             Me.DoEditorFormOKCancel()
+            f.Dispose()
 
             ParentObj.DrawNow(False, False)
 
