@@ -27,6 +27,7 @@ Public Class cGraphPlotFunctionEditor
             Me.DoEditorFormOKCancel()
 
             ParentObj.DrawNow(False, False)
+            f.Dispose()
 
             ' The value passed in is returned as is. The dialog works on
             ' ParentObj.PlotFunction rather than on a returned copy.
