@@ -57,8 +57,9 @@ Public Class cGraphicListBox
         e.DrawBackground()
         e.DrawFocusRectangle()
         Dim rect As Rectangle = e.Bounds
-        ' This read is outside the Try, so ImageList must be set before any item is drawn.
-        Dim s As Size = m_ImageList.ImageSize
+        ' This read is outside the Try, so an unset ImageList gives an empty image size here.
+        Dim s As Size = If(m_ImageList Is Nothing, Size.Empty, m_ImageList.ImageSize)
+        Dim textBrush As New SolidBrush(e.ForeColor)
         Try
             ' Items that are not cGraphicListBoxItem fail this cast and are drawn by the Catch
             ' using ToString. An Index of -1 also lands there and draws the control's Text.
@@ -67,16 +68,18 @@ Public Class cGraphicListBox
             If iIndex <> -1 Then
                 ImageList.Draw(e.Graphics, rect.Left, rect.Top, iIndex)
                 ' The text starts after the image width so it does not overlap the image.
-                e.Graphics.DrawString(tempItem.Text, e.Font, New SolidBrush(e.ForeColor), rect.Left + s.Width, rect.Top)
+                e.Graphics.DrawString(tempItem.Text, e.Font, textBrush, rect.Left + s.Width, rect.Top)
             Else
-                e.Graphics.DrawString(tempItem.Text, e.Font, New SolidBrush(e.ForeColor), rect.Left, rect.Top)
+                e.Graphics.DrawString(tempItem.Text, e.Font, textBrush, rect.Left, rect.Top)
             End If
         Catch exc As Exception
             If e.Index <> -1 Then
-                e.Graphics.DrawString(Me.Items(e.Index).ToString(), e.Font, New SolidBrush(e.ForeColor), rect.Left, rect.Top)
+                e.Graphics.DrawString(Me.Items(e.Index).ToString(), e.Font, textBrush, rect.Left, rect.Top)
             Else
-                e.Graphics.DrawString(MyBase.Text, e.Font, New SolidBrush(e.ForeColor), rect.Left, rect.Top)
+                e.Graphics.DrawString(MyBase.Text, e.Font, textBrush, rect.Left, rect.Top)
             End If
+        Finally
+            textBrush.Dispose()
         End Try
 
         ' The base raises DrawItem after the custom drawing.
