@@ -254,8 +254,8 @@ Imports System.ComponentModel
                         End If
                         m_OwnerGrid = Grid
                         AddHandler m_OwnerGrid.PropertyValueChanged, AddressOf Me.PropertyGrid_PropertyValueChanged
-                        m_PropertyName = context.PropertyDescriptor.Name
                     End If
+                    m_PropertyName = context.PropertyDescriptor.Name
                     Return New StandardValuesCollection(Lists)
                 End If
             End If
@@ -302,6 +302,7 @@ Imports System.ComponentModel
             If retVal IsNot Nothing Then
                 ' Shows the name at the pending index, so the grid shows the choice before it
                 ' is committed.
+                If retVal.IndexTemp < 0 Then Return String.Empty
                 Return retVal.ICollection(retVal.IndexTemp).Name
             End If
             Return MyBase.ConvertTo(context, culture, value, destinationType)
