@@ -33,6 +33,7 @@ Public Class cListBoxEditor
         Dim SortFlag As Integer
         If Not context Is Nothing And Not provider Is Nothing Then
             wfes = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
+            If dropDownEditor IsNot Nothing Then dropDownEditor.Dispose()
             dropDownEditor = New ListBox
             ' Add this to the list box
             dropDownEditor.Items.Clear()
@@ -90,7 +91,7 @@ Public Class cListBoxEditor
             ' EditValue.
             For i As Integer = 0 To NoOfItems
                 'Rem... Set the property value.
-                If StrComp(dropDownEditor.Text, NewItemStrings(i), 1) = 0 Then Return NewItemValues(i)
+                If NewItemStrings IsNot Nothing AndAlso StrComp(dropDownEditor.Text, NewItemStrings(i), 1) = 0 Then Return NewItemValues(i)
             Next
         End If
         Return MyBase.EditValue(context, provider, value)
