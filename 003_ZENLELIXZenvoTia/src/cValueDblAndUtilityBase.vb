@@ -645,7 +645,7 @@ Public MustInherit Class cUtilityBaseCollection(Of T As cUtilityBase)
             Return m_Data.Item(n)
         End Get
         Set(ByVal value As cUtilityBase)
-            m_Data(n) = TryCast(value, T)
+            ItemN(n) = DirectCast(value, T)
 
         End Set
     End Property
@@ -812,7 +812,6 @@ Public MustInherit Class cUtilityBaseCollection(Of T As cUtilityBase)
     ''' <remarks></remarks>
     Public Function GetEnumeratorGeneric() As IEnumerator(Of T)
         GetEnumeratorGeneric = m_Data.GetEnumerator
-        GetEnumeratorGeneric.MoveNext()
     End Function
 
 
@@ -826,7 +825,6 @@ Public MustInherit Class cUtilityBaseCollection(Of T As cUtilityBase)
     ''' <remarks></remarks>
     Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
         GetEnumerator = m_Data.GetEnumerator
-        GetEnumerator.MoveNext()
     End Function
 #End Region 'Enumerator
 #Region "ToString"
@@ -1198,10 +1196,10 @@ Public MustInherit Class cUtilityNamedCollection(Of T As cUtilityNamed)
             ' When the names match ignoring case, the key already maps to slot n and is left
             ' alone.
             If (Not String.Compare(olditem.Name, value.Name, True) = 0) Then
-                m_SortedData.Remove(MyBase.ItemN(n).Name)
                 ' If another item already holds the new name, this Add throws an
                 ' ArgumentException before the list slot is replaced.
                 m_SortedData.Add(value.Name, n)
+                m_SortedData.Remove(olditem.Name)
             End If
 
             MyBase.ItemN(n) = value
@@ -1317,10 +1315,10 @@ Public MustInherit Class cUtilityNamedCollection(Of T As cUtilityNamed)
         ' the index compares names ignoring case. The stored key keeps its old spelling but
         ' still matches.
         If (Not String.Compare(oldName, name, True) = 0) Then
-            m_SortedData.Remove(oldName)
             ' If another item already holds the new name, Add throws an ArgumentException. The
             ' exception reaches the Name setter before it stores the value.
             m_SortedData.Add(name, ii)
+            m_SortedData.Remove(oldName)
         End If
     End Sub
     ''' <summary>
@@ -1353,11 +1351,11 @@ Public MustInherit Class cUtilityNamedCollection(Of T As cUtilityNamed)
     Default Public Overloads ReadOnly Property ItemN(ByVal name As String) As T
         Get
             Dim i As Integer = GetIndex(name)
-            If (i > 0) Then
+            If (i >= 0) Then
                 Return ItemN(i)
             End If
 
-            'Else index <= 0
+            'Else index < 0
             Return Nothing
         End Get
     End Property
