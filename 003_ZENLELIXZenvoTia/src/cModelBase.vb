@@ -605,7 +605,7 @@ Public MustInherit Class cModelBase
                 ' Nothing is returned unless the first INamedCollection above this object is
                 ' held directly by a cModel.
                 If test IsNot Nothing AndAlso Not test.Container Is Nothing AndAlso TypeOf test.Container Is cModel Then
-                    Return CType(current, INamedCollection)
+                    Return CType(test, INamedCollection)
                 End If
             End If
 
