@@ -492,7 +492,7 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
          ' Live items minus protected positions must stay at least 1. With 3 live items and 2
          ' immutable the difference is 1 and deletion may go ahead. With 2 and 2 it is 0 and
          ' deletion is refused.
-         If (Me.CountAlive - Me.ImmutableItems.Count) < 1 Then
+         If (Me.CountAlive - Me.ImmutableItems.Count) < 1 OrElse Me.CountAlive <= 1 Then
             oKToDeleteWithCommonTos = False
          End If
       End If
@@ -556,6 +556,7 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
          If item.Alive Then
             i += 1
             If index <> i Then
+               Me.m_SortedData.Item(item.Name) = i
                Me.CommonToNotifyForClean(item, index, i)
             End If
          Else
