@@ -31,14 +31,18 @@ Public Class cObjectFactory
 				Dim CurrentAssembly As Reflection.Assembly
 				CurrentAssembly = Reflection.Assembly.GetAssembly(CurrentType)
 				If CurrentAssembly IsNot Nothing Then
-					Dim types() As Type
+					Dim types() As Type = Nothing
 					Try
 						types = CurrentAssembly.GetTypes()
+					Catch ex As Reflection.ReflectionTypeLoadException
+						types = ex.Types
+						MsgBox(ex.Message)
 					Catch ex As Exception
 						MsgBox(ex.Message)
 					End Try
 					If types IsNot Nothing Then
 						For Each vItem In types
+							If vItem Is Nothing Then Continue For
 							Try
 								Dim ClassID As String
 								ClassID = cReflectionHelper.ClassID(vItem)
@@ -248,9 +252,8 @@ Public Class cObjectFactory
 	End Function
 	Public Shared Function Clone(ByVal obj As Type) As Type
 		If obj IsNot Nothing Then
-			' The type is resolved again by FullName, which only finds types in the calling
-			' assembly or mscorlib. Any other type gives Nothing.
-			Return Type.GetType(obj.FullName)
+			' The type is resolved again by its assembly-qualified name.
+			Return Type.GetType(obj.AssemblyQualifiedName)
 		End If
 		Return Nothing
 	End Function
