@@ -18,7 +18,7 @@ Public MustInherit Class cPresenterCollection(Of T As IViewCollection)
 
 	Public Function GetObject(ByVal name As String) As cModelNamed
 		Dim index As Integer = Me.Collection.GetIndex(name)
-		If index > 0 Then
+		If index >= 0 Then
 			Return Collection.Item(index)
 		End If
 		Return Nothing
@@ -129,7 +129,7 @@ Public MustInherit Class cPresenterCollection(Of T As IViewCollection)
 		''' </summary>
 		Public Overrides Sub Execute()
 			Dim Index As Integer = Me.Presenter.Collection.GetIndex(Me.ObjectName)
-			If Index > 0 Then
+			If Index >= 0 Then
 				Me.Presenter.GetModel.StartNextUndo(cI18N.GT("Add Copy from Model Explorer")).Add(New cUndoAdd(Me.Presenter.Collection, cObjectFactory.Clone(Of cModelNamed)(Me.Presenter.Collection.Item(Index)), Index))
 				CType(Me.Presenter, IPresenter).Display(False)
 			End If
