@@ -53,6 +53,8 @@ Public Class cPropertyGridConverter
     Overrides Function ConvertFrom(context As ITypeDescriptorContext, culture As CultureInfo, value As Object) As Object
 
         Dim rangeErrorOccurred, ok As Boolean
+        ' Without a context there is no PropertyDescriptor to read the unit attribute from.
+        If context Is Nothing Then Return MyBase.ConvertFrom(context, culture, value)
         ' The TryCast yields Nothing when the owner is not a cZenleLixPropertyGridBase, and the
         ' shared overload then skips its messages.
         Dim ownerGrid As cZenleLixPropertyGridBase = TryCast(cReflectionHelper.GetOwnerGrid(context), cZenleLixPropertyGridBase)
@@ -76,6 +78,11 @@ Public Class cPropertyGridConverter
     Overrides Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As CultureInfo, ByVal value As Object, ByVal destinationType As Type) As Object
 
         Dim unitType As cDisplayUnit.eType
+
+        ' Double and Int32 are converted directly, matching what CanConvertTo reports.
+        If (destinationType Is GetType(System.Double) Or destinationType Is GetType(System.Int32)) AndAlso TypeOf value Is IConvertible Then
+            Return Convert.ChangeType(value, destinationType, culture)
+        End If
 
         '** Check to see if there's no context; if so, bail
         If ((context Is Nothing)) Then
