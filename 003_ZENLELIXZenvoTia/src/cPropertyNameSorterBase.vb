@@ -42,8 +42,10 @@ Public Class cPropertyNameSorterBase : Inherits ExpandableObjectConverter
 
 	Protected Function ConvertFromResetToDefaults(ByVal context As ITypeDescriptorContext, ByVal value As Object) As Object
 		Dim obj As cModelBase = TryCast(context.GetType().GetProperty("Value").GetValue(context, Nothing), cModelBase)
-		If obj IsNot Nothing AndAlso StrComp(CStr(value), xApplication.ZenleLixTextDefault, CompareMethod.Text) = 0 Then
-			obj.ResetToDefaults()
+		If obj IsNot Nothing Then
+			If StrComp(CStr(value), xApplication.ZenleLixTextDefault, CompareMethod.Text) = 0 Then
+				obj.ResetToDefaults()
+			End If
 			Return obj
 		End If
 		Return Nothing
