@@ -102,9 +102,17 @@ Public Class cReflectionHelper
     Public Shared Function GetPropertyNameFullImpl(ByVal p As LambdaExpression) As String
         Dim s As String = p.ToString
 
-        ' The result is everything after the first dot anywhere in the lambda's text. For o =>
-        ' o.Span.Length it is "Span.Length". A lambda whose text has no dot gives "".
-        For i As Integer = 0 To s.Length - 1
+        ' The result is everything after the first dot in the lambda's text, skipping a leading
+        ' value(Namespace.Type) of a captured object and the $VB$ field of a captured local. For
+        ' o => o.Span.Length and () => o.Span.Length it is "Span.Length". A lambda whose text has
+        ' no dot gives "".
+        Dim iStart As Integer = s.IndexOf("value(", StringComparison.Ordinal)
+        If iStart < 0 OrElse iStart > s.IndexOf("."c) Then iStart = 0 Else iStart = Math.Max(0, s.IndexOf(")"c, iStart))
+        If String.CompareOrdinal(s, iStart, ").$VB$", 0, 6) = 0 Then
+            iStart = s.IndexOf("."c, iStart + 2)
+            If iStart < 0 Then Return ""
+        End If
+        For i As Integer = iStart To s.Length - 1
             If (s.Substring(i, 1) = ".") Then Return s.Substring(i + 1, s.Length - i - 1)
         Next
         Return "" 'shouldn't get here
