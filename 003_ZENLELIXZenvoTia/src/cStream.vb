@@ -1663,7 +1663,7 @@ Public MustInherit Class cStream
                 Write(itemTag, NothingInt)
             Else
                 Write(itemTag, SomethingInt)
-                Write(ItemText, CByte(value) <> 0)
+                Write(ItemText, CByte(value))
             End If
         End Sub
 
