@@ -61,8 +61,8 @@ Public Class cStructureSize
 			m_Xmin = 0.0
 			m_Ymax = 0.0
 			m_Ymin = 0.0
-			m_Ymax = 0.0
-			m_Ymin = 0.0
+			m_Zmax = 0.0
+			m_Zmin = 0.0
 
 		End If
 	End Sub
