@@ -733,7 +733,7 @@ Public MustInherit Class cTable
             Return False
         Else
             'Check all characters in the string are alphanumeric
-            Dim regex As New Regex("[^a-zA-Z0-9 -:]")
+            Dim regex As New Regex("[^a-zA-Z0-9 \-:]")
             Return Not regex.IsMatch(strToCheck)
         End If
     End Function
