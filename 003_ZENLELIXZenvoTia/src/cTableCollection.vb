@@ -252,6 +252,7 @@ Public Class cTableCollection
   ''' copying, reading and Clean so the data set matches what the collection now holds.
   ''' </summary>
   Private Sub FillDataSet()
+    If m_DataSet IsNot Nothing Then m_DataSet.Tables.Clear()
     m_DataSet = New cDataSet()
     For Each MyTable As cTable In Me
       If MyTable.Alive Then m_DataSet.Tables.Add(MyTable.DataTable)
