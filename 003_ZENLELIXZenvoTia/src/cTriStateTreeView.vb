@@ -122,6 +122,14 @@ Public Class cTriStateTreeView
         m_Graphics = CreateGraphics()
     End Sub
 
+    Protected Overrides Sub OnHandleDestroyed(ByVal e As EventArgs)
+        If m_Graphics IsNot Nothing Then
+            m_Graphics.Dispose()
+            m_Graphics = Nothing
+        End If
+        MyBase.OnHandleDestroyed(e)
+    End Sub
+
     Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
         MyBase.OnSizeChanged(e)
         If m_Graphics IsNot Nothing Then
@@ -189,9 +197,6 @@ Public Class cTriStateTreeView
                 AssignState(node, state)
                 node = node.Parent
             End While
-            ' The guard is still set here, so the AfterCheck this raises returns at once from this
-            ' handler.
-            MyBase.OnAfterCheck(e)
         Finally
             ' This runs in Finally so the guard is always cleared and the counts are always
             ' refreshed, even when an exception is thrown.
@@ -255,6 +260,7 @@ Public Class cTriStateTreeView
                 rect = GetCheckRect(node)
                 back = New SolidBrush(SystemColors.Highlight)
                 m_Graphics.FillRectangle(back, rect)
+                back.Dispose()
             Next
             m_IndeterminateNodes.Clear()
         End If
@@ -392,6 +398,10 @@ Public Class cTriStateTreeView
     End Sub
     Private Sub SetSelectedNodeCount(ByVal oneNode As TreeNode, ByVal level As Integer, ByRef currentLevel1Node As Integer, ByRef myLevel1Node() As TreeNode, ByRef myNodeCountChecked() As Integer, ByRef myNodeCountTotal() As Integer)
         For Each myNode As TreeNode In oneNode.Nodes
+            If level = 1 Then
+                currentLevel1Node += 1
+                myLevel1Node(currentLevel1Node) = myNode
+            End If
             ' A node reached at m_LastNodeLevel is counted and not searched any deeper.
             If level = m_LastNodeLevel Then
                 myNodeCountTotal(currentLevel1Node) += 1
@@ -399,10 +409,6 @@ Public Class cTriStateTreeView
                     myNodeCountChecked(currentLevel1Node) += 1
                 End If
             Else
-                If level = 1 Then
-                    currentLevel1Node += 1
-                    myLevel1Node(currentLevel1Node) = myNode
-                End If
                 SetSelectedNodeCount(myNode, level + 1, currentLevel1Node, myLevel1Node, myNodeCountChecked, myNodeCountTotal)
             End If
         Next
