@@ -33,6 +33,7 @@ Public Class cGlobalConverter
     Dim tRangeErrorOccurred As Boolean
     ' When the shared overload reports not ok, the base TypeConverter handles the value, and for
     ' most values it throws NotSupportedException.
+    If context Is Nothing Then Return MyBase.ConvertFrom(context, culture, value)
     Dim nv As Object = ConvertFrom(context.PropertyDescriptor, context.Instance, value, True, tRangeErrorOccurred, tOk)
 
     If tOk Then
