@@ -65,7 +65,7 @@ Friend MustInherit Class cUnitTypeBase
         Dim nextTemperatureUnit As cUnits.eTemperature = CType(nextTemperatureEnum, cUnits.eTemperature)
         For Each nextForceEnum As Integer In MyEnumTypesForce
           Dim nextForceUnit As cUnits.eForce = CType(nextForceEnum, cUnits.eForce)
-          For Each nextLengthEnum As Integer In MyEnumTypesForce
+          For Each nextLengthEnum As Integer In MyEnumTypesLength
             Dim nextLengthUnit As cUnits.eLength = CType(nextLengthEnum, cUnits.eLength)
 
             Dim s As String = Name(nextLengthUnit, nextForceUnit, nextTemperatureUnit, cDisplayUnit.eLengthSpecial.NotApplicable, unitsSpecialIndex, False)
