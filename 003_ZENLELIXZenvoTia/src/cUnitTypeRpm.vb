@@ -57,7 +57,7 @@ Friend Class cUnitTypeRpm
   ''' </summary>
   Friend Overrides Function Name(lengthUnit As cUnits.eLength, forceUnit As cUnits.eForce, temperatureUnit As cUnits.eTemperature, Optional lengthUnitSpecial As cDisplayUnit.eLengthSpecial = cDisplayUnit.eLengthSpecial.NotApplicable, Optional specialUnitName As Integer = 0, Optional suppressUnitlessText As Boolean = False) As String
     ' The name ignores every argument, so it reads the same in all unit systems.
-    Return "RPM/" & cDisplayUnit.UnitsItemName.Sec()
+    Return "RPM"
   End Function
 
   ''' <summary>
