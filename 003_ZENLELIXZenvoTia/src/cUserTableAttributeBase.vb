@@ -16,9 +16,8 @@ Public MustInherit Class cUserTableAttributeBase
     End Sub
 
     Public Sub New(ByVal value As cUserTableAttributeBase)
-        ' The copy keeps the field name and ShowField but always sets RepeatFieldAtTableBreaks to
-        ' False.
-        MyClass.New(value.m_DefaultUserFieldName, value.m_ShowField, False)
+        ' The copy keeps the field name, ShowField and RepeatFieldAtTableBreaks.
+        MyClass.New(value.m_DefaultUserFieldName, value.m_ShowField, value.m_RepeatFieldAtTableBreaks)
 
     End Sub
 
