@@ -304,7 +304,7 @@ Imports System.Windows.Forms
     Dim ofdType As Type = Me.GetUserTableClassTypeForTableDefinition()
     ' Assign Set is shown in the grid only when the definition class for this table type derives
     ' from cGeometricObjectBase.
-    Me.ModifyAttributeBrowsable(Of cUserTableItemCollection, Integer)(Function(obj) obj.AssignSet, ofdType.IsSubclassOf(GetType(cGeometricObjectBase)))
+    Me.ModifyAttributeBrowsable(Of cUserTableItemCollection, Integer)(Function(obj) obj.AssignSet, ofdType IsNot Nothing AndAlso ofdType.IsSubclassOf(GetType(cGeometricObjectBase)))
 
     'note that collections and other reference objects are in the same attributes list as Properties 
     'call ModifyAttributeBrowsable(PropertyName, "collection_name", me_browsable_attribute) to handle them
