@@ -247,11 +247,11 @@ Public Class cXMLStream
         End Sub
 
         Public Overrides Sub Write(ByVal itemTag As String, ByVal value As Double)
-            m_Writer.WriteElementString(itemTag, value.ToString)
+            m_Writer.WriteElementString(itemTag, XmlConvert.ToString(value))
         End Sub
 
         Public Overrides Sub Write(ByVal itemTag As String, ByVal value As Single)
-            m_Writer.WriteElementString(itemTag, value.ToString)
+            m_Writer.WriteElementString(itemTag, XmlConvert.ToString(value))
         End Sub
 
         Public Overrides Sub Write(ByVal itemTag As String, ByVal value As Short)
