@@ -107,7 +107,7 @@ Public Class cYesNoNullableTypeConverter
 
     Public Overrides Function GetStandardValues(ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
         ' The order of this array is the order of the drop-down entries.
-        Dim myValues() As Integer = {eYesNo.No, eYesNo.Yes, eYesNo.ProgramDetermined}
+        Dim myValues() As Object = {False, True, Nothing}
 
         Return New StandardValuesCollection(myValues)
     End Function
