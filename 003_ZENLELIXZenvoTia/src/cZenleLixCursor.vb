@@ -24,7 +24,7 @@ Public Class cZenleLixCursor
     ''' <summary>
     ''' To create a cursor, simply create a new Cursor object using the icon's handle
     ''' </summary>
-    Public Function CreateCursor(bmp As Bitmap, _gCursorImage As Bitmap, _gHotSpotPt As Point, _gBlackBitBack As Boolean) As Cursor
+    Public Function CreateCursor(bmp As Bitmap, ByRef _gCursorImage As Bitmap, _gHotSpotPt As Point, _gBlackBitBack As Boolean) As Cursor
         If _gCursorImage IsNot Nothing Then
             _gCursorImage.Dispose()
         End If
