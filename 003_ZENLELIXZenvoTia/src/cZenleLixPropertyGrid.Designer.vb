@@ -31,6 +31,7 @@ Partial Class cZenleLixPropertyGrid
 		Me.m_ToolStrip.Size = New System.Drawing.Size(100, 25)
 		Me.m_ToolStrip.TabIndex = 0
 		Me.m_ToolStrip.Text = "ToolStrip1"
+		Me.Controls.Add(Me.m_ToolStrip)
 		Me.ResumeLayout(False)
 
 	End Sub
