@@ -159,6 +159,7 @@ Public Class cZenleLixPropertyGridBase
 	Private m_HasValidationError As Boolean = False
     Private m_ValidationErrorMessage As String
     Private m_snap As System.Windows.Forms.Control
+    Private m_helpBmp As Bitmap
 
 #End Region
 
@@ -229,6 +230,12 @@ Public Class cZenleLixPropertyGridBase
         setRendererAndColor()
     End Sub
 
+    Protected Overrides Sub OnHandleDestroyed(ByVal e As System.EventArgs)
+        RemoveHandler Me.SystemColorsChanged, AddressOf Function1
+        RemoveHandler ToolStripManager.RendererChanged, AddressOf Function2
+        MyBase.OnHandleDestroyed(e)
+    End Sub
+
     Public Sub Function1(ByVal sender As Object, ByVal ea As System.EventArgs)
         setRendererAndColor()
     End Sub
@@ -250,6 +257,7 @@ Public Class cZenleLixPropertyGridBase
                 If (renderer IsNot Nothing) Then
                     ' The gradient bitmap matches the pane size, so it is rebuilt on every resize
                     ' of the help pane.
+                    RemoveHandler m_snap.Resize, AddressOf Function3
                     AddHandler m_snap.Resize, AddressOf Function3
                     ' Growing and then restoring the height raises Resize right away, so Function3
                     ' paints the gradient at the current size without a lasting layout change.
@@ -277,6 +285,9 @@ Public Class cZenleLixPropertyGridBase
         Me.LineColor = renderer.ColorTable.ToolStripGradientMiddle
         Me.HelpBackColor = beg
         Me.HelpBackgroundImage = bmp
+        Dim oldBmp As Bitmap = m_helpBmp
+        m_helpBmp = bmp
+        If oldBmp IsNot Nothing Then oldBmp.Dispose()
     End Sub
 
 #End Region
