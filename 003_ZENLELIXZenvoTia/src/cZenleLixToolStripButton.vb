@@ -142,6 +142,7 @@ Public Class cZenleLixToolStripButton
 				' color.
 				e.Graphics.FillRectangle(brFormBackground, rControl)
 			End If
+			brFormBackground.Dispose()
 		End If
 
 		'Create Points
@@ -165,6 +166,7 @@ Public Class cZenleLixToolStripButton
 			brInner = New SolidBrush(Color.FromKnownColor(KnownColor.ButtonFace))
 		End If
 		e.Graphics.FillRectangle(brInner, rInner)
+		brInner.Dispose()
 
 		'Draw the Lines
 		Dim linePen As Pen
@@ -185,6 +187,7 @@ Public Class cZenleLixToolStripButton
 		e.Graphics.DrawArc(linePen, aFormPoints(1) - nCorner2, aFormPointsy(1), nCorner2, nCorner2, 270, 90)
 		e.Graphics.DrawArc(linePen, aFormPoints(2) - nCorner2, aFormPointsy(2) - nCorner2, nCorner2, nCorner2, 0, 90)
 		e.Graphics.DrawArc(linePen, aFormPoints(3), aFormPointsy(3) - nCorner2, nCorner2, nCorner2, 90, 90)
+		linePen.Dispose()
 
 		'Draw the image
 		If Not Me.Image Is Nothing Then
@@ -202,6 +205,7 @@ Public Class cZenleLixToolStripButton
 				brInner = New SolidBrush(Color.FromKnownColor(KnownColor.DimGray))
 			End If
 			e.Graphics.DrawString(Me.Text, Me.Font, brInner, CInt(aFormPoints(0) + rInner.Width / 2 - sfText.Width / 2), CInt(aFormPointsy(0) + rInner.Height / 2 - sfText.Height / 2))
+			brInner.Dispose()
 		End If
 	End Sub
 
