@@ -21,11 +21,12 @@ Public Class cComboBox
       ' The grid must have a current cell here, or this throws.
       Dim backBrushColor As Color = m_DatGrid.CurrentCell.InheritedStyle.BackColor
       BackColor = backBrushColor
-      e.Graphics.FillRectangle(New SolidBrush(backBrushColor), e.Bounds)
+      Dim bkBrush As New SolidBrush(backBrushColor)
+      e.Graphics.FillRectangle(bkBrush, e.Bounds)
+      bkBrush.Dispose()
       g.DrawString(s, e.Font, Brushes.Black, e.Bounds)
       e.DrawFocusRectangle()
 
     End If
-    g.Dispose()
   End Sub
 End Class

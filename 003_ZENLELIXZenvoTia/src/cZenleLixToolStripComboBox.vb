@@ -99,10 +99,10 @@ Public Class cZenleLixToolStripComboBox
 			Me.BackColor = itemBackColor
 			Dim bkBrush As New System.Drawing.SolidBrush(itemBackColor)
 			e.Graphics.FillRectangle(bkBrush, boundsRect)
+			bkBrush.Dispose()
 			g.DrawString(itemName, e.Font, System.Drawing.Brushes.Black, CType(e.Bounds, RectangleF))
 			e.DrawFocusRectangle()
 		End If
-		g.Dispose()
 	End Sub
 
 	Private Sub m_ComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_ComboBox.SelectedIndexChanged
