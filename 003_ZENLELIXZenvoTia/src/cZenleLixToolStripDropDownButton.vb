@@ -142,6 +142,7 @@ Public Class cZenleLixToolStripDropDownButton
 		Else
 			e.Graphics.FillRectangle(brush, PaintArea)
 		End If
+			brush.Dispose()
         End If
 
         ' Frame corners: 0 is top-left, 1 top-right, 2 bottom-right, 3 bottom-left.
@@ -162,6 +163,7 @@ Public Class cZenleLixToolStripDropDownButton
 			brush = New SolidBrush(Color.FromKnownColor(KnownColor.ButtonFace))
 		End If
 		e.Graphics.FillRectangle(brush, TextRect)
+		brush.Dispose()
 
 		If m_MouseHovering And FoundChildActiveForm Then
             pn = New Pen(Color.FromKnownColor(KnownColor.Highlight))
@@ -182,6 +184,8 @@ Public Class cZenleLixToolStripDropDownButton
 		e.Graphics.DrawArc(pn, iX(1) - wDiameter, iY(1), wDiameter, wDiameter, 270, 90)
 		e.Graphics.DrawArc(pn, iX(2) - wDiameter, iY(2) - wDiameter, wDiameter, wDiameter, 0, 90)
 		e.Graphics.DrawArc(pn, iX(3), iY(3) - wDiameter, wDiameter, wDiameter, 90, 90)
+		pn.Dispose()
+		brush.Dispose()
 
 		' Arrow offsets are scaled by DPI. At scale 1 on a 40x24 button the points are (21,11),
 		' (29,11) and (25,15).
@@ -201,6 +205,8 @@ Public Class cZenleLixToolStripDropDownButton
 		End If
 		e.Graphics.FillPolygon(brush, Points)
 		e.Graphics.DrawPolygon(pn, Points)
+		pn.Dispose()
+		brush.Dispose()
 
 		If Image IsNot Nothing Then
 			' The image is always drawn 16x16 unscaled, centred in the frame, whatever its own
@@ -218,6 +224,7 @@ Public Class cZenleLixToolStripDropDownButton
 			End If
 			' Centred text is shifted 5 scaled pixels left, away from the arrow.
 			e.Graphics.DrawString(Text, Font, brush, CInt(iX(0) - 5 * fFormBaseZero.dpi_ScaleX + TextRect.Width / 2 - TextSize.Width / 2), CInt(iY(0) + TextRect.Height / 2 - TextSize.Height / 2))
+			brush.Dispose()
 		End If
 
 	End Sub
