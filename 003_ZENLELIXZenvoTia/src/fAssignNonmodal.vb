@@ -45,11 +45,11 @@ Public Class fAssignNonmodal
 
     ''' <summary>
     ''' Keeps a 6-pixel margin scaled for DPI between form, panel and grid. At 150% scaling CInt(6 *
-    ''' 1.5) = 9, so the panel is 9 px narrower than the form and the grid 9 px narrower than the
-    ''' panel. Width is measured from the outer width, height from the client area.
+    ''' 1.5) = 9, so the panel is 9 px narrower than the client area and the grid 9 px narrower than the
+    ''' panel. Width and height are both measured from the client area.
     ''' </summary>
     Protected Overrides Sub Me_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Panel1.Width = Me.Width - CInt(6 * dpiScaleX)
+        Panel1.Width = Me.ClientSize.Width - CInt(6 * dpiScaleX)
         PropertyGrid1.Width = Panel1.Width - CInt(6 * dpiScaleX)
         Panel1.Height = Me.ClientSize.Height - CInt(6 * dpiScaleY)
         PropertyGrid1.Height = Panel1.Height - CInt(6 * dpiScaleY)
