@@ -221,8 +221,12 @@ Public Class fCalculator
     Else
       ' Error results start with "#Err: " and fail IsNumeric, so OK shows a message and leaves the
       ' dialog open without writing any settings.
-      If IsNumeric(txtResult.Text) Then
-        xApplication.Calculator.Settings.CalculatorResult = txtResult.Text
+      If IsNumeric(txtResult.Text) OrElse (cboFormat.SelectedIndex = 2 AndAlso IsNumeric(txtResult.Text.TrimEnd("%"c))) Then
+        If cboFormat.SelectedIndex = 2 Then
+          xApplication.Calculator.Settings.CalculatorResult = Result.ToString("R")
+        Else
+          xApplication.Calculator.Settings.CalculatorResult = txtResult.Text
+        End If
 
         ' The combo choices are written to CalculatorUnits before ConvertUnits(True), because that
         ' call reads CalculatorUnits as the units the result is expressed in.
@@ -282,9 +286,13 @@ Public Class fCalculator
             xApplication.Calculator.Settings.CalculatorUnits.Temperature = cUnits.eTemperature.C
         End Select
 
-        ' CalculatorResult currently holds the text shown in txtResult. This call converts it into
-        ' the caller's units and formats it again.
+        ' CalculatorResult currently holds the text shown in txtResult, or the unscaled value for
+        ' the percentage format. This call converts it into the caller's units and formats it again.
         ConvertUnits(True)
+        ' A percentage is returned as the plain value it shows, e.g. "12.50%" as 0.125.
+        With xApplication.Calculator.Settings
+          If cboFormat.SelectedIndex = 2 AndAlso IsNumeric(.CalculatorResult.TrimEnd("%"c)) Then .CalculatorResult = CStr(CDbl(.CalculatorResult.TrimEnd("%"c)) / 100)
+        End With
       Else
         ErrMsg = "There is an error in the calculated formula!"
         cPgmMsgBox.Display(ErrMsg, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "", False)
