@@ -18,7 +18,7 @@ Partial Public Class fDefineBase
     Protected m_FillingDatagrid As Boolean = False
     Protected m_picBoxVisible As Boolean = False
     Protected m_SelectedIndices() As Integer
-    Private m_CheckSelfErrorRow As Integer
+    Private m_CheckSelfErrorRow As Integer = -1
     Protected m_CanNotDeleteLastDataGridViewItem As Boolean = False
     Protected m_ResetChanges As New cResetChanges
     ''' <summary>
@@ -310,7 +310,7 @@ Partial Public Class fDefineBase
 
 #Region "ToolStrip Handlers"
     Public Overridable Sub cmdOK_Click(ByVal sender As Object, ByVal e As EventArgs)
-        CheckSelf()
+        If Not CheckSelf() Then Exit Sub
         ' Recorded modifications are added to the undo group before CheckUndoForOK decides
         ' what to keep.
         m_ResetChanges.AddToUndoGroup(UndoGroup)
@@ -798,8 +798,11 @@ Partial Public Class fDefineBase
     End Sub
     Protected Overridable Sub picBox_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles picBox.Paint
         Dim theImage As Image
-        theImage = My.Resources.ZenleLixBridge.ToBitmap
+        Using theIcon As Icon = My.Resources.ZenleLixBridge
+            theImage = theIcon.ToBitmap
+        End Using
         e.Graphics.DrawImage(theImage, 0, 0, picBox.Width, picBox.Height)
+        theImage.Dispose()
     End Sub
     Protected Overridable Sub DataGridView1_CurrentCellChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DataGridView1.CurrentCellChanged
         Dim setCheckSelfErrorRow As Boolean = False
