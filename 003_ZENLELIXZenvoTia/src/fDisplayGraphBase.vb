@@ -354,7 +354,7 @@ Public Class fDisplayGraphBase
             .Filter = .Filter & "|GIF (*.gif)|*.gif"
             .Filter = .Filter & "|TIFF (*.tif,*.tiff)|*.tif;*.tiff"
             .Filter = .Filter & "|PNG (*.png)|*.png"
-            .Filter = .Filter & "|All Picture Files|*.bmp;*.jpg;*.jpeg;*.jpe;*.jfif;gif;*.tif;*.tiff;*.png"
+            .Filter = .Filter & "|All Picture Files|*.bmp;*.jpg;*.jpeg;*.jpe;*.jfif;*.gif;*.tif;*.tiff;*.png"
             .Filter = .Filter & "|All Files (*.*)|*.*"
             .FilterIndex = 2
 
@@ -384,26 +384,32 @@ Public Class fDisplayGraphBase
                 Select Case captureBitmapType
                     Case eCaptureBitmapType.EntireForm
                         rect = Me.Bounds
-                        relativeToScreenRect = RectangleToScreen(rect)
+                        If CType(Me, Control).Parent Is Nothing Then
+                            relativeToScreenRect = rect
+                        Else
+                            relativeToScreenRect = CType(Me, Control).Parent.RectangleToScreen(rect)
+                        End If
                     Case eCaptureBitmapType.PlotOnly
                         rect = PictureBox1.Bounds
-                        relativeToScreenRect = PictureBox1.RectangleToScreen(rect)
+                        relativeToScreenRect = PictureBox1.Parent.RectangleToScreen(rect)
                 End Select
                 Dim bm As Image = Nothing
                 Dim b As New Bitmap(rect.Width, rect.Height, Imaging.PixelFormat.Format32bppArgb)
                 Dim g As Graphics = Graphics.FromImage(b)
 
                 Dim xOffset, yOffset As Integer
-                ' The offset is the screen position of the chosen control's client origin, e.g.
-                ' origin at screen (100,150) and Bounds at (10,20) gives RectangleToScreen
-                ' (110,170), so the offset is (100,150).
-                xOffset = relativeToScreenRect.X - rect.X
-                yOffset = relativeToScreenRect.Y - rect.Y
+                ' The offset is the screen position of the chosen area's outer top-left corner,
+                ' e.g. Bounds at (10,20) inside a parent whose client origin is at screen
+                ' (100,150) gives an offset of (110,170).
+                xOffset = relativeToScreenRect.X
+                yOffset = relativeToScreenRect.Y
 
-                g.CopyFromScreen(xOffset, yOffset, 0, 0, Me.Bounds.Size, CopyPixelOperation.SourceCopy)
+                g.CopyFromScreen(xOffset, yOffset, 0, 0, rect.Size, CopyPixelOperation.SourceCopy)
                 bm = b
 
                 bm.Save(.FileName, imageFormat)
+                g.Dispose()
+                b.Dispose()
             End If
         End With
 
