@@ -187,10 +187,12 @@ Public Partial Class fFormBaseZero
         Dim screenGraphics As Drawing.Graphics = Drawing.Graphics.FromHwnd(IntPtr.Zero)
         Dim measureFont As New Drawing.Font("Segoe UI", 9)
         ' A font put in place of a missing Segoe UI tells nothing of the screen; the ratios stay.
-        If measureFont.Name <> "Segoe UI" Then Exit Sub
+        If measureFont.Name <> "Segoe UI" Then measureFont.Dispose() : screenGraphics.Dispose() : Exit Sub
         ' The height of "A" in 9 pt Segoe UI is turned into a point size and compared with 9. For
         ' example, 16.8 px gives 16.8 * 72 / 96 / 1.4 = 9.0, and a factor of 1.0.
         Dim pixel_height As Single = screenGraphics.MeasureString("A", measureFont).Height
+        measureFont.Dispose()
+        screenGraphics.Dispose()
         Dim inches As Single = pixel_height * 72 / 96 / 1.4
         Dim fontSizeFactor As Single = inches / 9 'what point size should we use relative to 9pt font?
 
@@ -2341,7 +2343,7 @@ Err_Handler:
                 textSize = TextRenderer.MeasureText(truncatedPathString, font)
                 'Stop truncating when the size of (ellipsis + string truncated) exceeds the required width.
                 If textSize.Width > width Then
-                    truncatedPathString = "..." & truncatedPathString.Substring(3)
+                    truncatedPathString = "..." & length.Substring(i)
                     Exit For 'Has been truncated
                 End If
             Next
@@ -3015,7 +3017,7 @@ Err_Handler:
                         Else
                             Dim lbl As Label = TryCast(c, Label)
                             If Not lbl Is Nothing Then
-                                If Not lbl.Tag Is Nothing Then
+                                If lbl.Tag Is Nothing Then
                                     lbl.Tag = lbl.Text
                                 End If
                             End If
@@ -3042,7 +3044,7 @@ Err_Handler:
                     Else
                         Dim btn As Button = TryCast(c, Button)
                         If Not btn Is Nothing Then
-                            btn.Text = "Testing"
+                            btn.Text = cI18N.GT(btn.Text, InFormName)
                         Else
                             Dim lbl As Label = TryCast(c, Label)
                             If Not lbl Is Nothing Then
