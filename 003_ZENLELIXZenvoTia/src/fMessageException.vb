@@ -44,9 +44,9 @@ Public Class fMessageException
             Try
                 ' Overwrites an existing file, and the dialog's overwrite prompt is the only guard
                 ' against that.
-                Dim sw As New IO.StreamWriter(SaveFileDialog1.FileName)
-                sw.Write(RichTextBox1.Text)
-                sw.Close()
+                Using sw As New IO.StreamWriter(SaveFileDialog1.FileName)
+                    sw.Write(RichTextBox1.Text)
+                End Using
             Catch ex As Exception
                 ' Any write failure shows only the generic save error, and the exception text is
                 ' dropped.
