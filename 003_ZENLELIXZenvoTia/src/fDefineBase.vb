@@ -879,7 +879,7 @@ Partial Public Class fDefineBase
                         If TypeOf myError Is cMessageInfo Then
                             temp += 1
                             myError.ItemNumber = temp
-                            tempSB = ReplaceLineFeeds(CStr(myError.ItemNumber) & "." & Space(1) & myError.Message)
+                            tempSB = ReplaceLineFeeds(CStr(myError.ItemNumber) & "." & Space(1) & EscapeRtf(myError.Message))
                             tempStringBuilder.Append(tempSB.ToString & "\par ")
                         End If
                     End If

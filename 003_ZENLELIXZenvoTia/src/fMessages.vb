@@ -86,7 +86,7 @@ Public Class fMessages
 
 		If saveDlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
 			Try
-				Dim file As New IO.StreamWriter(saveDlg.FileName)
+				Using file As New IO.StreamWriter(saveDlg.FileName)
 				' Only the last three characters pick the format, case-insensitively, e.g.
 				' "log.RTF" is saved as RTF and any other name as plain text.
 				If StrComp(saveDlg.FileName.Substring(saveDlg.FileName.Length - 3, 3), "rtf", CompareMethod.Text) = 0 Then
@@ -94,7 +94,7 @@ Public Class fMessages
 				Else
 					file.Write(Me.RichTextBox1.Text)
 				End If
-				file.Close()
+				End Using
 			Catch ex As Exception
 				cPgmMsgBox.Msg(cPgmMsgBox.eMsg.ErrorSavingFile, MsgBoxStyle.Exclamation, "", False)
 			End Try
@@ -249,7 +249,7 @@ Public Class fMessages
 
 					infosString.Append(msgText)
 
-					Dim sb As Text.StringBuilder = Me.ReplaceLineFeeds(msg.Message)
+					Dim sb As Text.StringBuilder = Me.ReplaceLineFeeds(Me.EscapeRtf(msg.Message))
 
 					infosString.Append(sb.ToString & "\par\par ")
 
@@ -288,6 +288,22 @@ Public Class fMessages
 		Loop
 
 		Return sb
+	End Function
+
+	Protected Function EscapeRtf(ByVal text As String) As String
+		Dim sb As New StringBuilder
+		For Each c As Char In text
+			Dim code As Integer = AscW(c)
+			If c = "\"c OrElse c = "{"c OrElse c = "}"c Then
+				sb.Append("\"c).Append(c)
+			ElseIf code > 127 Then
+				If code > 32767 Then code -= 65536
+				sb.Append("\u").Append(code.ToString).Append("?")
+			Else
+				sb.Append(c)
+			End If
+		Next
+		Return sb.ToString
 	End Function
 
 	Private Function HyperLinkItem(ByVal msg As String) As String

@@ -73,7 +73,7 @@ Public Class fMessagesForOKToDelete
                     message.ItemNumber = lineNumber
 
                     'Get the string for the message
-                    tabTxt = ReplaceLineFeeds(CStr(message.ItemNumber) & "." & Space(1) & message.Message)
+                    tabTxt = ReplaceLineFeeds(CStr(message.ItemNumber) & "." & Space(1) & EscapeRtf(message.Message))
 
                     'Add the message to the output
                     RTF.Append(tabTxt.ToString & "\" & "par ")
