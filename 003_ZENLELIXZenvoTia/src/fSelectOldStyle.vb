@@ -20,6 +20,7 @@ Partial Public Class fSelectOldStyle
     ''' </summary>
     Public DisplayList As New Dictionary(Of String, Integer)
     Public ListBoxMouseDoubleClickActive As Boolean = True
+    Private mApplySucceeded As Boolean = True
 
     Public Sub New()
         MyBase.New()
@@ -78,14 +79,17 @@ Partial Public Class fSelectOldStyle
 
     Protected Overridable Sub cmdApply_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdApply.Click
 
-        DoSomethingForOK(eventSender, eventArgs)
+        mApplySucceeded = DoSomethingForOK(eventSender, eventArgs)
+        If Not mApplySucceeded Then Exit Sub
         ResetUndoGroup()
 
     End Sub
 
     Protected Overridable Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
 
+        mApplySucceeded = True
         cmdApply_Click(eventSender, eventArgs)
+        If Not mApplySucceeded Then Exit Sub
         DoFormOK()
 
     End Sub
