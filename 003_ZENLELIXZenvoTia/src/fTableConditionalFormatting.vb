@@ -318,13 +318,17 @@ Public Class fTableConditionalFormatting : Inherits fFormBase
         If m_Table(datGrid.Columns(e.ColumnIndex).Name)(idx) <> cTable.eTableOperation.None Then
             If m_Table(datGrid.Columns(e.ColumnIndex).Name).ConditionalFormatChangeCellBackColor(idx) = True Then
                 datGrid.Item(e.ColumnIndex, e.RowIndex).Style.BackColor = m_Table(datGrid.Columns(e.ColumnIndex).Name).ConditionalFormatCellBackColor(idx)
+            Else
+                datGrid.Item(e.ColumnIndex, e.RowIndex).Style.BackColor = datGrid.DefaultCellStyle.BackColor
             End If
             If m_Table(datGrid.Columns(e.ColumnIndex).Name).ConditionalFormatChangeFontColor(idx) = True Then
                 datGrid.Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = m_Table(datGrid.Columns(e.ColumnIndex).Name).ConditionalFormatFontColor(idx)
+            Else
+                datGrid.Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = datGrid.DefaultCellStyle.ForeColor
             End If
             Dim fontModified As Boolean = False
-            ' This starts as FontStyle.Regular (zero) and each flag set below is ORed in. A new
-            ' font is only made when at least one flag is set.
+            ' This starts as FontStyle.Regular (zero) and each flag set below is ORed in. A styled
+            ' font is only made when at least one flag is set; otherwise the plain font is put back.
             Dim fontAttributes As FontStyle
             If m_Table(datGrid.Columns(e.ColumnIndex).Name).ConditionalFormatFontBold(idx) = True Then
                 fontAttributes = fontAttributes Or FontStyle.Bold
@@ -344,6 +348,8 @@ Public Class fTableConditionalFormatting : Inherits fFormBase
             End If
             If fontModified = True Then
                 datGrid.Item(e.ColumnIndex, e.RowIndex).Style.Font = New Font(datGrid.Font.FontFamily, datGrid.Font.Size, fontAttributes)
+            Else
+                datGrid.Item(e.ColumnIndex, e.RowIndex).Style.Font = New Font(datGrid.Font.FontFamily, datGrid.Font.Size)
             End If
 
         Else 'no filter operation for this item
@@ -417,7 +423,7 @@ Public Class fTableConditionalFormatting : Inherits fFormBase
     End Sub
 
     Private Sub cmdClear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdClear.Click
-        If datGrid.Columns.Count < 1 Then Return
+        If datGrid.Columns.Count < 2 Then Return
 
         Dim aColumn As cColumn
 
