@@ -357,6 +357,8 @@ Partial Public Class fTableDisplay
                 EditEditingEnabled.Image = My.Resources.miCheckBox16
         End Select
 
+        RemoveHandler m_DataSet.Tables(cboTable.Text).RowChanged, AddressOf RowChanged
+        RemoveHandler m_DataSet.Tables(cboTable.Text).ColumnChanged, AddressOf ColumnChanged
         If (Not (datGrid.ReadOnly)) Then
             AddHandler m_DataSet.Tables(cboTable.Text).RowChanged, AddressOf RowChanged
             AddHandler m_DataSet.Tables(cboTable.Text).ColumnChanged, AddressOf ColumnChanged
