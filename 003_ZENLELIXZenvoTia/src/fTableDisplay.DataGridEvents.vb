@@ -67,6 +67,15 @@ Partial Public Class fTableDisplay
         If e.Control.ContainsFocus Then datGrid.Focus()
     End Sub
 
+    Private m_DescriptionBoldFont As Font
+    Private m_DescriptionRegularFont As Font
+    Private Sub fTableDisplay_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
+        If m_DescriptionBoldFont IsNot Nothing Then
+            m_DescriptionBoldFont.Dispose()
+            m_DescriptionRegularFont.Dispose()
+        End If
+    End Sub
+
     Private Sub datGrid_CellEnter(ByVal Sender As Object, ByVal e As DataGridViewCellEventArgs) Handles datGrid.CellEnter
 
         Dim myColumn As cColumn = m_Table.ColumnCollection(datGrid.Columns(e.ColumnIndex).Name)
@@ -77,21 +86,24 @@ Partial Public Class fTableDisplay
         If myColumn Is Nothing Then Exit Sub
 
         Dim Index As Integer = 0
-        Dim mySelectionFont As Font
         Dim myString As String
-        mySelectionFont = New Font(txtDescription.Font.FontFamily, txtDescription.Font.SizeInPoints, FontStyle.Bold, GraphicsUnit.Point)
+        ' The description box keeps using the fonts it is given, so both are made once and
+        ' released when the form is disposed.
+        If m_DescriptionBoldFont Is Nothing Then
+            m_DescriptionBoldFont = New Font(txtDescription.Font.FontFamily, txtDescription.Font.SizeInPoints, FontStyle.Bold, GraphicsUnit.Point)
+            m_DescriptionRegularFont = New Font(txtDescription.Font.FontFamily, txtDescription.Font.SizeInPoints, FontStyle.Regular, GraphicsUnit.Point)
+        End If
 
         ' Index tracks the insertion point, so the name goes in bold and the description follows
         ' in regular style.
         txtDescription.Select(Index, 0)
-        txtDescription.SelectionFont = mySelectionFont
+        txtDescription.SelectionFont = m_DescriptionBoldFont
         myString = myColumn.Name & vbCrLf
         txtDescription.SelectedText = myString
         Index += myString.Length()
 
-        mySelectionFont = New Font(txtDescription.Font.FontFamily, txtDescription.Font.SizeInPoints, FontStyle.Regular, GraphicsUnit.Point)
         txtDescription.Select(Index, 0)
-        txtDescription.SelectionFont = mySelectionFont
+        txtDescription.SelectionFont = m_DescriptionRegularFont
         myString = myColumn.Description & vbCrLf
         txtDescription.SelectedText = myString
 
@@ -378,12 +390,13 @@ PostUnits:
     Private Function GetConversionForUserSpecifiedUnits(ByVal Value As Object, _
                                                         ByVal column As cColumn) As String
         Dim ConvertedValue As String = ""
+        Dim DisplayUnit As cDisplayUnit = Nothing
 
         Try
             ' The shared unit set for this unit type is switched to the column's own units for one
             ' conversion. The clone is restored afterwards, so other columns keep the application
             ' units.
-            Dim DisplayUnit As cDisplayUnit = CType(xApplication.ObjectModel.CurrentDisplayUnitSet(column.Units.CurrentUnitsType).Clone(), cDisplayUnit)
+            DisplayUnit = CType(xApplication.ObjectModel.CurrentDisplayUnitSet(column.Units.CurrentUnitsType).Clone(), cDisplayUnit)
 
             With xApplication.ObjectModel.CurrentDisplayUnitSet(column.Units.CurrentUnitsType)
                 .Length = column.CurrentLengthUnit
@@ -401,6 +414,7 @@ PostUnits:
             'Retore application units for this unit type
             xApplication.ObjectModel.CurrentDisplayUnitSet(column.Units.CurrentUnitsType) = New cDisplayUnit(DisplayUnit)
         Catch Ex As Exception
+            If DisplayUnit IsNot Nothing Then xApplication.ObjectModel.CurrentDisplayUnitSet(column.Units.CurrentUnitsType) = New cDisplayUnit(DisplayUnit)
         End Try
 
         ' Any exception during conversion returns an empty string.
@@ -411,8 +425,9 @@ PostUnits:
                                                         ByVal column As cColumn) As Object
 
         Dim ConvertedValue As Object = Nothing
+        Dim DisplayUnit As cDisplayUnit = Nothing
         Try
-            Dim DisplayUnit As cDisplayUnit = CType(xApplication.ObjectModel.CurrentDisplayUnitSet(column.Units.CurrentUnitsType).Clone(), cDisplayUnit)
+            DisplayUnit = CType(xApplication.ObjectModel.CurrentDisplayUnitSet(column.Units.CurrentUnitsType).Clone(), cDisplayUnit)
 
             With xApplication.ObjectModel.CurrentDisplayUnitSet(column.Units.CurrentUnitsType)
                 .Length = column.CurrentLengthUnit
@@ -430,6 +445,7 @@ PostUnits:
             'Retore application units for this unit type
             xApplication.ObjectModel.CurrentDisplayUnitSet(column.Units.CurrentUnitsType) = New cDisplayUnit(DisplayUnit)
         Catch Ex As Exception
+            If DisplayUnit IsNot Nothing Then xApplication.ObjectModel.CurrentDisplayUnitSet(column.Units.CurrentUnitsType) = New cDisplayUnit(DisplayUnit)
         End Try
 
         ' Any exception during conversion returns Nothing.
@@ -725,9 +741,9 @@ PostUnits:
                         ' Values beyond the last column are dropped for that row.
                         If SkipCol > datGrid.Columns.Count - 1 Then Exit For
 
-                        ' Running past the last row returns at once, skipping the message and
-                        ' drop-down reset below.
-                        If rowToInsertItem > datGrid.Rows.Count - 1 Then Exit Sub
+                        ' Running past the last row drops the rest of the values; the message and
+                        ' drop-down reset below still run.
+                        If rowToInsertItem > datGrid.Rows.Count - 1 Then Exit For
 
                         PasteValue = (Values(pasteColumnNumber)).Trim
 
@@ -753,6 +769,10 @@ PostUnits:
         cboBox.Visible = False 'needed for linux compatibility
         cboBox.Tag = Nothing
         cboBox.Items.Clear()
+
+        For Column = 0 To datGrid.Columns.Count - 1
+            SharedCboBoxes(Column).Dispose()
+        Next
 
     End Sub
 
