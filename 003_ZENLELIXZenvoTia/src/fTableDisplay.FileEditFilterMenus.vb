@@ -537,11 +537,11 @@ Partial Public Class fTableDisplay
                 ' Only the first selected cell in each row triggers a copy (see the Exit For
                 ' below), so a row with several selected cells is copied once.
                 If datGrid.Item(j, i).Selected Then
-                    ObjectToAdd = CType(NewDataTable.Item(i).Obj.Clone, cModelBase)
+                    ObjectToAdd = CType(CType(CType(datGrid.Rows(i).DataBoundItem, DataRowView).Row, cDataRow).Obj.Clone, cModelBase)
                     If ObjectToAdd Is Nothing Then
                         Exit For
                     End If
-                    ICollection = NewDataTable.Item(i).CollectionIndex
+                    ICollection = CType(CType(datGrid.Rows(i).DataBoundItem, DataRowView).Row, cDataRow).CollectionIndex
 
                     ' A negative collection index stops the whole loop. Rows after it are not
                     ' copied, and cmdCommit is not updated.
@@ -598,7 +598,7 @@ Partial Public Class fTableDisplay
         For i As Integer = datGrid.Rows.Count - 1 To 0 Step -1
             For j As Integer = 0 To datGrid.Columns.Count - 1
                 If datGrid.Item(j, i).Selected Then
-                    ObjectToDelete = CType(m_Table.DataTable.Item(i).Obj, cModelBase)
+                    ObjectToDelete = CType(CType(CType(datGrid.Rows(i).DataBoundItem, DataRowView).Row, cDataRow).Obj, cModelBase)
                     If ObjectToDelete Is Nothing Then
                         Exit For
                     End If
