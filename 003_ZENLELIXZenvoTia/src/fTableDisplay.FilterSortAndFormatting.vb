@@ -216,9 +216,9 @@ Partial Public Class fTableDisplay
         ' The selection handler is called directly, with Nothing for sender and e.
         cboTable_SelectedIndexChanged(Nothing, Nothing)
 
-        datGrid.FirstDisplayedScrollingRowIndex = TopRowIndex
+        If TopRowIndex >= 0 Then datGrid.FirstDisplayedScrollingRowIndex = TopRowIndex
         datGrid.Refresh()
-        datGrid.CurrentCell = datGrid.Item(0, TopRowIndex)
+        If TopRowIndex >= 0 Then datGrid.CurrentCell = datGrid.Item(0, TopRowIndex)
 
         SetInfoString()
         SetMenuItems()
@@ -280,9 +280,9 @@ Partial Public Class fTableDisplay
 
         cboTable_SelectedIndexChanged(Nothing, Nothing)
 
-        datGrid.FirstDisplayedScrollingRowIndex = TopRowIndex
+        If TopRowIndex >= 0 Then datGrid.FirstDisplayedScrollingRowIndex = TopRowIndex
         datGrid.Refresh()
-        datGrid.CurrentCell = datGrid.Item(0, TopRowIndex)
+        If TopRowIndex >= 0 Then datGrid.CurrentCell = datGrid.Item(0, TopRowIndex)
 
         SetInfoString()
         SetMenuItems()
