@@ -67,6 +67,7 @@ Partial Public Class fTableFilter
         Next I
 
         m_Table.FilterString = ConvertFilterStringToNmmC(Trim(TextBoxSQL.Text))
+        m_Table.UseFilterHelper = chkHelper.Checked
         ConvertFilterHelperValuesToNmmC()
 
         DoFormOK()
