@@ -571,7 +571,6 @@ Public MustInherit Class fTableList
                             aRow = row + Me.DataGridView1.SelectedCells(0).RowIndex
                             ' A paste running past the last row appends rows to the table.
                             If aRow > Me.DataGridView1.Rows.Count - 1 Then
-                                m_DataTable.Rows.Add({0, 0})
                                 newRow = m_DataTable.NewRow
                                 For nCol = 0 To m_ItemList.ColumnCount - 1
                                     newRow.Item(nCol) = m_ItemList.Item(nCol).DefaultValue
@@ -666,7 +665,7 @@ Public MustInherit Class fTableList
                 id = cI18N.GT("Duplicate value detected in first column!") & vbLf & vbLf
                 id = id & cI18N.GT("Column name") & ":" & Space(2) & Me.m_ColumnName(0) & vbLf
                 id = id & cI18N.GT("Row number") & ":" & Space(2) & CStr(row + 1) & vbLf
-                id = id & cI18N.GT("Value") & ":" & Space(2) & CStr(Me.DataGridView1(0, row).Value) & vbLf & vbLf
+                id = id & cI18N.GT("Value") & ":" & Space(2) & Convert.ToString(Me.DataGridView1(0, row).Value) & vbLf & vbLf
                 id = id & cI18N.GT("Duplicate values are not allowed in this column.  Please correct the data.")
                 cPgmMsgBox.Display(id, MsgBoxStyle.Exclamation, "", False)
                 Return False
@@ -729,6 +728,8 @@ Public MustInherit Class fTableList
     End Sub
 
     Private Sub DataGridView1_CellDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
+        ' A negative column index means the row header was double-clicked.
+        If e.ColumnIndex < 0 Then Exit Sub
         Dim column As cColumnInfo = Me.m_ItemList.Columns.Item(e.ColumnIndex)
         If column.ComboBoxType = cColumnInfo.eComboBoxType.None Then Exit Sub
         Call ShowCboBox(column, e)
@@ -905,6 +906,15 @@ Public MustInherit Class fTableList
         Call CheckCboboxLocation()
     End Sub
 
+    Private m_DescriptionBoldFont As Font
+    Private m_DescriptionRegularFont As Font
+    Private Sub fTableList_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
+        If m_DescriptionBoldFont IsNot Nothing Then
+            m_DescriptionBoldFont.Dispose()
+            m_DescriptionRegularFont.Dispose()
+        End If
+    End Sub
+
     ''' <summary>
     ''' Needs a current cell; writes the column header in bold, then its description.
     ''' </summary>
@@ -916,19 +926,23 @@ Public MustInherit Class fTableList
         Dim c As Integer = Me.DataGridView1.CurrentCell.ColumnIndex
         Dim column As cColumnInfo = m_ItemList.Columns.Item(c)
         Dim start As Integer = 0
-        Dim font As Font = New Font(Me.txtDescription.Font.FontFamily, Me.txtDescription.Font.SizeInPoints, FontStyle.Bold, GraphicsUnit.Point)
+        ' The description box keeps using the fonts it is given, so both are made once and
+        ' released when the form is disposed.
+        If m_DescriptionBoldFont Is Nothing Then
+            m_DescriptionBoldFont = New Font(Me.txtDescription.Font.FontFamily, Me.txtDescription.Font.SizeInPoints, FontStyle.Bold, GraphicsUnit.Point)
+            m_DescriptionRegularFont = New Font(Me.txtDescription.Font.FontFamily, Me.txtDescription.Font.SizeInPoints, FontStyle.Regular, GraphicsUnit.Point)
+        End If
 
         ' Add bolded HeaderText as first line
         Me.txtDescription.Select(start, 0)
-        Me.txtDescription.SelectionFont = font
+        Me.txtDescription.SelectionFont = m_DescriptionBoldFont
         Dim text As String = column.HeaderText & vbNewLine
         Me.txtDescription.SelectedText = text
         start += text.Length
 
         ' Add body text
-        font = New Font(Me.txtDescription.Font.FontFamily, Me.txtDescription.Font.SizeInPoints, FontStyle.Regular, GraphicsUnit.Point)
         Me.txtDescription.Select(start, 0)
-        Me.txtDescription.SelectionFont = font
+        Me.txtDescription.SelectionFont = m_DescriptionRegularFont
         text = column.Description & vbNewLine
         Me.txtDescription.SelectedText = text
 
@@ -968,7 +982,8 @@ Public MustInherit Class fTableList
         SkipEvent = True
         ' SkipEvent, set just above, keeps SelectedIndexChanged from writing back into the cell
         ' while the list is filled and preselected.
-        If column.ComboBoxType = cColumnInfo.eComboBoxType.Enumeration Then
+        If column.ComboBoxType = cColumnInfo.eComboBoxType.Enumeration AndAlso _
+            [Enum].IsDefined(column.ComboBoxEnumType, CType(Me.DataGridView1.Item(e.ColumnIndex, e.RowIndex).Value, String)) Then
             enumValue = [Enum].Parse(column.ComboBoxEnumType, CType(Me.DataGridView1.Item(e.ColumnIndex, e.RowIndex).Value, String))
             enumDescription = cEnumTypeConverter.GetEnumDescription(enumValue, False)
         Else
@@ -1114,6 +1129,7 @@ Public MustInherit Class fTableList
             ' No unit conversion done for text columns, Ok for now.
             value = stringValue
             result = True
+            If Not IsNumeric(value) Then Return result
         Else
             ' We have a number.
             With unitSet
