@@ -255,10 +255,10 @@ Partial Public Class fTableSort
             strColumnName = ""
             strSortOrder = ""
             ' ASC is tested first; "DESC" ends in "ESC", so it never matches here.
-            If StrComp(SortElement(I).Substring(SortElement(I).Length - 3, 3), "ASC", CompareMethod.Text) = 0 Then
+            If StrComp(Microsoft.VisualBasic.Right(SortElement(I), 3), "ASC", CompareMethod.Text) = 0 Then
                 strSortOrder = cEnumTypeConverter.GetEnumDescription(eSortOrder.Ascending, False)
                 SortElement(I) = Trim(SortElement(I).Substring(0, SortElement(I).Length - 3))
-            ElseIf StrComp(SortElement(I).Substring(SortElement(I).Length - 4, 4), "DESC", CompareMethod.Text) = 0 Then
+            ElseIf StrComp(Microsoft.VisualBasic.Right(SortElement(I), 4), "DESC", CompareMethod.Text) = 0 Then
                 strSortOrder = cEnumTypeConverter.GetEnumDescription(eSortOrder.Descending, False)
                 SortElement(I) = Trim(SortElement(I).Substring(0, SortElement(I).Length - 4))
             End If
