@@ -369,6 +369,7 @@ Public Class fTableTreeBase
                 For i As Integer = 0 To ProgramTableData.Columns.Count - 1
                     tempObjectArray.Add(fromTable(i))
                 Next
+                tempObjectArray(6) = DBYesNo(m_Selected(CStr(fromTable(5))))
 
                 myDataTable.Rows.Add(tempObjectArray.ToArray)
 
