@@ -64,8 +64,6 @@ Public Class fUnitsSet : Inherits fFormBase
         ' A private copy of the set as it was on entry, which cmdCancel_Click restores from.
         m_SavedDisplayUnitSet = Model.CurrentDisplayUnitSet.Clone()
 
-        m_SkipDatGridCellChangedEvent = False
-
         ' The form is hidden and moved far off screen instead of being centred.
         If DoNotCenterForm Then
             Me.Visible = False
@@ -175,6 +173,8 @@ Public Class fUnitsSet : Inherits fFormBase
 
         Me.InitializeDataGrid()
         Me.FillDataGrid()
+
+        m_SkipDatGridCellChangedEvent = False
 
 
     End Sub
@@ -931,11 +931,12 @@ Public Class fUnitsSet : Inherits fFormBase
 
                     'show dialog of form
                     MyFConsistentUnits.ShowDialog()
+                    Dim consistentUnitsCancelled As Boolean = MyFConsistentUnits.FormCancelled
                     MyFConsistentUnits.Dispose()
 
                     ' Returns before any undo entry is added or any unit is changed when
-                    ' FormCancelled is set.
-                    If FormCancelled Then Exit Sub
+                    ' the consistent units form was cancelled.
+                    If consistentUnitsCancelled Then Exit Sub
 
                     MyLength = cConsistentUnits.Length
                     MyForce = cConsistentUnits.Force
