@@ -392,8 +392,9 @@ Partial Public Class fUserTable
     End Sub
 
     ''' <summary>
-    ''' Swaps every cell value and the row Tag of each source row with its neighbour, so each row
-    ''' keeps pointing at its own item. The target row is not checked here; SetButtonsEnabled
+    ''' Swaps every cell value of each source row with its neighbour. In DataGridView2 the row Tags
+    ''' are swapped too; in DataGridView1 the collection entries are flipped instead and the Tags
+    ''' stay, so each row keeps pointing at its own item. The target row is not checked here; SetButtonsEnabled
     ''' disables the move buttons when a selected row is already first or last.
     ''' </summary>
     Private Sub FlipIndices(ByVal increment As Integer, ByVal myDataGridView As DataGridView)
@@ -423,9 +424,11 @@ Partial Public Class fUserTable
                 myDataGridView.Item(myColumnIndex, mySource).Value = myDataGridView.Item(myColumnIndex, myTarget).Value
                 myDataGridView.Item(myColumnIndex, myTarget).Value = myTemp
             Next
-            myTemp = myDataGridView.Rows(mySource).Tag
-            myDataGridView.Rows(mySource).Tag = myDataGridView.Rows(myTarget).Tag
-            myDataGridView.Rows(myTarget).Tag = myTemp
+            If Not myDataGridView.Equals(DataGridView1) Then
+                myTemp = myDataGridView.Rows(mySource).Tag
+                myDataGridView.Rows(mySource).Tag = myDataGridView.Rows(myTarget).Tag
+                myDataGridView.Rows(myTarget).Tag = myTemp
+            End If
         Next
     End Sub
 
@@ -715,6 +718,7 @@ fRestart:
             ' The tree checks are read into the collection before the grid is rebuilt, so newly
             ' checked properties appear and unchecked ones disappear.
             SetSelectedProperties()
+            UpdateOrdinals()
             FillDataGridView2()
         End If
         'Set visible and enabled
@@ -1845,6 +1849,11 @@ fRestart:
     Private Sub UpDateAll()
         UpdatePropertyGrid()
         UpdateTreeView()
+        If TabControl1.SelectedTab.Equals(TabControl1.TabPages("tabNames")) Then
+            FillDataGridView2()
+        Else
+            DataGridView2.Rows.Clear()
+        End If
     End Sub
 
     Private Sub UpdatePropertyGrid()
@@ -1930,7 +1939,7 @@ fRestart:
         ''' Expects the layout made by FillDataTable: columns 0 to Count-2 hold the display path,
         ''' the last column holds the Yes/No selected flag, and each row's Tag holds its item. A
         ''' node is added at a level only when its text differs, ignoring case, from the text last
-        ''' added at that level, so rows sharing a path prefix must be consecutive. Example: rows
+        ''' added at that level under the same parent, so rows sharing a path prefix must be consecutive. Example: rows
         ''' (T, Well, Depth), (T, Well, Name), (T, Site, Area) give root T, a branch Well holding
         ''' Depth and Name, and a branch Site holding Area.
         ''' </summary>
@@ -2043,6 +2052,9 @@ fRestart:
 
                         'Store the current item (the first one that didn't get added) name 
                         myPreviousItemName(myIndex) = myText
+                        For myLevel As Integer = myIndex + 1 To myPreviousItemName.Length - 1
+                            myPreviousItemName(myLevel) = ""
+                        Next
 
                         'Add to treeview
                         myNode = GetNode(myIndex)
