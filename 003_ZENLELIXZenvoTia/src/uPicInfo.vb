@@ -75,10 +75,16 @@ Public Class uPicInfo
         End Get
 
         Set(ByVal Value As Font)
+            Dim oldFont As Font = m_ToolTipFont
             m_ToolTipFont = CType(Value.Clone(), Font)
+            If oldFont IsNot Nothing Then oldFont.Dispose()
         End Set
 
     End Property
+
+    Private Sub uPicInfo_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_ToolTipFont IsNot Nothing Then m_ToolTipFont.Dispose()
+    End Sub
 
     '////////////////////////////////////////////////////////////////////////////
     '
@@ -260,7 +266,7 @@ Public Class uPicInfo
 
         ' If the ToolTip doesn't fit on the screen, make it
         ' to the left of the UserControl.
-        If tt_x + m_ToolTipSize.Width > work_area_rectangle.Width Then tt_x = control_location.X - m_ToolTipSize.Width
+        If tt_x + m_ToolTipSize.Width > work_area_rectangle.Right Then tt_x = control_location.X - m_ToolTipSize.Width
 
         ' If the ToolTip doesn't fit on the screen, move it up.
         If tt_y < 0 Then tt_y = 0
@@ -316,8 +322,8 @@ Public Class uPicInfo
         Dim text_rect As Rectangle = _
             New Rectangle(3, 3, e.Bounds.Width - 6, _
                 e.Bounds.Height - 6)
-        e.Graphics.DrawString(m_ToolTipText, m_ToolTipFont, _
-            Brushes.Black, text_rect)
+        TextRenderer.DrawText(e.Graphics, m_ToolTipText, m_ToolTipFont, _
+            text_rect, Color.Black, TextFormatFlags.WordBreak)
 
         If m_AllowUserDraw = True Then
             ' Handlers get the same args, and its Graphics is valid only during this event.
