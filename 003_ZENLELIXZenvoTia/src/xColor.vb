@@ -148,6 +148,7 @@ Public Class xColor
                     h = If(r = min, 3.0 + deltaG, 5 - deltaR)
                 End If
                 h = h / 6
+                If h >= 1.0 Then h -= 1.0
             End If
         End If
     End Sub
