@@ -324,12 +324,12 @@ Public Class xGlobal
              CType(rect.Y, Integer), _
              13369376 _
              )
-        Dim img As Bitmap = CType(temp.Clone(), Bitmap)
         ' Both HDCs must be released before the Graphics objects are disposed.
         source.ReleaseHdc(sourceHandle)
         target.ReleaseHdc(targetHandle)
+        Dim img As Bitmap = CType(temp.Clone(), Bitmap)
         target.Dispose()
-        target.Dispose()
+        temp.Dispose()
         GC.Collect()
         GC.WaitForPendingFinalizers()
         Return img
