@@ -631,8 +631,8 @@ Public Class xMath
 		' chord 6 and radius 5 give h1 = 4.
 		h1 = Math.Sqrt(radius1 ^ 2 - (Lcoord / 2.0) ^ 2)
 
-		tx = coord(1)
-		ty = coord(2)
+		tx = coord(0)
+		ty = coord(1)
 
 		' ArcSide 2 and 1 put the center on opposite sides of the chord. Any other value leaves
 		' normal at zero, which places the center on the chord midpoint.
@@ -689,8 +689,8 @@ Public Class xMath
 
 		h2 = Math.Sqrt(radius2 ^ 2 - (Lcoord / 2.0) ^ 2)
 
-		tx = coord(1)
-		ty = coord(2)
+		tx = coord(0)
+		ty = coord(1)
 
 		If ArcSide2 = 2 Then   'right 
 
@@ -1092,9 +1092,9 @@ Public Class xMath
 		If Not Vector(V2, l2, xi2, yi2, zi2, xj2, yj2, zj2) Then GoTo NoIntersection
 		If Not CrossProduct(V1, V2, v3, xMath.tol) Then GoTo NoIntersection
 		l = 1
-		If Math.Abs(v3(2)) > Math.Abs(v3(1)) Then
+		If Math.Abs(v3(1)) > Math.Abs(v3(0)) Then
 			l = 2
-		ElseIf Math.Abs(v3(3)) > Math.Abs(v3(1)) And Math.Abs(v3(3)) > Math.Abs(v3(2)) Then
+		ElseIf Math.Abs(v3(2)) > Math.Abs(v3(0)) And Math.Abs(v3(2)) > Math.Abs(v3(1)) Then
 			l = 3
 		End If
 
@@ -1106,13 +1106,13 @@ Public Class xMath
 			If Not FindIntersectionPoint(xi1, yi1, xj1, yj1, xi2, yi2, xj2, yj2, rd1, rd2) Then GoTo NoIntersection
 		End If
 
-		PT0(0) = xi1 + V1(1) * rd1 * l1
-		PT0(1) = yi1 + V1(2) * rd1 * l1
-		PT0(2) = zi1 + V1(3) * rd1 * l1
+		PT0(0) = xi1 + V1(0) * rd1 * l1
+		PT0(1) = yi1 + V1(1) * rd1 * l1
+		PT0(2) = zi1 + V1(2) * rd1 * l1
 
-		PT1(0) = xi2 + V2(1) * rd2 * l2
-		PT1(1) = yi2 + V2(2) * rd2 * l2
-		PT1(2) = zi2 + V2(3) * rd2 * l2
+		PT1(0) = xi2 + V2(0) * rd2 * l2
+		PT1(1) = yi2 + V2(1) * rd2 * l2
+		PT1(2) = zi2 + V2(2) * rd2 * l2
 
 		r = (PT1(0) - PT0(0)) ^ 2 + (PT1(1) - PT0(1)) ^ 2 + (PT1(2) - PT0(2)) ^ 2
 
@@ -1149,11 +1149,11 @@ NoIntersection:
 		If Not CrossProduct(PT0, PT1, V3, xMath.tol) Then Exit Function
 
 		l = 1
-		If Math.Abs(V3(2)) > Math.Abs(V3(1)) Then
+		If Math.Abs(V3(1)) > Math.Abs(V3(0)) Then
 			l = 2
 		Else
-			If Math.Abs(V3(3)) > Math.Abs(V3(1)) And
-			   Math.Abs(V3(3)) > Math.Abs(V3(2)) Then
+			If Math.Abs(V3(2)) > Math.Abs(V3(0)) And
+			   Math.Abs(V3(2)) > Math.Abs(V3(1)) Then
 				l = 3
 			End If
 		End If
@@ -1232,8 +1232,8 @@ NoIntersection:
 
 		h = Math.Sqrt(Radius ^ 2 - (Lcoord / 2.0) ^ 2)
 
-		tx = coord(1)
-		ty = coord(2)
+		tx = coord(0)
+		ty = coord(1)
 
 		If ArcSide = eArcSide.Right Then   'right 
 
@@ -1660,7 +1660,7 @@ NoIntersection:
 
 		If j = 0 And n >= 2 Then
 			xpp = (xint(j + 1) + xint(j + 2)) / 2.0
-		ElseIf (j = j * CShort(j / 2)) Then
+		ElseIf (j = 2 * CShort(j / 2)) Then
 			xpp = (xint(j) + xint(j - 1)) / 2.0
 		Else
 			Return (True)
@@ -1983,7 +1983,7 @@ NoIntersection:
 		If k < 0 Then k = 0
 
 		nc = CInt(Combinations(k, n))
-		ReDim c(n - 1, nc - 1)
+		ReDim c(n, nc)
 		If k = 0 Then Exit Sub       '1 combination
 
 		If k = 1 Then
@@ -2438,7 +2438,7 @@ NextJ:
 		MatTrans(c, A, A.GetLength(1), A.GetLength(0))
 		' Only an exactly symmetric A is packed.
 		If xMath.AreMatricesEqual(A, c) Then
-			ReDim B(xMath.Factorial(A.GetLength(0)) - 1)
+			ReDim B(A.GetLength(0) * (A.GetLength(0) + 1) \ 2 - 1)
 			For j = 0 To A.GetLength(0) - 1
 				For i = 0 To j
 					B(l) = A(i, j)
@@ -2485,9 +2485,9 @@ NextJ:
 		For i = 0 To n - 1
 			For j = 0 To n - 1
 				If i > j Then
-					litt = CInt((i - 1) * i / 2.0 + j)
+					litt = CInt(i * (i + 1) / 2.0 + j)
 				Else
-					litt = CInt((j - 1) * j / 2.0 + i)
+					litt = CInt(j * (j + 1) / 2.0 + i)
 				End If
 				B(i, j) = a(litt)
 			Next j
@@ -2649,8 +2649,8 @@ NextJ:
 		' TempHeight is the distance from the chord midpoint to the center. For example, chord 8
 		' and radius 5 give 3.
 		Dim TempHeight As Double = Math.Sqrt(Radius ^ 2 - (Lcoord / 2.0) ^ 2)
-		Dim baseCoord1 As Double = v(1)
-		Dim baseCoord2 As Double = v(2)
+		Dim baseCoord1 As Double = v(0)
+		Dim baseCoord2 As Double = v(1)
 
 		If ArcSide = 2 Then   'right 
 			If Math.Abs(baseCoord1) < MyTol Then        'arc cord is vertical -> normal is horizontal
@@ -2855,9 +2855,9 @@ NextJ:
 
 		height = Math.Abs(1.0 - Math.Cos(Math.Abs((angletol * Math.PI / 180.0))))
 
-		If Math.Abs(1.0 - DotProduct(v1, va)) > height Then Exit Function
+		If Math.Abs(1.0 - Math.Abs(DotProduct(v1, va))) > height Then Exit Function
 
-		If Math.Abs(1.0 - DotProduct(v2, va)) > height Then Exit Function
+		If Math.Abs(1.0 - Math.Abs(DotProduct(v2, va))) > height Then Exit Function
 
 		PointOnLine2 = True
 	End Function
@@ -3280,9 +3280,9 @@ NextJ:
 		SolveQuadratic = False
 		If Math.Abs(a) > xMath.atol Then     'Do the general quadratic (including intersections)
 			det = B * B - 4.0 * (a) * (c)
-			' IsReal is only ever set to True here, so the caller's value decides the branch when
-			' det < 0. In that case Root1 is the real part and Root2 the imaginary part.
-			If (det >= 0.0) Then IsReal = True
+			' IsReal is set from the sign of det. When det < 0, Root1 is the real part and Root2
+			' the imaginary part.
+			If (det >= 0.0) Then IsReal = True Else IsReal = False
 			If IsReal Then
 				Root1 = (-B + Math.Sqrt(det)) / (2.0 * a)
 				Root2 = (-B - Math.Sqrt(det)) / (2.0 * a)
@@ -3592,11 +3592,11 @@ NextJ:
 		Dim e As System.Collections.IEnumerator = array1.GetEnumerator
 		While e.MoveNext
 			i = CType(e.Current, Double)
-			' Returns True as soon as any element differs from value. It returns False when all
-			' elements match or the array is empty.
-			If i <> value Then Return True
+			' Returns False as soon as any element differs from value. It returns True when all
+			' elements match, and False when the array is empty.
+			If i <> value Then Return False
 		End While
-		Return False
+		Return array1.Length > 0
 	End Function
 	'************************************************************************************************
 
