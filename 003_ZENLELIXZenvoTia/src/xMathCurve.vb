@@ -661,14 +661,14 @@ Partial Class xMathCurve
                             Y4 = InY(iDiv)
                         Case InTotalPoints - 2
                             If InTotalPoints - 1 > 2 Then
-                                X1 = InX(iDiv - 3)
-                                Y1 = InY(iDiv - 3)
-                                X2 = InX(iDiv - 2)
-                                Y2 = InY(iDiv - 2)
-                                X3 = InX(iDiv - 1)
-                                Y3 = InY(iDiv - 1)
-                                X4 = InX(iDiv)
-                                Y4 = InY(iDiv)
+                                X1 = InX(iDiv - 1)
+                                Y1 = InY(iDiv - 1)
+                                X2 = InX(iDiv)
+                                Y2 = InY(iDiv)
+                                X3 = InX(iDiv + 1)
+                                Y3 = InY(iDiv + 1)
+                                X4 = InX(iDiv + 2)
+                                Y4 = InY(iDiv + 2)
                             Else
                                 X1 = InX(iDiv - 2)
                                 Y1 = InY(iDiv - 2)
@@ -737,6 +737,7 @@ Partial Class xMathCurve
                 Next
                 OutTotalPoints = TotalPts
         End Select
+        Return True
 
     End Function
 
@@ -818,14 +819,14 @@ Partial Class xMathCurve
                             Y4 = InY(iDiv)
                         Case InTotalPoints - 2
                             If InTotalPoints - 1 > 2 Then
-                                X1 = InX(iDiv - 3)
-                                Y1 = InY(iDiv - 3)
-                                X2 = InX(iDiv - 2)
-                                Y2 = InY(iDiv - 2)
-                                X3 = InX(iDiv - 1)
-                                Y3 = InY(iDiv - 1)
-                                X4 = InX(iDiv)
-                                Y4 = InY(iDiv)
+                                X1 = InX(iDiv - 1)
+                                Y1 = InY(iDiv - 1)
+                                X2 = InX(iDiv)
+                                Y2 = InY(iDiv)
+                                X3 = InX(iDiv + 1)
+                                Y3 = InY(iDiv + 1)
+                                X4 = InX(iDiv + 2)
+                                Y4 = InY(iDiv + 2)
                             Else
                                 X1 = InX(iDiv - 2)
                                 Y1 = InY(iDiv - 2)
@@ -889,6 +890,7 @@ Partial Class xMathCurve
                 Next
                 OutTotalPoints = TotalPts
         End Select
+        Return True
 
     End Function
 
@@ -1184,6 +1186,7 @@ Partial Class xMathCurve
         If x1 = 0 And y1 = 0 Then
             inOutNumberPoints = 0
             ReDim outPx(0), outPy(0)
+            Return False
         End If
         If (inOutNumberPoints + 1) / 2.0 <> Int((inOutNumberPoints + 1) / 2.0) Then
             inOutNumberPoints = inOutNumberPoints + 1
