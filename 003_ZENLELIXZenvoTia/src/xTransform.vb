@@ -92,7 +92,7 @@ Public Class xTransform
             u(0) = 0
             u(1) = 0
             u(2) = 1
-            xMath.CrossProduct(x, u, y, 0.000001)
+            xMath.CrossProduct(u, x, y, 0.000001)
             xMath.CrossProduct(x, y, z, 0.000001)
         End If
         For i = 0 To 2
