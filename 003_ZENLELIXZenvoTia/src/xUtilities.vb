@@ -61,7 +61,7 @@ Public Class xUtilities
         ' File open error handler
         On Error GoTo HandlerExit
 
-' Comment lines jump back here. This resets the counters and combinedLine, and then the next line
+' Each read starts here. This resets the counters and combinedLine, and then the next line
 ' is read.
 Begin:
         ReadTextInputLine = False
@@ -89,7 +89,7 @@ Begin:
             If ln > 0 Then
                 ' Comment line
                 If Mid(line, 1, 1) = commentchar Then
-                    GoTo Begin
+                    Continue Do
                 End If
             End If
 
@@ -243,8 +243,10 @@ Begin:
             '*** Function can only parse up to a certain number of input items.
             '*** This "if" handles when a line exceeds that number.
             If NumberInputItems >= MaxInputItems Then
-                def = "Can only read " & NumberInputItems & " separate items."
-                cPgmMsgBox.Display(def, MsgBoxStyle.Exclamation, "", False)
+                If Mid(combinedLine, CurrentChar + 1).Trim() <> "" Then
+                    def = "Can only read " & NumberInputItems & " separate items."
+                    cPgmMsgBox.Display(def, MsgBoxStyle.Exclamation, "", False)
+                End If
                 Exit For
             End If
 
