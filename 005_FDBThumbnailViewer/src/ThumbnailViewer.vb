@@ -18,7 +18,11 @@ Imports System.IO.Compression
     Protected Overrides Function GetThumbnailImage(ByVal width As UInt32) As System.Drawing.Bitmap
         Try
             If WriteFileIntoTempFolder() Then
-                Return Me.GetImage(width, width)
+                Try
+                    Return Me.GetImage(width, width)
+                Finally
+                    FileIO.FileSystem.DeleteFile(FileName)
+                End Try
             Else
                 FileIO.FileSystem.DeleteFile(FileName)
             End If
@@ -49,7 +53,9 @@ Imports System.IO.Compression
                     Dim ICOfilename As String = Strings.Left(Trim(FileName), Len(Trim(FileName)) - 3) & "ico"
                     If FileLen(ICOfilename) > 0 Then
                         Dim tmpICOBMP As Bitmap = New Bitmap(ICOfilename)
-                        FoundBMP = New Bitmap(tmpICOBMP, w, h)
+                        Dim ScaledICOBMP As Bitmap = New Bitmap(tmpICOBMP, w, h)
+                        FoundBMP.Dispose()
+                        FoundBMP = ScaledICOBMP
                         tmpICOBMP.Dispose()
                         tmpICOBMP = Nothing
                     Else
@@ -59,7 +65,9 @@ Imports System.IO.Compression
                     Dim Bit_Map As Bitmap = Nothing
                     Try
                         Bit_Map = UnZIPModelFile(FileName)
-                        FoundBMP = New Bitmap(Bit_Map, w, h)
+                        Dim ScaledBMP As Bitmap = New Bitmap(Bit_Map, w, h)
+                        FoundBMP.Dispose()
+                        FoundBMP = ScaledBMP
                         Bit_Map.Dispose()
                         Bit_Map = Nothing
                     Catch ex As Exception
@@ -104,7 +112,9 @@ Imports System.IO.Compression
                 If IsSAFEKeyword Then
 
                     Dim tmpStrm As New MemoryStream(tmpByteARR, 0, BitMapHeaderLength)
-                    Bit_Map = System.Drawing.Bitmap.FromStream(tmpStrm)
+                    Dim PreviewBMP As System.Drawing.Bitmap = System.Drawing.Bitmap.FromStream(tmpStrm)
+                    Bit_Map.Dispose()
+                    Bit_Map = PreviewBMP
 
                     Return Bit_Map
 
