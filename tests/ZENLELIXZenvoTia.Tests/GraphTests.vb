@@ -162,9 +162,57 @@ Public Class GraphTests
                 Dim g = Graphics.FromImage(bmp)
                 g.Clear(Color.White)
                 host.Graph.DrawToUserGraphics(g, 0, 0, 600, 400)
+                ' The caller's Graphics is still usable after the graph has drawn on it.
+                g.FillRectangle(Brushes.White, 0, 0, 1, 1)
                 g.Dispose()
                 Assert.True(IsBlue(host.PixelAt(bmp, 5, 5)))
             End Using
+        End Using
+    End Sub
+
+    ''' <summary>First row of the legend holding a pixel of the given colour.</summary>
+    Private Shared Function LegendRow(host As GraphHost, isColor As Func(Of Color, Boolean)) As Integer
+        Dim image = CType(host.Graph.GraphImage, Bitmap)
+        Dim r = host.Graph.SavedLegendRectangle
+        For y = r.Top To r.Bottom - 1
+            For x = r.Left To r.Right - 1
+                If isColor(image.GetPixel(x, y)) Then Return y
+            Next
+        Next
+        Return -1
+    End Function
+
+    <Fact>
+    Public Sub LegendStartsWithTheFirstFunctionItShows()
+        Using host As New GraphHost()
+            Dim blueRow = LegendRow(host, AddressOf IsBlue)
+            Dim n As Integer
+            host.Graph.AddPlotFunction(n)
+            With host.Graph.PlotFunction(n)
+                .SetPoints({0.0, 10.0}, {10.0, 0.0})
+                .LegendText = "Green"
+                .LineColor = Color.Green
+                .LineWidth = 3
+            End With
+            ' The first function is left out of the legend, so the second takes the first row.
+            host.Graph.PlotFunction(0).ExcludeFromLegend = True
+            host.Redraw()
+            Assert.Equal(blueRow, LegendRow(host, Function(c) c.G > 100 AndAlso c.R < 80 AndAlso c.B < 80))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GraphImageReadBeforeARepaintLeavesThePictureBoxUpToDate()
+        Using host As New GraphHost()
+            ' While the form is hidden the change is not painted, and GraphImage draws it first.
+            host.Form.Hide()
+            host.Graph.PlotFunction(0).LineColor = Color.Red
+            host.Redraw()
+            Dim image = host.Graph.GraphImage
+            host.Form.Show()
+            host.PicBox.Refresh()
+            Dim c = host.PixelAt(CType(host.PicBox.BackgroundImage, Bitmap), 5, 5)
+            Assert.True(c.R > 200 AndAlso c.G < 80 AndAlso c.B < 80, c.ToString())
         End Using
     End Sub
 
