@@ -1,3 +1,4 @@
+Imports System.ComponentModel
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports ZENLELIX.ZenvoTia
@@ -55,6 +56,35 @@ Public Class GraphDialogTests
             CType(item, ToolStripItem).PerformClick()
             Application.DoEvents()
             Assert.Empty(Application.OpenForms.OfType(Of fGraphPropGrid)())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PopupPropertyGridTakesBackTheYesItShowsAndAnEmptiedRow()
+        Using host As New GraphHost()
+            Dim item = CType(host.Graph.GetType().GetProperty("m_MenuPropertyGrid", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(host.Graph), ToolStripItem)
+            item.PerformClick()
+            Application.DoEvents()
+            Dim grid = Application.OpenForms.OfType(Of fGraphPropGrid)().Single().Controls.OfType(Of PropertyGrid)().Single()
+            ' The Yes a row shows makes it visible again.
+            host.Graph.Border.Visible = True
+            For Each label In {"Legend", "Border"}
+                Dim row = PropGridUi.Row(grid, label)
+                Dim yes = row.PropertyDescriptor.Converter.ConvertToString(DirectCast(row, ITypeDescriptorContext), row.Value)
+                PropGridUi.Commit(row, "No")
+                PropGridUi.Commit(PropGridUi.Row(grid, label), yes)
+            Next
+            Assert.True(host.Graph.Legend.Visible)
+            Assert.True(host.Graph.Border.Visible)
+            ' An emptied row hides it, or turns the cross hairs off.
+            host.Graph.MouseCrossHairs.CrossHairType = cGraph.eMouseCrossHairType.Both
+            For Each label In {"Legend", "Border", "Mouse Cross hairs"}
+                PropGridUi.Commit(PropGridUi.Row(grid, label), "")
+            Next
+            Assert.False(host.Graph.Legend.Visible)
+            Assert.False(host.Graph.Border.Visible)
+            Assert.Equal(cGraph.eMouseCrossHairType.None, host.Graph.MouseCrossHairs.CrossHairType)
+            item.PerformClick()
         End Using
     End Sub
 End Class
