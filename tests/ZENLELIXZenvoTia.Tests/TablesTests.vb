@@ -265,6 +265,38 @@ Public Class TablesTests
     End Sub
 
     <Fact>
+    Public Sub PasteRunningPastTheLastRowStillReportsTheRefusedValues()
+        Dim model = CoreFixture.NewModel()
+        Dim beams = TableUi.Beams(model, 3000, 4500)
+        Dim answered As String = Nothing
+        TableUi.ShowBeamTable(model,
+            Sub(form)
+                Dim grid = TableUi.Grid(form)
+                grid.CurrentCell = grid.Rows(0).Cells("Span")
+                ' The first value is refused, the third has no row left.
+                Clipboard.SetText("-5" & vbLf & "2ft" & vbLf & "3ft")
+                Using answer As New MessageBoxAnswer("OK")
+                    grid.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New KeyEventArgs(Keys.Control Or Keys.V)})
+                    answered = answer.Answered
+                End Using
+                DirectCast(form.Controls.Find("cmdCommit", True)(0), Button).PerformClick()
+            End Sub)
+        Assert.Equal("OK", answered)
+        Assert.Equal(3000.0, beams(0).Span, 6)
+        Assert.Equal(24.0, beams(1).Span, 6)
+    End Sub
+
+    <Fact>
+    Public Sub CleanRebuildsTheDataSetFromTheAddedTables()
+        Dim model = CoreFixture.NewModel()
+        TableUi.Beams(model, 3000)
+        Dim tables As New cTableCollection With {.Container = model}
+        tables.Add(GetType(cBeamTable))
+        tables.Clean()
+        Assert.Same(tables(0).DataTable, tables.DataSet.Tables.Cast(Of DataTable)().Single())
+    End Sub
+
+    <Fact>
     Public Sub InvalidEntryIsRefusedWithTheTablesMessage()
         Dim model = CoreFixture.NewModel()
         Dim beams = TableUi.Beams(model, 3000, 4500)
@@ -574,5 +606,37 @@ Public Class TableListTests
         Assert.Equal(3, list.RowCount)
         Assert.Equal({"S2", "S1", "S0"}, Enumerable.Range(0, 3).Select(Function(r) CStr(list.CellValues(0, r))).ToArray())
         Assert.Equal(100.0, CDbl(list.CellValues(1, 1)))
+    End Sub
+
+    <Fact>
+    Public Sub PastePastTheLastRowAddsDefaultRowsAndTextEntriesAreKept()
+        Dim model = CoreFixture.NewModel()
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.Length).Length = cUnits.eLength.mm
+        Dim list As New fTableList.cItemList(False, False, True)
+        list.AddColumnInfo("Story", cDisplayUnit.eType.Text, "S0", GetType(String))
+        list.AddColumnInfo("Height", cDisplayUnit.eType.Length, 0.0, GetType(Double))
+        list.AddRow("S2", 120.0)
+        list.AddRow("S1", 100.0)
+        Using errorDialog = DialogScript.For(Of fInputError)(Sub(f) Return)
+            Using form As New fTestList(model) With {.ItemList = list}
+                form.Show()
+                Application.DoEvents()
+                Dim grid = form.DataGridView1
+                ' Two heights pasted from the last row: the second one goes into a new row.
+                grid.CurrentCell = grid.Rows(1).Cells(1)
+                Clipboard.SetText("254" & vbNewLine & "508")
+                grid.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New KeyEventArgs(Keys.Control Or Keys.V)})
+                ' A story name typed into the text column.
+                grid.CurrentCell = grid.Rows(0).Cells(0)
+                grid.BeginEdit(True)
+                grid.EditingControl.Text = "S9"
+                grid.NotifyCurrentCellDirty(True)
+                grid.EndEdit()
+                ClickTool(form, "OK")
+            End Using
+            Assert.False(errorDialog.Ran)
+        End Using
+        ' The new row holds the default story name.
+        Assert.Equal({"S9", "S1", "S0"}, Enumerable.Range(0, list.RowCount).Select(Function(r) CStr(list.CellValues(0, r))).ToArray())
     End Sub
 End Class
