@@ -116,6 +116,8 @@ Public Class CoreModelTests
         changer.AddType(Of cHostError)()
         changer.AddType(Of cHostWarning)()
         Assert.Equal({"Host Error", "Host Warning"}, changer.GetDescriptionList())
+        ' A type from the host's assembly is found again by the factory.
+        Assert.Same(GetType(cHostError), cObjectFactory.Clone(GetType(cHostError)))
         changer.SetChangeCollection(model.Messages)
         changer.SetCurrentType("Host Warning")
         Assert.IsType(Of cHostWarning)(model.Messages(0))
@@ -125,6 +127,26 @@ Public Class CoreModelTests
         Assert.IsType(Of cHostError)(model.Messages(0))
         xApplication.ChangeLangauge()
         Assert.Equal({"Host Error", "Host Warning"}, changer.GetDescriptionList())
+    End Sub
+
+    <Fact>
+    Public Sub CleanKeepsTheNameIndexOfTheItemsThatMoveUp()
+        Dim model = CoreFixture.NewModel()
+        Dim sets = model.AssignSets
+        Dim first = CoreFixture.AddSet(model, "first")
+        Dim second = CoreFixture.AddSet(model, "second")
+        Dim secondName = sets(second).Name
+        Assert.Same(sets, sets(second).ModelCollection)
+        model.StartNextUndo("Delete").Add(New cUndoKill(sets, first))
+        sets.Clean()
+        Assert.Equal(0, sets.GetIndex(secondName))
+        Assert.Equal("second", sets(sets.GetIndex(secondName)).Notes)
+    End Sub
+
+    <Fact>
+    Public Sub PropertyPathOfACapturedObjectLeavesOutTheClosure()
+        Dim assignSet As New cAssignSet With {.Notes = "n"}
+        Assert.Equal("Notes.Length", cReflectionHelper.GetPropertyNameFull(Function() assignSet.Notes.Length))
     End Sub
 
     <Fact>
@@ -172,6 +194,32 @@ Public Class CoreStreamTests
         copy.Read(reader)
         Assert.Equal(original.Name, copy.Name)
         Assert.Equal(original.Notes, copy.Notes)
+    End Sub
+
+    <Fact>
+    Public Sub XmlStreamRoundTripOfNumbersUnderACommaCultureAndANullableByte()
+        Dim saved = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim writer As New cXMLStream.cWriter()
+            writer.WriteStart("values")
+            writer.Write("d", 0.1 + 0.2)
+            writer.Write("s", 1.5F)
+            writer.Write("b", New Byte?(200))
+            writer.WriteEnd()
+            writer.Close()
+            Dim reader As New cXMLStream.cReader(writer.Data)
+            Dim d As Double, f As Single, b As Byte?
+            reader.ReadStart()
+            reader.Read("d", d)
+            reader.Read("s", f)
+            reader.Read("b", b)
+            Assert.Equal(0.1 + 0.2, d)
+            Assert.Equal(1.5F, f)
+            Assert.Equal(New Byte?(200), b)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = saved
+        End Try
     End Sub
 
     <Fact>

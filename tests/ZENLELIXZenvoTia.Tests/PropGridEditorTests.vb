@@ -155,6 +155,10 @@ Public Class PropGridEditorTests
             ' Typed text is looked up among the display strings, without regard to case.
             PropGridUi.Commit(PropGridUi.Row(form.Grid, "Shape"), "round")
             Assert.Equal(10, group.Shape)
+
+            ' With no list registered for the property, the drop-down is empty and the value stays.
+            fFormBase.ListBoxEditorDatas.Clear()
+            Assert.Equal(Of Object)(10, Edit(PropGridUi.Row(form.Grid, "Shape"), New PropGridDropDownPick("Round")))
             form.cmdCancel_Click(Nothing, Nothing)
         End Using
         fFormBase.ListBoxEditorDatas.Clear()
@@ -258,6 +262,14 @@ Public Class PropGridEditorTests
                 Assert.Equal(3, bay.Bays.SpecifiedValue)
             End Using
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub NullableYesNoDropDownOffersProgramDeterminedAsNothing()
+        Dim converter As New cYesNoNullableTypeConverter
+        Dim values = converter.GetStandardValues(Nothing).Cast(Of Object)().ToList()
+        Assert.Equal({"No", "Yes", "Program Determined"}, values.Select(Function(v) converter.ConvertToString(v)))
+        Assert.Null(values(2))
     End Sub
 
     <Fact>
