@@ -67,4 +67,24 @@ Public Class CalculatorTests
         Assert.Equal(cEnumTypeConverter.GetEnumDescription(cUnits.eLength.mm, False), lengthUnit)
         Assert.Equal(8.0, CDbl(box.Text), 9)
     End Sub
+
+    <Fact>
+    Public Sub PercentageFormatWritesBackThePlainValue()
+        Dim model = CoreFixture.NewModel()
+        Dim box As New TextBox With {.Tag = "Length", .Text = "1"}
+        Using dialog = DialogScript.For(Of fCalculator)(
+            Sub(f)
+                DirectCast(f.Controls.Find("cboFormat", True)(0), ComboBox).SelectedIndex = 2
+                f.Controls.Find("txtFormula", True)(0).Text = "1/8"
+                DirectCast(f.Controls.Find("cmdCalculate", True)(0), Button).PerformClick()
+                DirectCast(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+            End Sub)
+            ' Answers the error box that an OK refusing "12.50%" would show.
+            Using answer As New MessageBoxAnswer("OK")
+                Assert.True(fFormBase.TextBoxDoubleClickShared(model, box, True))
+            End Using
+            dialog.Check()
+        End Using
+        Assert.Equal(0.125, CDbl(box.Text), 9)
+    End Sub
 End Class

@@ -43,6 +43,7 @@ Public Class CoreFormsTests
         model.Messages.Add(New cMessageError("Beam B1 has no section."))
         model.Messages.Add(New cMessageWarning("Column C2 is slender."))
         model.Messages.Add(New cMessageInfo("3 stories read."))
+        model.Messages.Add(New cMessageInfo("Read C:\data\{B1}.txt, σ = 5"))
         Using form As New fMessages(model)
             form.Show()
             Application.DoEvents()
@@ -51,6 +52,7 @@ Public Class CoreFormsTests
             Assert.Contains("Beam B1 has no section.", shown)
             Assert.Contains("Warning Message 1", shown)
             Assert.Contains("Informational Message 1", shown)
+            Assert.Contains("Read C:\data\{B1}.txt, σ = 5", shown)
 
             form.mnuErrors.PerformClick()
             shown = RichText(form)

@@ -114,6 +114,17 @@ Public Class UnitsTests
     End Sub
 
     <Fact>
+    Public Sub UnitsDialogOpenedAndClosedWithOKLeavesNoUndo()
+        Dim model = CoreFixture.NewModel()
+        Using form As New fUnitsSet(model)
+            form.Show()
+            Application.DoEvents()
+            ClickTool(form, "OK")
+        End Using
+        Assert.Equal(0, model.UndoStackCount)
+    End Sub
+
+    <Fact>
     Public Sub ConsistentUnitsDialogGivesEveryLengthTheChosenUnit()
         Dim model = CoreFixture.NewModel()
         Using dialog = DialogScript.For(Of fConsistentUnits)(
