@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports ZENLELIX.ZenvoTia
 
 <Collection("ZenvoTia core")>
@@ -99,5 +100,64 @@ Public Class SectionPropsTests
             sum += Math.Tanh(n * Math.PI * a / (2 * b)) / n ^ 5
         Next
         Near(a * b ^ 3 / 3 * (1 - 192 / Math.PI ^ 5 * b / a * sum), res.Torsion, 0.02)
+    End Sub
+
+    <Fact>
+    Public Sub CrossingLinesAndAPointOnAnArcAreFound()
+        CoreFixture.NewModel() ' FindIntersectionPoint3D reads the model's length tolerance
+        Dim rd1, rd2 As Double
+        Assert.True(xMath.FindIntersectionPoint3D(0, 0, 0, 2, 2, 0, 0, 2, 0, 2, 0, 0, rd1, rd2))
+        Near(0.5, rd1, 0.000000001)
+        Near(0.5, rd2, 0.000000001)
+        ' The middle of a line lies on it at any angle tolerance.
+        Dim rd, dist As Double
+        Assert.True(xMath.PointOnLine2(1, 0, 0, 0, 0, 0, 2, 0, 0, 1, 0.01, rd, dist))
+        ' Chord (0,0)-(8,0), radius 5, right side: centre (4,3), so (4,-2) is on the arc.
+        Dim arcDist, xr, yr As Double
+        Assert.True(xMath.PointOnArc2D(4, -2, 0, 0, 8, 0, 5, 2, 0.001, arcDist, xr, yr))
+        Near(5 * Math.Atan2(4, 3), arcDist, 0.000001)
+    End Sub
+
+    <Fact>
+    Public Sub PointInTheGapBetweenTheProngsOfACombIsOutside()
+        ' Three prongs x 0-1, 2-3 and 4-5 up to y 3 on a base up to y 1 (1-based arrays).
+        Dim x = {0.0, 0, 5, 5, 4, 4, 3, 3, 2, 2, 1, 1, 0}
+        Dim y = {0.0, 0, 0, 3, 3, 1, 1, 3, 3, 1, 1, 3, 3}
+        Dim xpp As Double
+        Assert.False(xMath.FindPointinPoly1Based(3.5, 2, 12, x, y, xpp))
+        Assert.True(xMath.FindPointinPoly1Based(4.5, 2, 12, x, y, xpp))
+    End Sub
+
+    <Fact>
+    Public Sub QuadraticWithComplexRootsAfterOneWithRealRootsGivesRealAndImaginaryParts()
+        Dim r1, r2 As Double, isReal As Boolean
+        Assert.True(xMath.SolveQuadratic(1, -3, 2, r1, r2, isReal))
+        Assert.True(isReal)
+        ' x^2 + 2x + 5 = 0 has the roots -1 +- 2i.
+        Assert.True(xMath.SolveQuadratic(1, 2, 5, r1, r2, isReal))
+        Assert.False(isReal)
+        Assert.Equal(-1.0, r1)
+        Assert.Equal(2.0, r2)
+    End Sub
+
+    <Fact>
+    Public Sub PackedSymmetricMatrixExpandsBackAndOneOfThreeGivesThreeCombinations()
+        Dim a = {{1.0, 2.0}, {2.0, 3.0}}, b() As Double = Nothing, back(1, 1) As Double
+        Assert.True(xMath.MatCondenseToColumns(a, b))
+        Assert.Equal({1.0, 2.0, 3.0}, b)
+        Assert.True(xMath.MatExpandfromColumns(b, back, 2))
+        Assert.Equal(a, back)
+        Dim c(,) As Boolean = Nothing, nc As Integer
+        xMath.GetCombinations(c, nc, 1, 3)
+        Assert.Equal(3, nc)
+        Assert.True(c(1, 1) AndAlso c(2, 2) AndAlso c(3, 3))
+    End Sub
+
+    <Fact>
+    Public Sub PureRedKeepsItsColourThroughHsl()
+        Dim h, s, l As Double
+        xColor.RGB2HSL(New xColor.ColorRGB(Color.Red), h, s, l)
+        Assert.Equal(0.0, h)
+        Assert.Equal(Color.Red.ToArgb(), CType(xColor.HSL2RGB(h, s, l), Color).ToArgb())
     End Sub
 End Class
