@@ -76,4 +76,19 @@ Public Class ThumbnailTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ThumbnailLeavesNoTemporaryCopyOfTheFileBehind()
+        Dim pic As String = Path.Combine(Dir, "pic.png")
+        File.WriteAllBytes(pic, Picture())
+        Dim fdb As String = Path.Combine(Dir, "good.fdb")
+        Program.MakeSample(pic, fdb)
+        Dim handler As New FDBThumbnailViewer.ThumbnailViewer()
+        Using stream As FileStream = File.OpenRead(fdb)
+            handler.Initialize(stream, 0)
+            handler.GetThumbnail(64).Dispose()
+        End Using
+        Dim copy = CStr(GetType(FDBThumbnailViewer.ThumbnailViewer).GetField("FileName", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(handler))
+        Assert.False(File.Exists(copy), copy)
+    End Sub
+
 End Class
