@@ -46,12 +46,7 @@ Partial Public Class cGraph
     <Browsable(False)>
     Public ReadOnly Property GraphImage As Image
         Get
-            If Not m_BackgroundImageSet Then
-                DrawBackgroundBitmap()
-                Dim oldPicBoxImage As Image = m_PicBox.BackgroundImage
-                m_PicBox.BackgroundImage = m_BackgroundBitmap.Clone
-                If oldPicBoxImage IsNot Nothing Then oldPicBoxImage.Dispose()
-            End If
+            RedrawBackgroundIfStale()
             ' Returns a copy, so callers may change or dispose the image without touching the
             ' stored background. The background is drawn first if it is out of date.
             GraphImage = m_BackgroundBitmap.Clone
@@ -229,13 +224,21 @@ Partial Public Class cGraph
         ' The background bitmap is rebuilt only after the flag has been cleared, so ordinary
         ' repaints reuse the last drawing. The picture box receives a copy, so it never holds
         ' the bitmap that the next DrawBackgroundBitmap call replaces.
+        RedrawBackgroundIfStale()
+
+    End Sub
+
+    ''' <summary>
+    ''' Rebuilds the background bitmap when its flag has been cleared and gives the picture box a
+    ''' copy, disposing the copy it held before.
+    ''' </summary>
+    Private Sub RedrawBackgroundIfStale()
         If Not m_BackgroundImageSet Then
             DrawBackgroundBitmap()
             Dim oldPicBoxImage As Image = m_PicBox.BackgroundImage
             m_PicBox.BackgroundImage = m_BackgroundBitmap.Clone
             If oldPicBoxImage IsNot Nothing Then oldPicBoxImage.Dispose()
         End If
-
     End Sub
 
     Public Sub DrawNow(Optional RedrawBackgroundImage As Boolean = False, Optional RedrawForegroundImage As Boolean = False)
