@@ -3,7 +3,7 @@ Imports ZENLELIX.ZenvoTia
 Imports ZENLELIX.ZenvoTia.DX11.Graphics
 
 Public Class DX11Tests
-    ' Job 45 as a host starts the 3D view: DX11.System.System.Run on a picture box. This machine has no Direct3D 11, so the
+    ' A host starts the 3D view: DX11.System.System.Run on a picture box. This machine has no Direct3D 11, so the
     ' device creation fails; the view must say so through GraphicsCardFailed and the messages array, not throw.
     <Fact>
     Public Sub RunOnAPictureBoxReportsTheMissingDeviceThroughGraphicsCardFailed()
@@ -26,7 +26,7 @@ Public Class DX11Tests
         End Using
     End Sub
 
-    ' Job 50: LightForm (the form key L opens) shows the view's light and writes the edits back to it.
+    ' LightForm (the form key L opens) shows the view's light and writes the edits back to it.
     <Fact>
     Public Sub LightFormShowsAndEditsTheLightOfTheView()
         Using box As New PictureBox With {.Width = 320, .Height = 240}
