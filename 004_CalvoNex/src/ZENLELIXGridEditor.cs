@@ -804,27 +804,26 @@ using System.Drawing.Drawing2D;
                 }
                 try
                 {
-                    object lowVal, highVal;
-                    highVal = null;
-                    lowVal = null;
+                    object firstVal, latestVal;
+                    latestVal = null;
+                    firstVal = null;
                     string tagText = inTb.Tag.ToString();
                     if (Operators.CompareString(tagText, "", true) != 0)
                     {
                         string[] tagParts = tagText.Split("|".ToCharArray());
                         if (tagParts.GetUpperBound(0) == 1)
                         {
-                            // Both parts present: the first goes in as the low value and the
-                            // latest as the high value.
-                            lowVal = tagParts[0];
-                            highVal = tagParts[1];
+                            // Both parts present: the first value and the latest value.
+                            firstVal = tagParts[0];
+                            latestVal = tagParts[1];
                         }
                         else if (tagParts.GetUpperBound(0) == 0)
                         {
-                            highVal = tagParts[0];
+                            latestVal = tagParts[0];
                         }
                     }
-                    // The arguments are passed as highVal then lowVal, in that order.
-                    myDataValidator.InitializeDisplay(inTb, inMsg, RuntimeHelpers.GetObjectValue(highVal), RuntimeHelpers.GetObjectValue(lowVal), null);
+                    // The latest value is offered as the previous value, the first value as the first.
+                    myDataValidator.InitializeDisplay(inTb, inMsg, RuntimeHelpers.GetObjectValue(latestVal), RuntimeHelpers.GetObjectValue(firstVal), null);
                 }
                 catch (Exception ex)
                 {
