@@ -527,7 +527,6 @@ using System.Drawing.Drawing2D;
                 // Any exception, such as a null cell value, is caught so validation never throws
                 // out of the grid.
                 int uCol = myColLimits.GetUpperBound(0);
-                bool bItemSet = false;
                 int lCol;
                 int loopTo;
                 loopTo = uCol;
@@ -541,7 +540,6 @@ using System.Drawing.Drawing2D;
                         {
                             e.Cancel = true;
                         }
-                        bItemSet = true;
                     }
                 }
             }
@@ -565,7 +563,6 @@ using System.Drawing.Drawing2D;
                     int row = myHitTest.RowIndex;
                     int col = myHitTest.ColumnIndex;
                     int uCol = myColCombo.GetUpperBound(0);
-                    bool bItemSet = false;
                     int lCol;
                     int loopTo;
                     loopTo = uCol;
@@ -612,7 +609,6 @@ using System.Drawing.Drawing2D;
                             // Remembered so DropDownClosed knows which cell gets the choice.
                             myOldCell = cell;
                             myCombo.Show();
-                            bItemSet = true;
                         }
                     }
                 }
