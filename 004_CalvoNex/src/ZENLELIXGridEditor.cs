@@ -333,7 +333,6 @@ using System.Drawing.Drawing2D;
                 catch (Exception ex)
                 {
                     ProjectData.SetProjectError(ex);
-                    Exception ErrObj = ex;
                     // Any failure, such as an index out of range, returns an empty string instead
                     // of throwing.
                     ItemValRet = "";
@@ -352,7 +351,6 @@ using System.Drawing.Drawing2D;
                 catch (Exception ex)
                 {
                     ProjectData.SetProjectError(ex);
-                    Exception ErrObj = ex;
                     ProjectData.ClearProjectError();
                 }
             }
@@ -372,7 +370,6 @@ using System.Drawing.Drawing2D;
                 catch (Exception ex)
                 {
                     ProjectData.SetProjectError(ex);
-                    Exception ErrObj = ex;
                     RowRet = 0;
                     ProjectData.ClearProjectError();
                 }
@@ -546,7 +543,6 @@ using System.Drawing.Drawing2D;
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ErrObj = ex;
                 ProjectData.ClearProjectError();
             }
         }
@@ -616,7 +612,6 @@ using System.Drawing.Drawing2D;
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ErrObj = ex;
                 ProjectData.ClearProjectError();
             }
         }
@@ -634,7 +629,6 @@ using System.Drawing.Drawing2D;
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ErrObj = ex;
                 ProjectData.ClearProjectError();
             }
         }
@@ -695,7 +689,6 @@ using System.Drawing.Drawing2D;
                         catch (Exception ex)
                         {
                             ProjectData.SetProjectError(ex);
-                            Exception ErrObj = ex;
                             Msg = "An integer value is required.";
                             ProjectData.ClearProjectError();
                         }
@@ -741,7 +734,6 @@ using System.Drawing.Drawing2D;
                         catch (Exception ex)
                         {
                             ProjectData.SetProjectError(ex);
-                            Exception ErrObj = ex;
                             Msg = "A numerical value is required.";
                             ProjectData.ClearProjectError();
                         }
@@ -824,7 +816,6 @@ using System.Drawing.Drawing2D;
                 catch (Exception ex)
                 {
                     ProjectData.SetProjectError(ex);
-                    Exception ErrObj = ex;
                     ProjectData.ClearProjectError();
                 }
             }
