@@ -385,8 +385,7 @@ using System.Drawing.Drawing2D;
         {
             get
             {
-                int ColRet = default;
-                return ColRet;
+                return 0;
             }
 
             set
@@ -396,14 +395,12 @@ using System.Drawing.Drawing2D;
 
         public bool DeleteSelection()
         {
-            bool DeleteSelectionRet = default;
-            return DeleteSelectionRet;
+            return false;
         }
 
         public bool SaveGrid(string inFile, string inSep)
         {
-            bool SaveGridRet = default;
-            return SaveGridRet;
+            return false;
         }
 
         #endregion
@@ -655,7 +652,6 @@ using System.Drawing.Drawing2D;
 
         private static string GetValidationMessage(string inVal, DataTypes inDataType, double inMinVal, double inMaxVal)
         {
-            string GetValidationMessageRet;
             string Msg = "";
             string Val = inVal;
             // Empty input is reported before any type check, whatever the data type.
@@ -741,8 +737,7 @@ using System.Drawing.Drawing2D;
                         break;
                     }
             }
-            GetValidationMessageRet = Msg;
-            return GetValidationMessageRet;
+            return Msg;
         }
 
         /// <summary>
@@ -751,7 +746,6 @@ using System.Drawing.Drawing2D;
         /// </summary>
         private bool ActivateValidattionDialog(DataGridViewCell inTb, string inVal, string inMsg)
         {
-            bool ActivateValidattionDialogRet = default;
             string currVal;
             currVal = inVal;
 
@@ -819,7 +813,7 @@ using System.Drawing.Drawing2D;
                     ProjectData.ClearProjectError();
                 }
             }
-            return ActivateValidattionDialogRet;
+            return false;
         }
         #endregion
     }
