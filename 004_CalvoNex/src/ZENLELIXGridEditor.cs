@@ -653,9 +653,8 @@ using System.Drawing.Drawing2D;
         private static string GetValidationMessage(string inVal, DataTypes inDataType, double inMinVal, double inMaxVal)
         {
             string Msg = "";
-            string Val = inVal;
             // Empty input is reported before any type check, whatever the data type.
-            if (Val.Length == 0)
+            if (inVal.Length == 0)
             {
                 Msg = "Some value must be sepecified.";
                 return Msg;
@@ -676,7 +675,7 @@ using System.Drawing.Drawing2D;
                         {
                             // int.Parse rejects decimals and surrounding text, which falls to the
                             // integer error message.
-                            double Val2 = int.Parse(Val);
+                            double Val2 = int.Parse(inVal);
                             if (Val2 < inMinVal | Val2 > inMaxVal)
                             {
                                 Msg = "Value should be between '" + inMinVal.ToString() + "' and '" + inMaxVal.ToString() + "'";
@@ -694,7 +693,7 @@ using System.Drawing.Drawing2D;
 
                 case DataTypes.TrueFalse:
                     {
-                        if (Operators.CompareString(Val, "True", true) != 0 & Operators.CompareString(Val, "False", true) != 0)
+                        if (Operators.CompareString(inVal, "True", true) != 0 & Operators.CompareString(inVal, "False", true) != 0)
                         {
                             Msg = "Value should be either 'True' or 'False'";
                         }
@@ -704,7 +703,7 @@ using System.Drawing.Drawing2D;
 
                 case DataTypes.YesNo:
                     {
-                        if (Operators.CompareString(Val, "Yes", true) != 0 & Operators.CompareString(Val, "No", true) != 0)
+                        if (Operators.CompareString(inVal, "Yes", true) != 0 & Operators.CompareString(inVal, "No", true) != 0)
                         {
                             Msg = "Value should be either 'Yes' or 'No'";
                         }
@@ -720,7 +719,7 @@ using System.Drawing.Drawing2D;
                             // Conversion.Val reads leading numeric characters and returns 0 for
                             // non-numeric text, so "12abc" is 12 and "abc" is checked as 0 against
                             // the range.
-                            double Val2 = Conversion.Val(Val);
+                            double Val2 = Conversion.Val(inVal);
                             // Bounds are inclusive; only values strictly outside fail.
                             if (Val2 < inMinVal | Val2 > inMaxVal)
                             {
@@ -746,14 +745,11 @@ using System.Drawing.Drawing2D;
         /// </summary>
         private bool ActivateValidattionDialog(DataGridViewCell inTb, string inVal, string inMsg)
         {
-            string currVal;
-            currVal = inVal;
-
             if (Operators.CompareString(inMsg, "", true) == 0)
             {
                 if (inTb.Tag is null)
                 {
-                    inTb.Tag = currVal + "|" + currVal;
+                    inTb.Tag = inVal + "|" + inVal;
                 }
                 else
                 {
@@ -765,11 +761,11 @@ using System.Drawing.Drawing2D;
                         string[] tagParts = tagText.Split("|".ToCharArray());
                         if (tagParts.GetUpperBound(0) == 1)
                         {
-                            inTb.Tag = tagParts[0] + "|" + currVal;
+                            inTb.Tag = tagParts[0] + "|" + inVal;
                         }
                         else
                         {
-                            inTb.Tag = currVal + "|" + currVal;
+                            inTb.Tag = inVal + "|" + inVal;
                         }
                     }
                 }
@@ -778,7 +774,7 @@ using System.Drawing.Drawing2D;
             {
                 if (inTb.Tag is null)
                 {
-                    inTb.Tag = currVal + "|" + currVal;
+                    inTb.Tag = inVal + "|" + inVal;
                 }
                 if (myDataValidator is null)
                 {
