@@ -323,8 +323,7 @@ namespace CalvoNex
             // The cell's display rectangle is in grid client coordinates, so it is converted to
             // screen coordinates before placing the popup; without that the form would appear
             // relative to the screen origin.
-            Rectangle lnmyRect = new Rectangle();
-            lnmyRect = inCell.DataGridView.GetCellDisplayRectangle(inCell.ColumnIndex, inCell.RowIndex, false);
+            Rectangle lnmyRect = inCell.DataGridView.GetCellDisplayRectangle(inCell.ColumnIndex, inCell.RowIndex, false);
             Point lnmyPos = lnmyRect.Location;
             lnmyPos = inCell.DataGridView.PointToScreen(lnmyPos);
             lnmyPos.X = lnmyPos.X + lnmyRect.Width + 6;
