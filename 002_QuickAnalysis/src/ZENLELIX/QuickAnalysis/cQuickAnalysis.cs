@@ -161,7 +161,7 @@ namespace ZENLELIX.QuickAnalysis
       /// </summary>
       protected static int RunQuickAnalysis(cAnalysisModel goModel)
       {
-         int numIter = 0, optimizationType = 0, solverType = 0;
+         int numIter = 0, status = 0, solverType = 0;
 
          if (PrintGoModel)
          {
@@ -173,9 +173,9 @@ namespace ZENLELIX.QuickAnalysis
          }
 
          goModel.Run();
-         goModel.Job.Response(ref numIter, ref optimizationType, ref solverType);
+         goModel.Job.Response(ref numIter, ref status, ref solverType);
 
-         return optimizationType;
+         return status;
       }
 
       private static void InitializeAnalysis()
