@@ -743,17 +743,17 @@ using System.Drawing.Drawing2D;
         /// The Tag holds "first|latest" values separated by a pipe: a valid value keeps the first
         /// part and replaces the latest.
         /// </summary>
-        private bool ActivateValidattionDialog(DataGridViewCell inTb, string inVal, string inMsg)
+        private bool ActivateValidattionDialog(DataGridViewCell inCell, string inVal, string inMsg)
         {
             if (Operators.CompareString(inMsg, "", true) == 0)
             {
-                if (inTb.Tag is null)
+                if (inCell.Tag is null)
                 {
-                    inTb.Tag = inVal + "|" + inVal;
+                    inCell.Tag = inVal + "|" + inVal;
                 }
                 else
                 {
-                    string tagText = inTb.Tag.ToString();
+                    string tagText = inCell.Tag.ToString();
                     if (Operators.CompareString(tagText, "", true) != 0)
                     {
                         // A Tag with no pipe, such as the value stored at edit start, is
@@ -761,20 +761,20 @@ using System.Drawing.Drawing2D;
                         string[] tagParts = tagText.Split("|".ToCharArray());
                         if (tagParts.GetUpperBound(0) == 1)
                         {
-                            inTb.Tag = tagParts[0] + "|" + inVal;
+                            inCell.Tag = tagParts[0] + "|" + inVal;
                         }
                         else
                         {
-                            inTb.Tag = inVal + "|" + inVal;
+                            inCell.Tag = inVal + "|" + inVal;
                         }
                     }
                 }
             }
             else
             {
-                if (inTb.Tag is null)
+                if (inCell.Tag is null)
                 {
-                    inTb.Tag = inVal + "|" + inVal;
+                    inCell.Tag = inVal + "|" + inVal;
                 }
                 if (myDataValidator is null)
                 {
@@ -785,7 +785,7 @@ using System.Drawing.Drawing2D;
                     object firstVal, latestVal;
                     latestVal = null;
                     firstVal = null;
-                    string tagText = inTb.Tag.ToString();
+                    string tagText = inCell.Tag.ToString();
                     if (Operators.CompareString(tagText, "", true) != 0)
                     {
                         string[] tagParts = tagText.Split("|".ToCharArray());
@@ -801,7 +801,7 @@ using System.Drawing.Drawing2D;
                         }
                     }
                     // The latest value is offered as the previous value, the first value as the first.
-                    myDataValidator.InitializeDisplay(inTb, inMsg, RuntimeHelpers.GetObjectValue(latestVal), RuntimeHelpers.GetObjectValue(firstVal), null);
+                    myDataValidator.InitializeDisplay(inCell, inMsg, RuntimeHelpers.GetObjectValue(latestVal), RuntimeHelpers.GetObjectValue(firstVal), null);
                 }
                 catch (Exception ex)
                 {
