@@ -800,7 +800,7 @@ using System.Drawing.Drawing2D;
                             latestVal = tagParts[0];
                         }
                     }
-                    // The latest value is offered as the previous value, the first value as the first.
+                    // The latest value is offered as the previous value, the first value as the default.
                     myDataValidator.InitializeDisplay(inCell, inMsg, RuntimeHelpers.GetObjectValue(latestVal), RuntimeHelpers.GetObjectValue(firstVal), null);
                 }
                 catch (Exception ex)
