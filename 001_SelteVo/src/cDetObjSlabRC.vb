@@ -4414,7 +4414,7 @@ Public Class cDetObjSlabRC
         myCurrDetRegOL.DispTag = ""
 
         ' Check the Lines  and mark the one you get the
-        Dim tDump As Boolean
+        Dim tFound As Boolean
         Dim tDec As sView2D = myEditingView.View2D
         Dim tCount As Integer = tDec.Areas.Count
 
@@ -4450,7 +4450,7 @@ Public Class cDetObjSlabRC
                                 Selected = True
                                 myCurrDetRegion = New cDetRegionSlab(myDetRegions.Item(m), Me)
                                 myCurrDetRegion.Caption = myDetRegions.Item(m).Caption
-                                tDump = True
+                                tFound = True
                                 Exit For
 
                             End If
@@ -4461,7 +4461,7 @@ Public Class cDetObjSlabRC
                 End If
             End If
         Next
-        Return tDump
+        Return tFound
     End Function
 
     Public Overrides Property Selected() As Boolean
@@ -5235,7 +5235,7 @@ Public Class cDetObjSlabRC
     ''' </summary>
     Public Overrides Function GetProvidedReinforcement(ByVal inX As Double, ByVal inY As Double) As sSlabProvidedReinf
 
-        Dim tRNull As sSlabProvidedReinf
+        Dim tResult As sSlabProvidedReinf
         Dim tReinf As sSlabProvidedReinf
 
         For i As Integer = 1 To myDetRegions.Count
@@ -5315,7 +5315,7 @@ Public Class cDetObjSlabRC
 
             If tFound Then
                 tReinf.Found = True
-                tRNull = tReinf
+                tResult = tReinf
                 Exit For
             End If
 
@@ -5323,7 +5323,7 @@ Public Class cDetObjSlabRC
         Next i
         ' When no region has a quad at the point, the default structure comes back with Found not
         ' set.
-        Return tRNull
+        Return tResult
 
     End Function
 
