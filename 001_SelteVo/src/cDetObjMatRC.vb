@@ -1646,7 +1646,7 @@ Public Class cDetObjMatRC
         Dim ActSt As cActivity
         Dim TotStrps As Integer
         Dim StrpIndex As Integer
-        Dim NewTempFun As FunctionResponse
+        Dim RegionsResp As FunctionResponse
         Dim GenStrp As sSDRebarStrip
         Dim Temp As FunctionResponse
 
@@ -1654,7 +1654,7 @@ Public Class cDetObjMatRC
 
         TotStrps = mySDObj.RebarStrips.Count
         ActSt = cApp.ActivityLog.AddToCurrent(" ")
-        NewTempFun = FunctionResponse.OK
+        RegionsResp = FunctionResponse.OK
 
         SegCnt = 0
         For StrpIndex = 1 To TotStrps
@@ -1691,13 +1691,13 @@ Public Class cDetObjMatRC
             ' Cancel is checked once per whole strip, never between segments. Regions of strips
             ' not reached stay unfilled, and no schedule is built.
             If cApp.UserAction = UserResponseTypes.Cancel Then
-                NewTempFun = FunctionResponse.Cancelled
+                RegionsResp = FunctionResponse.Cancelled
                 ActSt.ChangeStatus(FunctionResponse.Cancelled)
                 Exit For
             End If
         Next
 
-        If NewTempFun = FunctionResponse.OK Then
+        If RegionsResp = FunctionResponse.OK Then
             ActSt.Caption = " Rebar Schedule "
             ActSt.ChangeStatus(FunctionResponse.None)
             GenerateRebarSchedule()
