@@ -190,11 +190,9 @@ Public Class cDetObjColumnStackRC
     ''' </summary>
     Public Overrides Function Bounds() As sBounds3D
         Dim aLine As sLine3D
-        Dim aBounds As sBounds3D
 
         aLine = mySDObj.CLine
-        aBounds = New sBounds3D(aLine.Pt1.X, aLine.Pt1.Y, aLine.Pt1.Z, aLine.Pt2.X, aLine.Pt2.Y, aLine.Pt2.Z)
-        Return aBounds
+        Return New sBounds3D(aLine.Pt1.X, aLine.Pt1.Y, aLine.Pt1.Z, aLine.Pt2.X, aLine.Pt2.Y, aLine.Pt2.Z)
     End Function
 
 #Region "Create Views"

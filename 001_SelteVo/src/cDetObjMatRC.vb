@@ -252,10 +252,8 @@ Public Class cDetObjMatRC
     Public Overrides Function Bounds() As sBounds3D
         '*******************************************
         Dim Bnds As sBounds2D = mySDObj.ComputeBounds
-        Dim Bnds3D As sBounds3D
         ' Only the plan extent is reported; both Z values are 0.
-        Bnds3D = New sBounds3D(Bnds.MinX, Bnds.MinY, 0, Bnds.MaxX, Bnds.MaxY, 0)
-        Return Bnds3D
+        Return New sBounds3D(Bnds.MinX, Bnds.MinY, 0, Bnds.MaxX, Bnds.MaxY, 0)
     End Function
     Public Overrides Function PlaneBounds() As sBounds2D
         '************************************************

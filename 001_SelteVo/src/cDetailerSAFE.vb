@@ -28,7 +28,6 @@ Public Class cDetailerSAFE
     ''' that submodel is active in both the old and the new model.
     ''' </summary>
     Public Overrides Function ReRunAndSynchronizeDetailing(inPrevMod As cDetailedModel) As FunctionResponse
-        Dim rFn As FunctionResponse
         If Globals.cAppDet.DetModel.IsSubModelActive(DetModelTypes.Slabs) And inPrevMod.IsSubModelActive(DetModelTypes.Slabs) Then
             Dim zDNewSub As cDetailedSubModel = Globals.cAppDet.DetModel(DetModelTypes.Slabs)
             Dim zDPrevSub As cDetailedSubModel = inPrevMod(DetModelTypes.Slabs)
@@ -127,8 +126,7 @@ Public Class cDetailerSAFE
             Next
         End If
 
-        rFn = UpdateViewsOnDrawings()
-        Return rFn
+        Return UpdateViewsOnDrawings()
     End Function
 
     ''' <summary>
