@@ -776,7 +776,7 @@ Public Class cDetObjColumnStackRC
         Else
             aCount = 1
         End If
-        aDetObject = CType(Parent, cDetailedObject)
+        aDetObject = Parent
         aColCount = mySDObj.Columns.Count()
         ' All longitudinal bars are marked before any ties, so marks follow that order across
         ' the columns.

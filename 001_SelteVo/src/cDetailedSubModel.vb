@@ -375,7 +375,7 @@ Public Class cDetailedSubModel
                 ' Option Compare Text makes this comparison case-insensitive. The result follows
                 ' the order of this sub model's objects, not the input order, and each object is
                 ' added at most once.
-                If CStr(inList(j)) = myObjs.Item(i).SequenceID Then
+                If inList(j) = myObjs.Item(i).SequenceID Then
                     retObj.Add(myObjs.Item(i))
                     Exit For
                 End If

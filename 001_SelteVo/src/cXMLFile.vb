@@ -200,7 +200,7 @@ Public Class cXMLFile
                 For i = 1 To S2.GetUpperBound(0)
                     j = InStr(S2(i), cApp.Quotes, CompareMethod.Text)
                     k = InStr(j + 1, S2(i), cApp.Quotes, CompareMethod.Text)
-                    tstr2 = CStr(Mid(S2(i), j + 1, k - j - 1))
+                    tstr2 = Mid(S2(i), j + 1, k - j - 1)
                     retVal(i) = tstr2
                 Next
             Else 'no = found
@@ -247,7 +247,7 @@ Public Class cXMLFile
                 For i = 1 To S2.GetUpperBound(0)
                     j = InStr(S2(i), cApp.Quotes, CompareMethod.Text)
                     k = InStr(j + 1, S2(i), cApp.Quotes, CompareMethod.Text)
-                    tstr2 = CStr(Mid(S2(i), j + 1, k - j - 1))
+                    tstr2 = Mid(S2(i), j + 1, k - j - 1)
                     tstr2 = cApp.CorrectForRegionalDecimal(tstr2)
                     retVal(i) = CDbl(tstr2)
                 Next
@@ -293,7 +293,7 @@ Public Class cXMLFile
                 For m = 1 To i
                     j = InStr(S2(m), cApp.Quotes, CompareMethod.Text)
                     k = InStrRev(S2(m), cApp.Quotes, -1, CompareMethod.Text)
-                    tstr2 = CStr(Mid(S2(m), j + 1, k - j - 1))
+                    tstr2 = Mid(S2(m), j + 1, k - j - 1)
                     S3(m) = tstr2
                 Next
 
@@ -301,14 +301,14 @@ Public Class cXMLFile
                 ReDim retVal(i)
                 ' Everything before the first "=" is taken as the first name, so the list must not
                 ' start with the tag.
-                retVal(1) = CStr(S2(0))
+                retVal(1) = S2(0)
                 For m = 1 To i - 1
                     LL = Len(S2(m))
                     ' A later name is the text after the last space in its piece, so names must be
                     ' separated from the previous value by whitespace.
                     For j = LL To 1 Step -1
                         If Mid(S2(m), j - 1, 1) = " " Then 'look for blank space
-                            retVal(m + 1) = CStr(Right(S2(m), LL - j + 1))
+                            retVal(m + 1) = Right(S2(m), LL - j + 1)
                             Exit For
                         End If
                     Next
@@ -517,7 +517,7 @@ Public Class cXMLFile
         ' The percentage is capped at 98 because the line count is only estimated and the real
         ' file may be longer.
         If myUpdateProgress AndAlso myLineProgCounter > myLineCountStep Then
-            Dim PctDone As Double = CDbl(100 * myCurrLineCount / myEstLineCount)
+            Dim PctDone As Double = 100 * myCurrLineCount / myEstLineCount
             If PctDone > 98 Then PctDone = 98
             RaiseEvent FileReadProgress(myEstLineCount, myCurrLineCount, PctDone, myCurrLine)
             myLineProgCounter = 0
