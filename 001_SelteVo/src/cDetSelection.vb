@@ -758,7 +758,7 @@ Public Structure sDetTolGeneral
     ''' </summary>
     Sub New(ByVal inDef As Double)
         ObjShrink = 12
-        PointMerge = 0.001
+        PointMerge = sTolerances.DefaultPointMerge
         SlabWidthForXS = 200
     End Sub
 
