@@ -222,7 +222,6 @@ Inherits cDetailedModel
 	End Sub
 
 	Public Overrides Function UpdateForCurrentPrefs() As FunctionResponse
-		Dim myFunc As cActivity
 
 		MyBase.UpdateForCurrentPrefs()
 
@@ -239,7 +238,6 @@ Inherits cDetailedModel
 	End Function
 
 	Private Function GenerateSlabModels() As FunctionResponse
-		Dim myFunc As cActivity
 		Dim StoryCnt As Integer
 		With mySDModel
 			StoryCnt = .Storys.Count
@@ -257,7 +255,6 @@ Inherits cDetailedModel
 	End Function
 
 	Private Function GenerateBeamModels() As FunctionResponse
-		Dim myFunc As cActivity
 		Dim myCnt As Integer
 
 		myCnt = mySDModel.ContBeamsRC.Count
@@ -343,7 +340,6 @@ Inherits cDetailedModel
 	End Function
 
 	Private Function GenerateColumnModels() As FunctionResponse
-		Dim myFunc As cActivity
 		Dim ObjCap As String = cAppDet.PrefSets.GetDetPrefVal(DetPrefOptsMainColumn.MemberIDPrefix)
 		Dim myCnt As Integer = mySDModel.ColStacksRC.Count
 		For I As Integer = 1 To myCnt
@@ -404,7 +400,6 @@ Inherits cDetailedModel
 	End Function
 
 	Private Function GenerateWallModels() As FunctionResponse
-		Dim myFunc As cActivity
 		Dim myCnt As Integer = mySDModel.WallGroups.Count
 		Dim ObjCap As String = cAppDet.PrefSets.GetDetPrefVal(DetPrefOptsMainWall.MemberIDPrefix)
 		For I As Integer = 1 To myCnt
@@ -452,7 +447,6 @@ Inherits cDetailedModel
 	End Function
 
 	Private Function GenerateFrameModel() As FunctionResponse
-		Dim myFunc As cActivity
 		Dim myCnt As Integer = mySDModel.Frames.Count
 		For I As Integer = 1 To myCnt
 			Dim myDetObjID As String = cAppDet.GenerateDetItemID(DetItemTypes.DetObject)
@@ -472,7 +466,6 @@ Inherits cDetailedModel
 
 	Public Overrides Function StoryElevation(ByVal inID As Integer) As Double
 		Dim mStoryCount As Integer
-		Dim myStory As sEDStory
 		mStoryCount = mySDModel.Storys.Count
 		' IDs are 1-based. An ID outside 1 to Storys.Count returns the default value, which is 0
 		' here and Nothing for StoryName.
@@ -483,7 +476,6 @@ Inherits cDetailedModel
 
 	Public Overrides Function StoryName(ByVal inID As Integer) As String
 		Dim mStoryCount As Integer
-		Dim myStory As sEDStory
 		mStoryCount = mySDModel.Storys.Count
 		If inID > 0 And inID <= mStoryCount Then
 			StoryName = mySDModel.Storys(inID).IDName
@@ -546,7 +538,6 @@ Inherits cDetailedModel
 
 		Dim Cntr As Integer
 		Dim Tot, SubCnt As Integer
-		Dim myCapGrp As String
 		Dim myMasterID As String
 
 		' A missing list aborts the call. A list with no non-blank entries exits at the check
@@ -611,7 +602,6 @@ Inherits cDetailedModel
 
 		Dim Cntr As Integer
 		Dim Tot, SubCnt As Integer
-		Dim myCapGrp As String
 		Dim myMasterID As String
 
 		If inObjList Is Nothing Then

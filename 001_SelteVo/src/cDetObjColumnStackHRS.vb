@@ -136,7 +136,6 @@ Public Class cDetObjColumnStackHRS
         ' other text.
         Dim ivnl() As String = CStr(inView.Tag).Split(" ".ToCharArray)
         Dim iub As Integer = ivnl.GetUpperBound(0)
-        Dim ii As Integer
         If (ncols > 0) Then
             ivpt = mySDObj.CLine.Pt1
             ipt = mySDObj.CLine.Pt1.ToPoint2D()
@@ -281,7 +280,6 @@ Public Class cDetObjColumnStackHRS
 
     Public Overrides Function GetSimilarDetObjIDs(inZeroBased As Boolean, Optional inIncludeSelf As Boolean = False) As String()
         Dim istr As String
-        Dim df As Boolean
         Dim txt() As String
 
         ' Only a master returns a list. Entries in SimilarList are split on commas, and empty ones

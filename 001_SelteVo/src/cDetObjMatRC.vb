@@ -86,7 +86,6 @@ Public Class cDetObjMatRC
         Dim Bnds3D As sBounds3D
         Dim Bnds2D As sBounds2D
         Dim CLine As sLine3D
-        Dim DWall As sLines3D
         Dim StartPoint As sPoint3D
 
         '^Set the reference point
@@ -98,7 +97,6 @@ Public Class cDetObjMatRC
 
         Dim Scale As Double = cAppDet.PrefMain.Memb.Slab.DefScales.ScaleX
         Dim ScaleZ As Double = Scale
-        Dim ScaleY As Double
         Dim Cap As String = ""
 
         ' A non-empty model caption is prefixed to every view caption as "caption:".
@@ -288,10 +286,7 @@ Public Class cDetObjMatRC
         Dim JJ As Integer
         Dim pgID As Integer
         Dim OL As sLines2D
-        Dim LargestPG As sPolygon2D
         Dim plID As Integer
-        Dim ColID As Integer
-        Dim Temp As FunctionResponse
 
 
         If myHasPlanView = True Then
@@ -548,7 +543,6 @@ Public Class cDetObjMatRC
         Dim PGs As sPolygons2D
         Dim OLs As sLines2D
         Dim OLsFromPgs As sLines2D
-        Dim OLssFromRebars As sLineDotCalls
         Dim ELevs As sPolygons2D
         Dim DBarWidth As Double
         Dim YMin As Double
@@ -564,7 +558,6 @@ Public Class cDetObjMatRC
             Dim Scale = inView.ScaleX
             Dim ScaleY As Double = inView.ScaleY
 
-            Dim InWidth As Double
 
             Dim FaceView As Boolean = Not cAppDet.Detailer.UseQuickDetailing
 
@@ -1110,7 +1103,6 @@ Public Class cDetObjMatRC
         Dim LXS As Integer
         Dim ZLevel As Double
         Dim OrgOLs As sLines2D
-        Dim OLs As sLines2D
         Dim nG As Integer
 
 
@@ -1244,7 +1236,6 @@ Public Class cDetObjMatRC
         Dim LinesCount As Integer = inLines.Count
         Dim LineID As Integer
         Dim PlID As Integer
-        Dim Polid As Integer
         Dim PlCount As Integer
 
         If inSplitLines Then
@@ -1301,7 +1292,6 @@ Public Class cDetObjMatRC
         Dim LinesCount As Integer = inLines.Count
         Dim LineID As Integer
         Dim PlID As Integer
-        Dim Polid As Integer
         Dim PlCount As Integer
 
         If inSplitLines Then
@@ -1612,11 +1602,6 @@ Public Class cDetObjMatRC
 
     Public Overrides Function GenerateRebars() As FunctionResponse
         '***********************************************************
-        Dim BigPolygon As sPolygon2D
-        Dim DRID As Integer
-        Dim StripID As Integer
-        Dim SegID As Integer
-        Dim DRCap As String
 
         cAppDet.CurrentDetObj = Me
         myDetPref = cAppDet.PrefMain.Memb.Slab
@@ -1645,8 +1630,6 @@ Public Class cDetObjMatRC
         Dim TotStrps As Integer
         Dim StrpIndex As Integer
         Dim RegionsResp As FunctionResponse
-        Dim GenStrp As sSDRebarStrip
-        Dim Temp As FunctionResponse
 
         Dim SegCnt As Integer
 
@@ -1723,8 +1706,6 @@ Public Class cDetObjMatRC
     Public Overrides Function UpdateRebarsAfterEditingCancelled() As FunctionResponse
         '************************************************************************
         Dim DRUB As Integer
-        Dim PlID As Integer
-        Dim BarID As Integer
 
         If Not myBackUpExts Is Nothing Then
             DRUB = myBackUpExts.GetUpperBound(0)
@@ -1768,14 +1749,8 @@ Public Class cDetObjMatRC
     ''' </summary>
     Private Function GenerateRebarPlanView(ByVal inView As cDetBaseView, ByVal inAddTopBars As Boolean, ByVal inAddBotBars As Boolean) As sView2D
         '***************************************************************************************************************************************
-        Dim DotCount As Integer
 
-        Dim LID As Integer
-        Dim PlID As Integer
-        Dim JJ As Integer
         Dim SegID As Integer
-        Dim SegCnt As Integer
-        Dim QDID As Integer 'The current trapezoid id
 
         cAppDet.CurrentDetObj = Me
 
@@ -1783,21 +1758,15 @@ Public Class cDetObjMatRC
         '!Get the orientation of the strip
         Dim X As Double
         Dim Y As Double
-        Dim Ya As Double
         Dim Angle As Double
-        Dim Rotated As Boolean
-        Dim B As Double
         Dim BarCalls As sLineDotCalls
         Dim BarExts As sRebarExtents
-        Dim PK As sSDAstPeak
         Dim SegCount As Integer
         Dim SegCount2 As Integer
         Dim DetRgMt As sDetailRegionMat
         Dim DrCount As Integer
         Dim LngTxt As Integer
-        Dim SegLng As String
 
-        Dim SPName As String
 
         DrCount = myDetRegions.Count
 
@@ -2032,8 +2001,6 @@ Public Class cDetObjMatRC
 
     Private Function GenerateAllRebarView(ByVal inView As cDetBaseView, ByVal inAddTopBars As Boolean, ByVal inAddBotBars As Boolean) As sView2D
         '***************************************************************************************************************************************
-        Dim prID As Integer
-        Dim QDID As Integer 'The current trapezoid id
 
         Dim V2D As New sView2D("Test")
         '!Get the orientation of the strip
@@ -2085,20 +2052,9 @@ Public Class cDetObjMatRC
     ''' </summary>
     Private Function GenerateRebarSectionView(ByVal inView As cDetBaseView, ByVal inLine As sLine2D) As sView2D
         '******************************************************************************************************
-        Dim j As Integer
-        Dim k As Integer
-        Dim StripID As Integer
-        Dim BarID As Integer
-        Dim ID As Integer
-        Dim ID2 As Integer
         Dim SegID As Integer
         Dim SegID2 As Integer
         Dim DRID As Integer
-        Dim QDID As Integer
-        Dim TDS As Integer
-        Dim prID As Integer
-        Dim k1 As Integer
-        Dim ColID As Integer
         Dim SlabvInstr As Integer = 0
 
         cAppDet.CurrentDetObj = Me
@@ -2424,7 +2380,6 @@ Public Class cDetObjMatRC
         Dim Parent As cDetailedObject
         Dim VsCount As Integer
         Dim VsIndex As Integer
-        Dim NSchView As sView2D
         Dim SchedView As cGrView2D
 
         Parent = Me.Parent
@@ -2450,7 +2405,6 @@ Public Class cDetObjMatRC
         Dim Parent As cDetailedObject
         Dim VsCount As Integer
         Dim VsIndex As Integer
-        Dim NSchView As sView2D
         Dim SchedView As cGrView2D
 
         Parent = Me.Parent
@@ -2555,7 +2509,6 @@ Public Class cDetObjMatRC
         '****************************************************************************************
         Dim DrCount As Integer
         Dim DrIndex As Integer
-        Dim JJ As Integer
 
         Dim V2D As New sView2D("Test")
 
@@ -2763,7 +2716,6 @@ Public Class cDetObjMatRC
         '*************************************************
         Dim PLS As sRebarPlines3D
 
-        Dim LangT As String
 
 
         Dim msg As String = RCDetViewItems.RebarSlabPlanTop.ToString
@@ -2783,9 +2735,7 @@ Public Class cDetObjMatRC
         Dim DrID As Integer
         Dim DqID As Integer
         Dim PlCount As Integer
-        Dim BarID As Integer
 
-        Dim GrpID As Integer
         Dim DrReg As sDetailRegionMat
         Dim AddTopBars As Boolean = True
         Dim AddBotBars As Boolean = True
@@ -2796,7 +2746,6 @@ Public Class cDetObjMatRC
         Dim MaxLen As Integer = LngT * 200
         Dim Pls As New sRebarPlines3D(MaxLen)
 
-        Dim CurPL As sPolyLine2D
         Dim DrQuad As sDetailTrapezoid
 
         Dim PlID As Integer = 0

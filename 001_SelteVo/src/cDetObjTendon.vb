@@ -290,12 +290,10 @@ Public Class cDetObjTendon
 
         Dim zTable As New cGrEntTable(0, 0, tabWidth, tabHt, len, wid, True, True, True, tabTopFormat)
         zTable.HeaderLines = 1
-        Dim colN As Integer
         Dim rowN As Integer
 
         rowN = 1
 
-        Dim siz As Double
         With zTable
             .UseAllCapText = False
             .Caption = inView.Caption

@@ -221,7 +221,6 @@ Public Class cDetSubModelFootings
 
         '*******************************************************
         'Make and Draw View Area
-        Dim BBAPts As sBounds2D
         Dim AreaV As New sView2D("")
 
         P = New sPolygon2D(New sRectangle2D(0, 0, TBayX, TBayY))

@@ -56,7 +56,6 @@ Public Class cDetailingPrefSet
     End Function
 
     Public Function UpdateForRebarSetChange() As FunctionResponse
-        Dim functResponse As FunctionResponse
         Dim count As Integer
         Dim i As Integer
 
@@ -94,7 +93,6 @@ Public Class cDetailingPrefSet
     End Sub
 
     Public Function UpdateForDrawingScalesChange() As FunctionResponse
-        Dim functResponse As FunctionResponse
         Dim count As Integer
         Dim i As Integer
 
