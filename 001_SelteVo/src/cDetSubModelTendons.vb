@@ -219,8 +219,8 @@ Public Class cDetSubModelTendons
                         Dim rft As sSDTendon = tCalls(j).RefTendon
                         Dim tPline As sPolyLine2D = rft.CLPlan.Duplicate
                         Dim cal As String = tCalls.Items(j).GetForceCaption(18)
-                        Dim nul As sLine2D = tCalls.Items(j).CLine
-                        Dim tens2Leader As Double = nul.Length
+                        Dim callCL As sLine2D = tCalls.Items(j).CLine
+                        Dim tens2Leader As Double = callCL.Length
                         ' For example, a leader 50 long gives an offset of 10.
                         Dim smallArcOffset As Double = 0.2 * tens2Leader
                         Dim co0 As New sCallOut2D(cal)
@@ -236,11 +236,11 @@ Public Class cDetSubModelTendons
                             co0.Points.Points(3) = New sPoint2D(smallArcOffset, 0)
                             ' The callout is rotated before it is moved, so the turn happens about
                             ' the local origin and not about the placed position.
-                            co0.Rotate(-nul.AngleDeg)
-                            co0.Move(nul.Pt1.X, nul.Pt1.Y)
+                            co0.Rotate(-callCL.AngleDeg)
+                            co0.Move(callCL.Pt1.X, callCL.Pt1.Y)
                         ElseIf tCalls.Items(j).Tendons.Count = 1 Then
                             Dim calloutSize As Double = cAppDet.PrefMain.Drg.Setup.CallOutSizeInModelUnits(myus)
-                            co0 = New sCallOut2D(cal, nul.GetMidPoint.X, nul.GetMidPoint.Y, calloutSize, calloutSize)
+                            co0 = New sCallOut2D(cal, callCL.GetMidPoint.X, callCL.GetMidPoint.Y, calloutSize, calloutSize)
                         End If
                         co0.DisplayTag = RCDetViewItems.RebarSlabPlanCall.ToString
 
@@ -250,7 +250,7 @@ Public Class cDetSubModelTendons
                         Dim markLines As New sLines2D(0)
                         ' markLines is replaced inside GetLevelTextPoints, so the empty instance
                         ' here only satisfies the ByRef argument.
-                        Dim lvlTxtPts As sAnnotations2D = GetLevelTextPoints(rft, nul, 0, markLines, sdslbs)
+                        Dim lvlTxtPts As sAnnotations2D = GetLevelTextPoints(rft, callCL, 0, markLines, sdslbs)
                         newView.Annotations.Add(lvlTxtPts)
                         newView.Lines.Add(markLines)
 
