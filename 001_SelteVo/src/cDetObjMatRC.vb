@@ -637,32 +637,32 @@ Public Class cDetObjMatRC
             V2D.GridSystems.GridSys(1) = New sGridSystem2D(Grids, New sMargins2D(0, 0, 0, 0, True), GridSystemTypes.Ortho, Scale)
             If Not myZPlanes Is Nothing Then
                 Dim ELev As Double
-                Dim maxX As Double
+                Dim minX As Double
                 Dim offX As Double
                 For PGIndex = 1 To myZPlanes.GetUpperBound(0)
                     ELev = myZPlanes(PGIndex).ZLevel
                     ' Only planes more than 4 away from zero get a level dimension.
                     If Math.Abs(ELev) > 4 Then
                         'Find the left most point for this elevation
-                        maxX = 1000000.0
+                        minX = 1000000.0
                         For JJ = 1 To PGs.Count
                             For pp = 1 To PGs(JJ).Points.Count
                                 If cApp.IsEqual(PGs(JJ).Points(pp).Y, ELev) = True Then
-                                    maxX = Math.Min(maxX, PGs(JJ).Points(pp).X)
+                                    minX = Math.Min(minX, PGs(JJ).Points(pp).X)
                                 End If
                             Next
                         Next
                         ' 1000000 is the "no point found" sentinel. The dimension goes 9 left of
                         ' the leftmost point at that level, and if that spot falls inside a
                         ' section polygon it moves to 9 right instead.
-                        If maxX < 1000000 Then
+                        If minX < 1000000 Then
                             offX = 9
-                            maxX -= offX
+                            minX -= offX
                             Dim TstPt As sPoint2D
-                            TstPt = New sPoint2D(maxX, ELev)
+                            TstPt = New sPoint2D(minX, ELev)
                             For JJ = 1 To PGs.Count
                                 If PGs(JJ).CheckPointInside(TstPt) Then
-                                    maxX += (offX * 2)
+                                    minX += (offX * 2)
                                     Exit For
                                 End If
                             Next
@@ -670,7 +670,7 @@ Public Class cDetObjMatRC
                             Dtag = RCDetViewItems.SlabXSDim.ToString
                             ' The dimension runs from 0 to the plane level and shows the absolute
                             ' offset in section units.
-                            Dims.Add(New sDimLine2D(Info, maxX, 0, maxX, ELev) With {.DispTag = Dtag})
+                            Dims.Add(New sDimLine2D(Info, minX, 0, minX, ELev) With {.DispTag = Dtag})
                         End If
                     End If
                 Next
