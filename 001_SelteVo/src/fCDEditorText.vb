@@ -217,7 +217,7 @@ Public Class fCDEditorText
     ''' <summary>
     ''' Runs after the legacy Closing handler. The Moveable value set here is the one that stays.
     ''' </summary>
-    Private Sub frmRCDViewEditor_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub fCDEditorText_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         myView.Selectable = True
         myView.Ghost = False
         ' This is the only place that reverses the Move in the GRView2D setter. Adding another
@@ -229,7 +229,7 @@ Public Class fCDEditorText
 
     End Sub
 
-    Private Sub frmRCDViewEditor_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub fCDEditorText_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Takes 90% of the working area. A 1920 by 1040 area gives 1728 by 936.
         Me.Width = Screen.PrimaryScreen.WorkingArea.Width * 0.9
         Me.Height = Screen.PrimaryScreen.WorkingArea.Height * 0.9
@@ -261,7 +261,7 @@ Public Class fCDEditorText
     ''' Moveable set here is overwritten by FormClosing. The view position is deliberately not
     ''' restored here.
     ''' </summary>
-    Private Sub frmRCDViewEditor_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub fCDEditorText_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         myView.Selectable = True
         myView.Ghost = False
         myView.Selected = True
@@ -345,15 +345,15 @@ Public Class fCDEditorText
     ''' KeyPreview is on, so the form sees keys before the picture box or text box and passes them
     ''' to the viewer.
     ''' </summary>
-    Private Sub frmA001RoofMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub fCDEditorText_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         myViewer.OnKeyDown(sender, e)
     End Sub
 
-    Private Sub frmA001RoofMain_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
+    Private Sub fCDEditorText_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         myViewer.OnKeyPress(sender, e)
     End Sub
 
-    Private Sub frmA001RoofMain_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+    Private Sub fCDEditorText_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         myViewer.OnKeyUp(sender, e)
     End Sub
 #Region "TOOLBAR"
@@ -429,7 +429,7 @@ Public Class fCDEditorText
     ''' <summary>
     ''' Tooltip names the entry that Undo will act on.
     ''' </summary>
-    Private Sub mbUndo_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles miUndo.MouseEnter
+    Private Sub miUndo_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles miUndo.MouseEnter
         Dim I As Integer = cApp.UndoList.Count - 1
         Dim UndoOper As cOperation
         If I >= 0 Then
@@ -1237,7 +1237,7 @@ Public Class fCDEditorText
         End If
     End Sub
 
-    Private Sub miOK_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miOK.Click
+    Private Sub miOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miOK.Click
         ' Writes edits back before closing. Cancel skips this step.
         Call UpdateView()
         myUserResponse = UserResponseTypes.OK

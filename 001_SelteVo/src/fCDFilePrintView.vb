@@ -60,7 +60,7 @@ Public Class fCDFilePrintView
     ''' <summary>
     ''' Runs on every activation, not only the first, and redraws the preview each time.
     ''' </summary>
-    Private Sub fCDGenPrintView_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub fCDFilePrintView_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' this is the kludge to printing outlines
         '   -it gets printed here if enalbld
         '   -it gets disabled upon Button click
