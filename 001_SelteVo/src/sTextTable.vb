@@ -350,10 +350,9 @@ Public Structure sTextTable
     Public Function Duplicate() As sTextTable
         Dim inst As iGraphicEntity2D = New sTextTable
         cApp.CloneObject(Me, inst)
-        Dim tb As iGraphicEntity2D = inst
         ' An empty table comes back when the clone yields Nothing.
-        If tb Is Nothing Then Return New sTextTable
-        Return CType(tb, sTextTable)
+        If inst Is Nothing Then Return New sTextTable
+        Return CType(inst, sTextTable)
     End Function
     ''' <summary>
     ''' Function to trim the rows in a table so that they only wrap content
