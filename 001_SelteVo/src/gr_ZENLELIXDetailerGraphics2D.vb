@@ -508,8 +508,7 @@ Public Structure sTextBox
     End Sub
     Property ArrowEnd As sArrowHead Implements iGraphicEntity2D.ArrowEnd
         Get
-            Dim myar As sArrowHead
-            Return myar
+            Return Nothing
         End Get
         Set(value As sArrowHead)
 
@@ -518,8 +517,7 @@ Public Structure sTextBox
 
     Property ArrowStart As sArrowHead Implements iGraphicEntity2D.ArrowStart
         Get
-            Dim myar As sArrowHead
-            Return myar
+            Return Nothing
         End Get
         Set(value As sArrowHead)
 

@@ -828,8 +828,7 @@ Public Structure sGridSystem2D
     End Property
 
     Public Function CompareTo(obj As Object) As Integer Implements IComparable.CompareTo
-        Dim aRes As Integer
-        Return aRes
+        Return 0
     End Function
 
     Public Function Draw2D(inPaper As Graphics, inViewer As cGraphicViewerGDI) As Boolean Implements iGraphicEntity2D.Draw2D
