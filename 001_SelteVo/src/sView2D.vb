@@ -15,9 +15,6 @@ Public Structure sView2D
     Implements SelteVo.iGraphicEntity2D
 
 
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
     Public IDName As String
     Public Caption As sViewCaption
     Public ViewType As String
