@@ -1322,10 +1322,10 @@ Public Structure sGridSystem2D
     Public Sub Clip(inBounds As sBounds2D, inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
     End Sub
 
-    Public Sub Clip1(inPg As sPolygon2D, inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
+    Public Sub Clip(inPg As sPolygon2D, inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
     End Sub
 
-    Public Sub Clip2(inRect As sRectangle2D, inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
+    Public Sub Clip(inRect As sRectangle2D, inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
     End Sub
 
 #End Region
