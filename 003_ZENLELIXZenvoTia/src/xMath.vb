@@ -15,7 +15,7 @@ Public Class xMath
 	End Enum
 	'************************************************************************************************
 	Public Shared Function ALog10(ByRef x As Double) As Double
-		Return CDbl(Math.Log(x) / Math.Log(10))
+		Return Math.Log(x) / Math.Log(10)
 	End Function
 	'************************************************************************************************
 	Public Shared Function AngleBeteweenTwoLines(ByVal x1 As Double, ByVal y1 As Double, ByVal z1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal z2 As Double, ByVal x3 As Double, ByVal y3 As Double, ByVal z3 As Double, ByRef angleInDegrees As Double) As Boolean
@@ -313,7 +313,7 @@ Public Class xMath
 		c(0) = ((a(1) * b(2)) - (a(2) * b(1)))
 		c(1) = ((a(2) * b(0)) - (a(0) * b(2)))
 		c(2) = ((a(0) * b(1)) - (a(1) * b(0)))
-		t = CDbl(Math.Sqrt(CDbl(c(0) * c(0) + c(1) * c(1) + c(2) * c(2))))
+		t = Math.Sqrt(c(0) * c(0) + c(1) * c(1) + c(2) * c(2))
 		If (t < CPtol) Then
 			Exit Function
 		End If
@@ -330,7 +330,7 @@ Public Class xMath
 		c(2) = ((a(0) * B(1)) - (a(1) * B(0)))
 		' t returns |a x b|, which is the product of the lengths and the sine of the angle between
 		' a and b. It is returned before normalizing, even on failure.
-		t = CDbl(Math.Sqrt(CDbl(c(0) * c(0) + c(1) * c(1) + c(2) * c(2))))
+		t = Math.Sqrt(c(0) * c(0) + c(1) * c(1) + c(2) * c(2))
 
 		If (t < CPtol) Then
 			Exit Function
@@ -2106,7 +2106,7 @@ NoIntersection:
 	End Function
 	'************************************************************************************************
 	Public Shared Sub GetPolarFromCartesian(ByRef r As Double, ByRef theta As Double, ByRef xx As Double, ByRef yy As Double)
-		r = CDbl(Math.Sqrt((xx * xx) + (yy * yy))) 'R
+		r = Math.Sqrt((xx * xx) + (yy * yy)) 'R
 		theta = (xMath.ATN3(yy, xx) * 180.0 / Math.PI)
 	End Sub
 	'************************************************************************************************
@@ -2237,7 +2237,7 @@ FoundSpot:
 	End Sub
 	'************************************************************************************************
 	Public Shared Function LineLength(x1 As Double, y1 As Double, z1 As Double, x2 As Double, y2 As Double, z2 As Double) As Double
-		Return CDbl(Math.Sqrt(Math.Pow(((x2) - (x1)), 2.0) + (Math.Pow(((y2) - (y1)), 2.0)) + (Math.Pow(((z2) - (z1)), 2.0))))
+		Return Math.Sqrt(Math.Pow(((x2) - (x1)), 2.0) + (Math.Pow(((y2) - (y1)), 2.0)) + (Math.Pow(((z2) - (z1)), 2.0)))
 	End Function
 	'************************************************************************************************
 	Public Shared Function LineLocalxyz(ByVal xi As Double, ByVal yi As Double, ByVal zi As Double, ByVal xj As Double, ByVal yj As Double, ByVal zj As Double, ByVal Ang As Double, ByRef XL As Double, ByRef T(,) As Double, ByVal LinePrimaryDir As Integer, LineSecondaryDir As Integer) As Boolean
@@ -2361,7 +2361,7 @@ FoundSpot:
 		Dim i As Integer, j As Integer
 		For i = 0 To rows - 1
 			For j = 0 To columns - 1
-				C(i, j) = CDbl(A(i, j) + B(i, j))
+				C(i, j) = A(i, j) + B(i, j)
 			Next j
 		Next i
 		MatAdd = True       'Success
@@ -2375,7 +2375,7 @@ FoundSpot:
 			ReDim C(A.GetLength(0) - 1, A.GetLength(1) - 1)
 			For i = 0 To A.GetLength(0) - 1
 				For j = 0 To A.GetLength(1) - 1
-					C(i, j) = CDbl(A(i, j) + B(i, j))
+					C(i, j) = A(i, j) + B(i, j)
 				Next j
 			Next i
 			Return (True)
@@ -2740,8 +2740,8 @@ NextJ:
 			' Reaching this point means rD is in [0, 1]: the chord line lies between the center
 			' and the point. On this circle, that holds only for points on the short arc beyond
 			' the chord, so s is not needed.
-			xr = CDbl(XCenter + (Radius * (Math.Cos(DistFromArcCenter))))
-			yr = CDbl(YCenter + (Radius * (Math.Sin(DistFromArcCenter))))
+			xr = XCenter + (Radius * (Math.Cos(DistFromArcCenter)))
+			yr = YCenter + (Radius * (Math.Sin(DistFromArcCenter)))
 
 			' The same seam rule as above applies. For example, angle1 = 170 degrees and a point
 			' at -170 degrees differ by 340 degrees. The point is shifted to 190 degrees, giving
@@ -2770,13 +2770,13 @@ NextJ:
 		Else
 			'   Intersection Not found: Point (x1,y1) and (x2, y2) are not linear independent...perhaps On the norm
 			'   IJ or KH Then.test the ends in Case the point Is outside the arc ..Set FracMotion at 0.0 Or L_i.
-			If Math.Sqrt(CDbl((CDbl(x - XI) ^ 2.0) + (CDbl(Y - yi) ^ 2.0))) <= MyTol Then
+			If Math.Sqrt(((x - XI) ^ 2.0) + ((Y - yi) ^ 2.0)) <= MyTol Then
 				' The center-to-point line is parallel to the chord, so the only points accepted
 				' are those within MyTol of either end. FullArcDist is used here only.
 				ArcDist = 0.0
 				xr = XI
 				yr = yi
-			ElseIf Math.Sqrt(CDbl((CDbl(x - xj) ^ 2.0) + (CDbl(Y - Yj) ^ 2.0))) <= MyTol Then
+			ElseIf Math.Sqrt(((x - xj) ^ 2.0) + ((Y - Yj) ^ 2.0)) <= MyTol Then
 				ArcDist = FullArcDist
 				xr = xj
 				yr = Yj
@@ -2911,12 +2911,12 @@ NextJ:
 		If RD > 1.0 Or RD < 0.0 Then Exit Function      '	Check to see if the p is on the arc
 
 		On Error Resume Next
-		If (Math.Sqrt(CDbl(1.0 - (a * a))) * Dist1) > (xApplication.ObjectModel.Dimensions.LengthTol) Then Exit Function      'point is off the vector THROUGH the line: e.g the point J is before I
+		If (Math.Sqrt(1.0 - (a * a)) * Dist1) > (xApplication.ObjectModel.Dimensions.LengthTol) Then Exit Function      'point is off the vector THROUGH the line: e.g the point J is before I
 		b = xMath.DotProduct(vL, v2)
 		If Math.Abs(b) > 1.0 Then
 			b = System.Math.Sign(b)
 		End If
-		If (Math.Sqrt(CDbl(1.0 - (b * b))) * Dist2) > (xApplication.ObjectModel.Dimensions.LengthTol) Then Exit Function      'point 
+		If (Math.Sqrt(1.0 - (b * b)) * Dist2) > (xApplication.ObjectModel.Dimensions.LengthTol) Then Exit Function      'point 
 		If Dist1 < xApplication.ObjectModel.Dimensions.LengthTol Then RD = 0.0
 		If Dist2 < xApplication.ObjectModel.Dimensions.LengthTol Then RD = 1.0
 
@@ -3075,9 +3075,9 @@ NextJ:
 											 ByRef X As Double, ByRef y As Double, ByRef z As Double,
 											 inx As Double, iny As Double, inz As Double)
 		'   Computes the new location of a linear copy point
-		X = inx + CDbl(increment * dX)
-		y = iny + CDbl(increment * dy)
-		z = inz + CDbl(increment * dz)
+		X = inx + increment * dX
+		y = iny + increment * dy
+		z = inz + increment * dz
 	End Sub
 	'************************************************************************************************
 	Public Shared Sub ReplicateMirrorPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef x2 As Double, ByRef y2 As Double, ByRef X As Double, ByRef y As Double, ByRef z As Double, inx As Double, iny As Double, inz As Double)
