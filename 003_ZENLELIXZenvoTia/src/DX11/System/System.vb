@@ -654,8 +654,8 @@ Public Class System
             PictureY = MainForm.Height
         End If
 
-        DX = CSng(Me.Graphics.D3D.DX)
-        DY = CSng(Me.Graphics.D3D.DY)
+        DX = Me.Graphics.D3D.DX
+        DY = Me.Graphics.D3D.DY
 
         If m_OrthoView = 0 AndAlso m_Perspective Then
             l = CSng((-PictureX / 2 * zoomfact - DX * zoomfact * PictureX) / PictureX)
@@ -1710,7 +1710,7 @@ Here4:
 
         Try
             'acos should give you the angle between 2 vectors
-            anglethetanew = Math.Acos(CDbl(distz / distance))
+            anglethetanew = Math.Acos(distz / distance)
         Catch exc As Exception
             anglethetanew = anglethetanew
             ''this occurs near the top or bottom (angle theta) where you cannot
@@ -1801,7 +1801,7 @@ Here4:
 
             Try
                 'acos should give you the angle between 2 vectors
-                anglethetanew = Math.Acos(CDbl(distx / distance))
+                anglethetanew = Math.Acos(distx / distance)
             Catch exc As Exception
                 anglethetanew = anglethetanew
                 ''this occurs near the top or bottom (angle theta) where you cannot
@@ -1847,7 +1847,7 @@ Here4:
 
             Try
                 'acos should give you the angle between 2 vectors
-                anglethetanew = Math.Acos(CDbl(disty / distance))
+                anglethetanew = Math.Acos(disty / distance)
             Catch exc As Exception
                 anglethetanew = anglethetanew
                 ''this occurs near the top or bottom (angle theta) where you cannot
@@ -1891,7 +1891,7 @@ Here4:
 
             Try
                 'acos should give you the angle between 2 vectors
-                anglethetanew = Math.Acos(CDbl(distz / distance))
+                anglethetanew = Math.Acos(distz / distance)
             Catch exc As Exception
                 anglethetanew = anglethetanew
                 ''this occurs near the top or bottom (angle theta) where you cannot
