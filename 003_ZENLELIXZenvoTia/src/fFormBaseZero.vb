@@ -352,7 +352,7 @@ Public Partial Class fFormBaseZero
         If Not SkipTranslation Then StandardFormTextTranslation(Me, Me)
 
         If TypeOf Me Is fFormBaseZero Then
-            With CType(Me, fFormBaseZero)
+            With Me
                 If Not .DockPanel Is Nothing Then
                     FixOKandCancelForNoModalForm(Controls)
                 End If
