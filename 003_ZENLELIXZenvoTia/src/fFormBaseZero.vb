@@ -2182,8 +2182,7 @@ Err_Handler:
     End Function
 
     Private Shared Function FindField(objectType As Type, fieldName As String) As FieldInfo
-        Dim f As FieldInfo = objectType.GetField(fieldName, BindingFlags.NonPublic Or BindingFlags.Instance)
-        Return f
+        Return objectType.GetField(fieldName, BindingFlags.NonPublic Or BindingFlags.Instance)
     End Function
 #End Region
 

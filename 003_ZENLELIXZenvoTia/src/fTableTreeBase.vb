@@ -560,8 +560,7 @@ Public Class fTableTreeBase
 
                 Dim displayName As String = myAttribute.DisplayName
 
-                Dim myString As String = GT(displayName, myType.FullName)
-                Return myString
+                Return GT(displayName, myType.FullName)
 
             End If
 

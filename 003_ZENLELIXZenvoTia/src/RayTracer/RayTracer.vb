@@ -700,8 +700,7 @@ Public Class RayTracer
         Dim infos As IntersectInfos = Nothing
         Dim info As IntersectInfo = TestIntersection(ray, scene, Nothing, infos, True)
         If (info.IsHit) Then
-            Dim color As Color = RayTrace(info, infos, ray, scene, 0)
-            Return color
+            Return RayTrace(info, infos, ray, scene, 0)
         End If
         Return scene.Background.Color
     End Function

@@ -87,18 +87,15 @@ Public Class Camera
     End Sub
 
     Public Function GetPosition() As Vector3
-        Dim value = New Vector3(PositionX, PositionY, PositionZ)
-        Return value
+        Return New Vector3(PositionX, PositionY, PositionZ)
     End Function
 
     Public Function GetFocus() As Vector3
-        Dim value = New Vector3(FocusX, FocusY, FocusZ)
-        Return value
+        Return New Vector3(FocusX, FocusY, FocusZ)
     End Function
 
     Public Function GetRotation() As Vector3
-        Dim value = New Vector3(RotationX, RotationY, RotationZ)
-        Return value
+        Return New Vector3(RotationX, RotationY, RotationZ)
     End Function
 
     Public Sub Render()

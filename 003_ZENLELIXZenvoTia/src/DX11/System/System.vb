@@ -1205,8 +1205,7 @@ Public Class System
         End If
 
 
-        Dim pixperunit = w / deltaxscreen
-        Return pixperunit
+        Return w / deltaxscreen
     End Function
     ''' <summary>
     ''' Fits the projection to the model extents xmin..xmax, ymin..ymax for the control. It sets DX,
@@ -1409,8 +1408,7 @@ Public Class System
 
             W = ((H1 / 2 * zoomfact + DY * H1 * zoomfact) / H1)
             hBottom = ((-H1 / 2 * zoomfact + DY * H1 * zoomfact) / H1)
-            Dim deltax = (ww - hh) / zoomfact / 100
-            Return deltax
+            Return (ww - hh) / zoomfact / 100
         Else
             hh = ((-W1 / 2 * zoomfact - DX * W1 * zoomfact))
 
@@ -1418,8 +1416,7 @@ Public Class System
 
             W = ((H1 / 2 * zoomfact + DY * H1 * zoomfact))
             hBottom = ((-H1 / 2 * zoomfact + DY * H1 * zoomfact))
-            Dim deltax = (ww - hh) / zoomfact / 1000
-            Return deltax
+            Return (ww - hh) / zoomfact / 1000
         End If
 
     End Function
@@ -2273,8 +2270,7 @@ Here4:
     Private Function FrameBlank() As Boolean
 
         ' Render the graphics scene.
-        Dim result As Boolean = Me.Graphics.FrameBlank()
-        Return result
+        Return Me.Graphics.FrameBlank()
 
     End Function
 
