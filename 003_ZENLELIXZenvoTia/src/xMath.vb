@@ -636,7 +636,7 @@ Public Class xMath
 
 		' ArcSide 2 and 1 put the center on opposite sides of the chord. Any other value leaves
 		' normal at zero, which places the center on the chord midpoint.
-		If ArcSide1 = 2 Then   'right 
+		If ArcSide1 = eArcSide.Right Then   'right 
 
 			If Math.Abs(tx) < MyTol Then        'arc cord is vertical -> normal is horizontal
 				If ty > 0.0 Then                'arc cord points up -> right normal points left -> center to the left
@@ -657,7 +657,7 @@ Public Class xMath
 				normal(2) = tx
 			End If
 
-		ElseIf ArcSide1 = 1 Then     'left
+		ElseIf ArcSide1 = eArcSide.Left Then     'left
 			If Math.Abs(tx) < MyTol Then            'arc cord is vertical -> normal is horizontal
 				If ty > 0.0 Then                'arc cord points up -> right normal points right -> center to the left 
 					normal(1) = 1.0
@@ -692,7 +692,7 @@ Public Class xMath
 		tx = coord(0)
 		ty = coord(1)
 
-		If ArcSide2 = 2 Then   'right 
+		If ArcSide2 = eArcSide.Right Then   'right 
 
 			If Math.Abs(tx) < MyTol Then        'arc cord is vertical -> normal is horizontal
 				If ty > 0.0 Then                'arc cord points up -> right normal points left -> center to the left
@@ -713,7 +713,7 @@ Public Class xMath
 				normal(2) = tx
 			End If
 
-		ElseIf ArcSide2 = 1 Then     'left
+		ElseIf ArcSide2 = eArcSide.Left Then     'left
 			If Math.Abs(tx) < MyTol Then            'arc cord is vertical -> normal is horizontal
 				If ty > 0.0 Then                'arc cord points up -> right normal points right -> center to the left 
 					normal(1) = 1.0
@@ -2652,7 +2652,7 @@ NextJ:
 		Dim baseCoord1 As Double = v(0)
 		Dim baseCoord2 As Double = v(1)
 
-		If ArcSide = 2 Then   'right 
+		If ArcSide = eArcSide.Right Then   'right 
 			If Math.Abs(baseCoord1) < MyTol Then        'arc cord is vertical -> normal is horizontal
 				If baseCoord2 > 0.0 Then                'arc cord points up -> right normal points left -> center to the left
 					normal(1) = -1.0
@@ -2672,7 +2672,7 @@ NextJ:
 				normal(2) = baseCoord1
 			End If
 
-		ElseIf ArcSide = 1 Then     'left
+		ElseIf ArcSide = eArcSide.Left Then     'left
 			If Math.Abs(baseCoord1) < MyTol Then        'arc cord is vertical -> normal is horizontal
 				If baseCoord2 > 0.0 Then                'arc cord points up -> right normal points right -> center to the left 
 					normal(1) = 1.0
