@@ -92,8 +92,8 @@ Public Class xTransform
             u(0) = 0
             u(1) = 0
             u(2) = 1
-            xMath.CrossProduct(u, x, y, 0.000001)
-            xMath.CrossProduct(x, y, z, 0.000001)
+            xMath.CrossProduct(u, x, y, xMath.tol)
+            xMath.CrossProduct(x, y, z, xMath.tol)
         End If
         For i = 0 To 2
             T(i, 0) = x(i)
