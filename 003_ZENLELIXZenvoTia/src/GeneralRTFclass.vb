@@ -140,7 +140,7 @@ Public Class cGeneralRTF
         rtfFontTable = lineStr
     End Function
     Private Shared Function rtfColorTable(ByRef totColors As Integer, ByRef inColors() As Integer) As String
-        Dim i, j, k As Integer
+        Dim j, k As Integer
         Dim red As Integer
         Dim green As Integer
         Dim blue As Integer
@@ -152,15 +152,14 @@ Public Class cGeneralRTF
 
 
         For j = 1 To totColors
-            ' An OLE colour is laid out as 0xBBGGRR. So i is the top byte, the variable named blue
-            ' holds the middle byte and red holds the low byte. The middle byte is written as
-            ' \green and i as \blue. For &HCCFFFF: i = 204, k = 65535, blue = 255 and red = 255,
+            ' An OLE colour is laid out as 0xBBGGRR: blue is the top byte, green the middle byte
+            ' and red the low byte. For &HCCFFFF: blue = 204, k = 65535, green = 255 and red = 255,
             ' giving \red255\green255\blue204.
-            i = CInt((inColors(j) \ 65536))
-            k = CInt(inColors(j) - (i) * 65536)
-            blue = CInt(k \ 256)
-            red = k - blue * 256
-            LineStr = LineStr & "\red" & Trim(Str(red)) & "\green" & Trim(Str(blue)) & "\blue" & Trim(Str(i)) & ";" & Chr(13) & Chr(10)
+            blue = CInt((inColors(j) \ 65536))
+            k = CInt(inColors(j) - (blue) * 65536)
+            green = CInt(k \ 256)
+            red = k - green * 256
+            LineStr = LineStr & "\red" & Trim(Str(red)) & "\green" & Trim(Str(green)) & "\blue" & Trim(Str(blue)) & ";" & Chr(13) & Chr(10)
         Next j
 
 
