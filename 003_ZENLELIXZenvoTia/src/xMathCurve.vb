@@ -347,7 +347,7 @@ Partial Class xMathCurve
         Dim CrossVec1(2), CrossVec2(2) As Double
         Dim CrossVec3(2), CrossVec4(2) As Double
         Dim v1(2) As Double, v2(2) As Double, v3(2) As Double, v4(2) As Double, v5(2) As Double, v6(2) As Double, v7(2) As Double
-        Dim m1, m2, s1, s2, t1, t2, t3, t4 As Double
+        Dim m1, m2, s1, s2, t1, t2 As Double
         Dim d As Double
 
         ' An exception is caught and control reaches End Function, so the function returns False.
@@ -462,7 +462,6 @@ Partial Class xMathCurve
     ''' </summary>
     Public Shared Function ModifyCircleForGivenRadiusForCenter(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByRef CenX As Double, ByRef CenY As Double, ByVal newRadius As Double) As Boolean
         Dim linLen As Double
-        Dim length As Double
         Dim radius As Double
         Dim meanX, meanY As Double
         Dim linMeanLen As Double
@@ -569,11 +568,10 @@ Partial Class xMathCurve
     Public Shared Function MeshBSplinePoints2(ByVal InTotalPoints As Integer, ByVal InX() As Double, ByVal InY() As Double, ByVal InMinLength As Double, ByRef OutTotalPoints As Integer, ByRef OutX() As Double, ByRef OutY() As Double, ByVal LengthTol As Double) As Boolean
 
         Dim iDiv As Integer, TotalPts As Integer, REDIV As Integer, ICH As Integer, IDIV1 As Integer
-        Dim length As Double, Len1 As Double, Len2 As Double, LenMax As Double
-        Dim bHandled As Boolean
-        Dim BpX(), BpY() As Double, BsiX() As Double, BsiY() As Double
+        Dim Len1 As Double, Len2 As Double, LenMax As Double
+        Dim BpX(), BpY() As Double
         Dim i As Integer
-        Dim X1 As Double, Y1 As Double, X2 As Double, Y2 As Double, X3 As Double, Y3 As Double, X4 As Double, Y4 As Double, XT As Double, YT As Double, TEST As Double
+        Dim X1 As Double, Y1 As Double, X2 As Double, Y2 As Double, X3 As Double, Y3 As Double, X4 As Double, Y4 As Double, TEST As Double
 
         If MeshBSplinePointsGDI(InTotalPoints, InX, InY, InMinLength, OutTotalPoints, OutX, OutY, LengthTol) = True Then Return True
 
@@ -743,11 +741,10 @@ Partial Class xMathCurve
 
     Public Shared Function MeshBSplinePoints(ByVal InTotalPoints As Integer, ByVal InX() As Double, ByVal InY() As Double, ByVal InMinLength As Double, ByRef OutTotalPoints As Integer, ByRef OutX() As Double, ByRef OutY() As Double, ByVal DimensionsLengthTol As Double) As Boolean
         Dim iDiv As Integer, TotalPts As Integer, REDIV As Integer, ICH As Integer, IDIV1 As Integer
-        Dim length As Double, Len1 As Double, Len2 As Double, LenMax As Double
-        Dim bHandled As Boolean
-        Dim BpX(), BpY() As Double, BsiX() As Double, BsiY() As Double
+        Dim Len1 As Double, Len2 As Double, LenMax As Double
+        Dim BpX(), BpY() As Double
         Dim i As Integer
-        Dim X1 As Double, Y1 As Double, X2 As Double, Y2 As Double, X3 As Double, Y3 As Double, X4 As Double, Y4 As Double, XT As Double, YT As Double, TEST As Double
+        Dim X1 As Double, Y1 As Double, X2 As Double, Y2 As Double, X3 As Double, Y3 As Double, X4 As Double, Y4 As Double, TEST As Double
 
         If MeshBSplinePointsGDI(InTotalPoints, InX, InY, InMinLength, OutTotalPoints, OutX, OutY, DimensionsLengthTol) = True Then Return True
 
@@ -936,7 +933,6 @@ Partial Class xMathCurve
                                                       ByVal y2 As Double, ByRef x3 As Double, ByRef y3 As Double,
                                                                             ByVal newRadius As Double) As Boolean
         Dim linLen As Double
-        Dim length As Double
         Dim radius As Double
         Dim cenX, cenY As Double
         Dim meanX, meanY As Double
@@ -981,7 +977,6 @@ Partial Class xMathCurve
                                           ByRef y3 As Double, ByVal LeastCount As Double) As Boolean
         Dim bValid As Boolean
         Dim cenX, cenY, radius As Double
-        Dim meanX, meanY, lengthX, lengthY As Double
         bValid = False
         FindCircle(x1, y1, x2, y2, x3, y3, cenX, cenY, radius)
         Try
