@@ -257,12 +257,9 @@ Public Class xGlobal
     Public Shared Function GetMultipleOfbaseDouble(ByVal Value As Double, ByVal Base As Double) As Double
         If Base = 0 Then Return 0
 
-        Dim tDouble As Double
         ' The Integer conversion rounds halves to even: 6.25 with base 2.5 gives 2 times 2.5,
         ' which is 5.0. A quotient outside Integer range throws OverflowException.
-        tDouble = CType(Value / Base, Integer) * Base
-
-        Return tDouble
+        Return CType(Value / Base, Integer) * Base
     End Function
 #End Region
 

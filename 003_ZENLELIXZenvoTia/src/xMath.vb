@@ -1793,7 +1793,6 @@ NoIntersection:
 		Dim y21 As Double
 		Dim xP1 As Double
 		Dim yP1 As Double
-		Dim temp As Double
 
 		x21 = xj - XI
 		y21 = (Yj - yi)
@@ -1801,8 +1800,7 @@ NoIntersection:
 		xP1 = x - XI
 		yP1 = Y - yi
 
-		temp = x21 * yP1 - xP1 * y21
-		Return temp
+		Return x21 * yP1 - xP1 * y21
 	End Function
 	'************************************************************************************************
 	Public Shared Sub GetCartesianFromPolar(ByRef r As Double, ByRef theta As Double, ByRef xx As Double, ByRef yy As Double)

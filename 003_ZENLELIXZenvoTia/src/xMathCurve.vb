@@ -445,9 +445,7 @@ Partial Class xMathCurve
     End Function
 
     Public Shared Function Hypot(ByRef x As Double, ByRef y As Double) As Double
-        Dim a As Double
-        a = Math.Sqrt(x ^ 2 + y ^ 2)
-        Return a
+        Return Math.Sqrt(x ^ 2 + y ^ 2)
     End Function
 
     Public Shared Function InterpolateSplineSegment(ByVal X As Single, ByVal Indx As Integer, ByVal inPts() As PointF) As PointF

@@ -387,8 +387,7 @@ Namespace DX11.Graphics
                 exportClr = TempColor.ToArgb
             End If
 
-            Dim retSharpColor As Color4 = New Color4(TempColor.R / 255.0, TempColor.G / 255.0, TempColor.B / 255.0, 1.0)
-            Return retSharpColor
+            Return New Color4(TempColor.R / 255.0, TempColor.G / 255.0, TempColor.B / 255.0, 1.0)
         End Function
         Private Function ConvertIntegerColor2SharpColorXOR(ByVal clr As Integer) As Color4
             Dim exportClr As Integer
@@ -404,8 +403,7 @@ Namespace DX11.Graphics
                 exportClr = TempColor.ToArgb
             End If
 
-            Dim retSharpColor As Color4 = New Color4(TempColor.R / 255.0, TempColor.G / 255.0, TempColor.B / 255.0, 1.0)
-            Return retSharpColor
+            Return New Color4(TempColor.R / 255.0, TempColor.G / 255.0, TempColor.B / 255.0, 1.0)
         End Function
         ''' <summary>
         ''' Unpacks R + G*256 + B*65536. Example: 1234567 gives blue 18, green 214, red 135.

@@ -473,9 +473,7 @@ Namespace DX11.Graphics
             upVector = New SharpDX.Vector3(Camera.FocusX, Camera.FocusY, Camera.FocusZ)
             upVector1 = New SharpDX.Vector3(0, 1, 0)
 
-            Dim matrix As SharpDX.Matrix = SharpDX.Matrix.LookAtRH(lookAtVector, upVector, upVector1)
-
-            Return matrix
+            Return SharpDX.Matrix.LookAtRH(lookAtVector, upVector, upVector1)
 
         End Function
         ''' <summary>
