@@ -225,22 +225,22 @@ Public Class cZenleLixPropertyGridBase
     ''' </summary>
     Protected Overrides Sub OnHandleCreated(ByVal e As System.EventArgs)
         MyBase.OnHandleCreated(e)
-        AddHandler Me.SystemColorsChanged, AddressOf Function1
-        AddHandler ToolStripManager.RendererChanged, AddressOf Function2
+        AddHandler Me.SystemColorsChanged, AddressOf Grid_SystemColorsChanged
+        AddHandler ToolStripManager.RendererChanged, AddressOf ToolStripManager_RendererChanged
         setRendererAndColor()
     End Sub
 
     Protected Overrides Sub OnHandleDestroyed(ByVal e As System.EventArgs)
-        RemoveHandler Me.SystemColorsChanged, AddressOf Function1
-        RemoveHandler ToolStripManager.RendererChanged, AddressOf Function2
+        RemoveHandler Me.SystemColorsChanged, AddressOf Grid_SystemColorsChanged
+        RemoveHandler ToolStripManager.RendererChanged, AddressOf ToolStripManager_RendererChanged
         MyBase.OnHandleDestroyed(e)
     End Sub
 
-    Public Sub Function1(ByVal sender As Object, ByVal ea As System.EventArgs)
+    Public Sub Grid_SystemColorsChanged(ByVal sender As Object, ByVal ea As System.EventArgs)
         setRendererAndColor()
     End Sub
 
-    Public Sub Function2(ByVal sender As Object, ByVal ea As System.EventArgs)
+    Public Sub ToolStripManager_RendererChanged(ByVal sender As Object, ByVal ea As System.EventArgs)
         setRendererAndColor()
     End Sub
 
@@ -257,16 +257,16 @@ Public Class cZenleLixPropertyGridBase
                 If (renderer IsNot Nothing) Then
                     ' The gradient bitmap matches the pane size, so it is rebuilt on every resize
                     ' of the help pane.
-                    RemoveHandler m_snap.Resize, AddressOf Function3
-                    AddHandler m_snap.Resize, AddressOf Function3
-                    ' Growing and then restoring the height raises Resize right away, so Function3
+                    RemoveHandler m_snap.Resize, AddressOf HelpPane_Resize
+                    AddHandler m_snap.Resize, AddressOf HelpPane_Resize
+                    ' Growing and then restoring the height raises Resize right away, so HelpPane_Resize
                     ' paints the gradient at the current size without a lasting layout change.
                     m_snap.Height += 1 : m_snap.Height -= 1
                 End If
         End Select
     End Sub
 
-    Public Sub Function3(ByVal sender As Object, ByVal e As EventArgs)
+    Public Sub HelpPane_Resize(ByVal sender As Object, ByVal e As EventArgs)
         Dim renderer As ToolStripProfessionalRenderer = TryCast(ToolStripManager.Renderer, ToolStripProfessionalRenderer)
         Dim beg As Color = renderer.ColorTable.ToolStripGradientBegin
         Dim [end] As Color = renderer.ColorTable.ToolStripGradientEnd
