@@ -158,7 +158,7 @@ Public Class cZenleLixPropertyGridBase
 #Region "Class Variables"
 	Private m_HasValidationError As Boolean = False
     Private m_ValidationErrorMessage As String
-    Private m_snap As System.Windows.Forms.Control
+    Private m_helpPane As System.Windows.Forms.Control
     Private m_helpBmp As Bitmap
 
 #End Region
@@ -168,11 +168,11 @@ Public Class cZenleLixPropertyGridBase
 		MyBase.New()
         Me.ToolStripRenderer = New ToolStripProfessionalRenderer
         ' Reaches the help pane by reading PropertyGrid's private field through reflection:
-        ' "doccomment" in the .NET Framework, "help_panel" in Mono. Every use of m_snap depends on
+        ' "doccomment" in the .NET Framework, "help_panel" in Mono. Every use of m_helpPane depends on
         ' that framework field being found.
         Dim helpPaneFlags As System.Reflection.BindingFlags = System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic
         Dim helpPaneField As System.Reflection.FieldInfo = If(GetType(PropertyGrid).GetField("doccomment", helpPaneFlags), GetType(PropertyGrid).GetField("help_panel", helpPaneFlags))
-        m_snap = TryCast(helpPaneField.GetValue(Me), System.Windows.Forms.Control)
+        m_helpPane = TryCast(helpPaneField.GetValue(Me), System.Windows.Forms.Control)
     End Sub
 #End Region
 
@@ -208,12 +208,12 @@ Public Class cZenleLixPropertyGridBase
     <Description("Get or set the HelpBackgroundImage")>
     Public Property HelpBackgroundImage As Image
         Get
-            Return m_snap.BackgroundImage
+            Return m_helpPane.BackgroundImage
         End Get
         Set(ByVal value As Image)
             ' The compare is by reference, so assigning the same image again skips the repaint.
-            If (m_snap.BackgroundImage IsNot value) Then
-                m_snap.BackgroundImage = value
+            If (m_helpPane.BackgroundImage IsNot value) Then
+                m_helpPane.BackgroundImage = value
                 Me.Invalidate()
             End If
         End Set
@@ -257,11 +257,11 @@ Public Class cZenleLixPropertyGridBase
                 If (renderer IsNot Nothing) Then
                     ' The gradient bitmap matches the pane size, so it is rebuilt on every resize
                     ' of the help pane.
-                    RemoveHandler m_snap.Resize, AddressOf HelpPane_Resize
-                    AddHandler m_snap.Resize, AddressOf HelpPane_Resize
+                    RemoveHandler m_helpPane.Resize, AddressOf HelpPane_Resize
+                    AddHandler m_helpPane.Resize, AddressOf HelpPane_Resize
                     ' Growing and then restoring the height raises Resize right away, so HelpPane_Resize
                     ' paints the gradient at the current size without a lasting layout change.
-                    m_snap.Height += 1 : m_snap.Height -= 1
+                    m_helpPane.Height += 1 : m_helpPane.Height -= 1
                 End If
         End Select
     End Sub
@@ -272,13 +272,13 @@ Public Class cZenleLixPropertyGridBase
         Dim [end] As Color = renderer.ColorTable.ToolStripGradientEnd
         ' A Bitmap cannot be created with a zero dimension, for example while the pane is
         ' collapsed.
-        If m_snap.Width = 0 OrElse m_snap.Height = 0 Then Return
-        Dim bmp As Bitmap = New Bitmap(m_snap.Width, m_snap.Height)
+        If m_helpPane.Width = 0 OrElse m_helpPane.Height = 0 Then Return
+        Dim bmp As Bitmap = New Bitmap(m_helpPane.Width, m_helpPane.Height)
         Using g As Graphics = Graphics.FromImage(bmp)
             ' Vertical gradient from the toolbar's begin color at the top to its end color at the
             ' bottom.
-            Using b As New LinearGradientBrush(m_snap.ClientRectangle, beg, [end], LinearGradientMode.Vertical)
-                g.FillRectangle(b, m_snap.ClientRectangle)
+            Using b As New LinearGradientBrush(m_helpPane.ClientRectangle, beg, [end], LinearGradientMode.Vertical)
+                g.FillRectangle(b, m_helpPane.ClientRectangle)
             End Using
         End Using
         ' Grid lines take the toolbar's middle gradient color.
