@@ -68,7 +68,7 @@ Partial Public Class cGraph
                 If IsXAxis Then
                     sf.Alignment = Drawing.StringAlignment.Center
                     Y = AxisDataRect.Y
-                    Y1D = CInt(Y + Axis.SecondaryAxis.TicLength)
+                    Y1D = Y + Axis.SecondaryAxis.TicLength
                     Pen = New Drawing.Pen(Axis.SecondaryAxis.AxisScaleTextColor)
                     Brush = New Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor)
                     ' Iterate through the list of secondary axis data and draw a line on the scale and associated text value 
@@ -91,10 +91,10 @@ Partial Public Class cGraph
                     Brush.Dispose()
                 Else
                     sf.Alignment = Drawing.StringAlignment.Far
-                    X = CInt(AxisDataRect.X + AxisDataRect.Width)
+                    X = AxisDataRect.X + AxisDataRect.Width
                     ' Ticks run leftward from the strip's right edge, which FillDrawingRectangles
                     ' lines up with PlotRect.X.
-                    X1D = CInt(X - Axis.SecondaryAxis.TicLength)
+                    X1D = X - Axis.SecondaryAxis.TicLength
                     Pen = New Drawing.Pen(Axis.SecondaryAxis.AxisScaleTextColor)
                     Brush = New Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor)
                     ' Iterate through the list of secondary axis data and draw a line on the scale and associated text value 
@@ -106,7 +106,7 @@ Partial Public Class cGraph
                             ' rectangle's bottom to put larger values higher. Example: Y 50,
                             ' Height 200 and fraction 0.25 give 50 + 200 - 50 = 200.
                             Y = CInt(AxisDataRect.Y + AxisDataRect.Height - ((AxisData.AxisValue - Y1) / (X1 - Y1)) * AxisDataRect.Height)
-                            g.DrawLine(Pen, CInt(X1D), CInt(Y), CInt(X), CInt(Y))
+                            g.DrawLine(Pen, X1D, Y, X, Y)
                             TextSize = g.MeasureString(AxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont)
                             g.DrawString(AxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, Brush, CSng(CInt(X1D - m_SpacePixels / 2)), CSng(CInt(Y - TextSize.Height / 2)), sf)
                         End If
@@ -122,7 +122,7 @@ Partial Public Class cGraph
                 Pen = New Drawing.Pen(m_GridLineColor)
                 If IsXAxis Then
                     Y = PlotRect.Y
-                    Y1D = CInt(Y + PlotRect.Height)
+                    Y1D = Y + PlotRect.Height
                     ' Iterate through the list of secondary axis data and draw a vertical line between the top and bottom
                     ' of the plot.
                     For i = 0 To Axis.SecondaryAxis.AxisData.Count - 1
@@ -136,7 +136,7 @@ Partial Public Class cGraph
                     ' Iterate through the list of secondary axis data and draw a horizontal line between the left and right 
                     ' of the plot.
                     X = PlotRect.X
-                    X1D = CInt(X + PlotRect.Width)
+                    X1D = X + PlotRect.Width
                     For j = 0 To Axis.SecondaryAxis.AxisData.Count - 1
                         AxisData = Axis.SecondaryAxis.AxisData(j)
                         If (AxisData.AxisValue >= Y1 - ScaleTol) And (AxisData.AxisValue <= X1 + ScaleTol) Then
@@ -179,7 +179,7 @@ Partial Public Class cGraph
                     ' and 2.
                     IncrementAxisText = StartValue - Increment
                     Y = AxisDataRect.Y
-                    Y1D = CInt(Y + Axis.TicLength)
+                    Y1D = Y + Axis.TicLength
                     Pen = New Drawing.Pen(Axis.AxisScaleTextColor)
                     Brush = New Drawing.SolidBrush(Axis.AxisScaleTextColor)
                     ' Runs NumberIncrements + 1 times so that both ends of the axis get a tick.
@@ -202,8 +202,8 @@ Partial Public Class cGraph
                 Else
                     sf.Alignment = Drawing.StringAlignment.Far
                     IncrementAxisText = StartValue - Increment
-                    X = CInt(AxisDataRect.X + AxisDataRect.Width)
-                    X1D = CInt(X - Axis.TicLength)
+                    X = AxisDataRect.X + AxisDataRect.Width
+                    X1D = X - Axis.TicLength
                     Pen = New Drawing.Pen(Axis.AxisScaleTextColor)
                     Brush = New Drawing.SolidBrush(Axis.AxisScaleTextColor)
                     ' Measured once only for its height, which centres each label vertically on
@@ -214,7 +214,7 @@ Partial Public Class cGraph
                         ' while YAxisDataRect shares PlotRect's top and height, as
                         ' FillDrawingRectangles sets it.
                         Y = CInt(PlotRect.Y + AxisDataRect.Height - CDbl(i) / CDbl(NumberIncrements) * AxisDataRect.Height)
-                        g.DrawLine(Pen, CInt(X1D), CInt(Y), CInt(X), CInt(Y))
+                        g.DrawLine(Pen, X1D, Y, X, Y)
                         IncrementAxisText = IncrementAxisText + Increment
                         Str = Format(IncrementAxisText / Math.Pow(10, Exponent), AxisFormatString)
                         ' Far alignment ends the text at this point, half a spacing left of where
@@ -233,14 +233,14 @@ Partial Public Class cGraph
                 Pen = New Drawing.Pen(m_GridLineColor)
                 If IsXAxis Then
                     Y = PlotRect.Y
-                    Y1D = CInt(Y + PlotRect.Height)
+                    Y1D = Y + PlotRect.Height
                     For i = 0 To NumberIncrements
                         X = CInt(PlotRect.X + CDbl(i) / CDbl(NumberIncrements) * PlotRect.Width)
                         g.DrawLine(Pen, X, Y, X, Y1D)
                     Next i
                 Else
                     X = PlotRect.X
-                    X1D = CInt(X + PlotRect.Width)
+                    X1D = X + PlotRect.Width
                     For i = 0 To NumberIncrements
                         Y = CInt(PlotRect.Y + PlotRect.Height - CDbl(i) / CDbl(NumberIncrements) * PlotRect.Height)
                         g.DrawLine(Pen, X, Y, X1D, Y)
@@ -256,7 +256,7 @@ Partial Public Class cGraph
                         ' Draw X Secondary Axis Gridlines
                         If IsXAxis Then
                             Y = PlotRect.Y
-                            Y1D = CInt(Y + PlotRect.Height)
+                            Y1D = Y + PlotRect.Height
                             ' Iterate through the list of secondary axis data and draw a vertical line between the top and bottom
                             ' of the plot.
                             For i = 0 To Axis.SecondaryAxis.AxisData.Count - 1
@@ -270,7 +270,7 @@ Partial Public Class cGraph
                             ' Iterate through the list of secondary axis data and draw a horizontal line between the left and right 
                             ' of the plot.
                             X = PlotRect.X
-                            X1D = CInt(X + PlotRect.Width)
+                            X1D = X + PlotRect.Width
                             For j = 0 To Axis.SecondaryAxis.AxisData.Count - 1
                                 AxisData = Axis.SecondaryAxis.AxisData(j)
                                 If (AxisData.AxisValue >= Y1 - ScaleTol) And (AxisData.AxisValue <= X1 + ScaleTol) Then

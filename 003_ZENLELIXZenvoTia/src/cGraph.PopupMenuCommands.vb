@@ -574,7 +574,7 @@ Partial Public Class cGraph
         ParentContainer = PlotFunction(PFNumber).Container
         ' Clone before the dialog and keep the container separately, because the object rebuilt
         ' from the clone on cancel needs its container set again.
-        OriginalPlotFunction = DirectCast(PlotFunction(PFNumber).Clone, cModelBase)
+        OriginalPlotFunction = PlotFunction(PFNumber).Clone
 
         ' Temporarily disallow changes to the points collection when viewed in the grid
         PlotFunction(PFNumber).SetPointsBrowsable(False)
@@ -970,7 +970,7 @@ Partial Public Class cGraph
 
         ' Save the current values of the annotation fields so that we can restore them later if CANCEL instead of OK is pressed
         ParentContainer = m_Annotation(m_AnnotationIndex).Container
-        OriginalAnnotation = DirectCast(m_Annotation(m_AnnotationIndex).Clone, cModelBase)
+        OriginalAnnotation = m_Annotation(m_AnnotationIndex).Clone
 
         ' Display the form
         AnnotationDataForm = New fGraphAnnotationData(Me, m_Annotation(m_AnnotationIndex))

@@ -603,7 +603,7 @@ Partial Public Class cGraph
 
                         If legendEntryDrawn Then
                             legendY += nameHeight
-                            labelY += CInt(nameHeight)
+                            labelY += nameHeight
                         End If
                         legendEntryDrawn = True
                         g.DrawLine(PlotFunction(i).GetPen, legendX, legendY, legendX + tickReference, legendY)

@@ -551,8 +551,7 @@ Public Class cGraphAnnotation
         ' Temporary variable to help with enum serialization
         Dim tempInt As Integer
 
-        ' Cast the stream as an IStreamRead object
-        With CType(stream, IStreamRead)
+        With stream
 
             ' Starting tag
             Call .ReadStart()
@@ -628,7 +627,7 @@ Public Class cGraphAnnotation
         ' Verify the stream is defined
         If stream Is Nothing Then Throw New cException(cException.eType.NullPointer)
 
-        With CType(stream, IStreamWrite)
+        With stream
 
             ' Starting tag
             Call .WriteStart(Me.GetType.ToString)

@@ -30,9 +30,9 @@ Public Class cGraphPlotPointsEditor
         itmList = New fTableList.cItemList(bShowRowCaptions, bReadOnly, bShowColumnCaptions)
 
         ' Add any column captions - the columns are the plot point coordinates
-        itmList.AddColumnInfo(cI18N.GT("X"), cDisplayUnit.eType.UnitlessDouble, CInt(0), GetType(Double))
+        itmList.AddColumnInfo(cI18N.GT("X"), cDisplayUnit.eType.UnitlessDouble, 0, GetType(Double))
 
-        itmList.AddColumnInfo(cI18N.GT("Y"), cDisplayUnit.eType.UnitlessDouble, CInt(0), GetType(Double))
+        itmList.AddColumnInfo(cI18N.GT("Y"), cDisplayUnit.eType.UnitlessDouble, 0, GetType(Double))
 
         For Each Item In Collection
 

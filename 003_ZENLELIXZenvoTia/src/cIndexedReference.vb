@@ -60,7 +60,7 @@ Imports System.ComponentModel
             ' fill in a default target again.
             Me.m_InitializeModelDependentItems = NewValue.m_InitializeModelDependentItems
             Me.m_Index = NewValue.m_Index
-            Me.m_DefaultType = CType(cObjectFactory.Clone(NewValue.m_DefaultType), Type)
+            Me.m_DefaultType = cObjectFactory.Clone(NewValue.m_DefaultType)
         End If
 
 

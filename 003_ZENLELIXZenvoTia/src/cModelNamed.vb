@@ -478,7 +478,7 @@ Public MustInherit Class cModelNamed
             If (myCollection IsNot Nothing) Then
                 Dim entryIndex As Integer = myCollection.GetIndex(destObjectName)
                 If (entryIndex > -1) Then
-                    Dim myDataObject As cModelNamed = CType(myCollection(entryIndex), cModelNamed)
+                    Dim myDataObject As cModelNamed = myCollection(entryIndex)
                     If (myDataObject IsNot Nothing) Then
                         If (UndoGroupDelegate IsNot Nothing) Then
                             ' The destination is snapshotted for undo before the child is added,

@@ -440,7 +440,7 @@ Public Class cTriStateTreeView
                     ' Each node gets its own copy of the font.
                     myNode.NodeFont = CType(m_NodeLevelFormats(level).NodeFont.Clone(), Font)
                 End If
-                myNode.ForeColor = CType(m_NodeLevelFormats(level).ForeColor, Color)
+                myNode.ForeColor = m_NodeLevelFormats(level).ForeColor
             End If
         Catch ex As Exception
             ' Any failure here is reported as a cException, and the original exception is not

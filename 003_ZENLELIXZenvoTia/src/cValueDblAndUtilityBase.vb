@@ -614,7 +614,7 @@ Public MustInherit Class cUtilityBaseCollection(Of T As cUtilityBase)
             ' Nothing value also fails here.
             value.Container = Me
 
-            m_Data(n) = DirectCast(value, T)
+            m_Data(n) = value
         End Set
     End Property
     ''' <summary>
