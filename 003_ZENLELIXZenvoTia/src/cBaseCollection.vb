@@ -586,14 +586,12 @@ End Property
 #Region "GetEnumerator"
   '''<summary>Returns the IEnumerator for the data collection</summary>
   Public Function GetEnumeratorGeneric() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
-    Dim RetVal As IEnumerator(Of T) = m_Data.GetEnumerator
-    Return RetVal
+    Return m_Data.GetEnumerator
   End Function
 
   ''' <summary>Returns the IEnumerator for the data collection</summary>
   Public Overloads Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-    Dim RetVal As IEnumerator = m_Data.GetEnumerator
-    Return RetVal
+    Return m_Data.GetEnumerator
   End Function
 #End Region 'GetEnumerator
 

@@ -5,8 +5,7 @@ Public Class cCastHelper
     Public Shared Function Cast(Of T)(obj As Object) As T
         ' CType throws InvalidCastException when obj cannot convert to T; Nothing converts to the
         ' default of T.
-        Dim a As T = CType(obj, T)
-        Return a
+        Return CType(obj, T)
     End Function
 
     '/// <summary>

@@ -114,14 +114,12 @@ Public Class cDataSet
 
   Default Public ReadOnly Property GetTableExtended(ByVal tableName As String) As cDataTable
     Get
-      Dim dt = CType(Tables(tableName), cDataTable)
-      Return dt
+      Return CType(Tables(tableName), cDataTable)
     End Get
   End Property
   Default Public ReadOnly Property GetTableExtended(ByVal index As Integer) As cDataTable
     Get
-      Dim dt = CType(Tables(index), cDataTable)
-      Return dt
+      Return CType(Tables(index), cDataTable)
     End Get
   End Property
 End Class

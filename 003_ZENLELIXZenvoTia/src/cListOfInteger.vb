@@ -333,8 +333,7 @@ Public Class cListOfInteger
 
   Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
     ' This enumerates the live list. Changing the list during enumeration throws.
-    Dim result As IEnumerator = m_Items.GetEnumerator
-    Return result
+    Return m_Items.GetEnumerator
   End Function 'GetEnumerator
 
 

@@ -659,8 +659,7 @@ Public MustInherit Class cModelBase
         Get
             Dim myCollection As IBaseCollection = Me.ContainerOfTypeCollection(Of IBaseCollection)()
             ' -1 when no IBaseCollection holds this object at any level.
-            Dim index As Integer = If(myCollection IsNot Nothing, myCollection(Me), -1)
-            Return index
+            Return If(myCollection IsNot Nothing, myCollection(Me), -1)
         End Get
     End Property
 
