@@ -197,7 +197,7 @@ Public Class cDataGridViewConverter
         Next
 
         ' Unit types numbered 140 to 145 return the value unchanged, before any formatting.
-        If CInt(unitsType) >= 140 And CInt(unitsType) <= 145 Then
+        If CInt(unitsType) >= cDisplayUnit.eType.Text And CInt(unitsType) <= cDisplayUnit.eType.TextYesNo Then
             Return value
         End If
 
