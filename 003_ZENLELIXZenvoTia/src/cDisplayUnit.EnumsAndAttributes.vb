@@ -27,7 +27,7 @@ Partial Public Class cDisplayUnit
     Public Function Initialize() As Boolean
       ' 140 is eType.Text, so a freshly initialized unit shows as regular text. All the other
       ' fields are zero, including ZeroTolerance, so no printed value is rounded to zero.
-      UnitType = 140
+      UnitType = eType.Text
       Length = 0
       Force = 0
       Temperature = 0

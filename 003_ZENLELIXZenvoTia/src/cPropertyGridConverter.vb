@@ -106,7 +106,7 @@ Public Class cPropertyGridConverter
         Next
 
         '** Just return text unedited for text properties
-        If unitType >= 140 And unitType <= 145 Then Return value
+        If unitType >= cDisplayUnit.eType.Text And unitType <= cDisplayUnit.eType.TextYesNo Then Return value
 
         '** Add the units string for units types
         If destinationType Is GetType(System.String) AndAlso TypeOf value Is System.Double Then
