@@ -611,7 +611,7 @@ Partial Public Class cGraph
         y = Math.Atan2(ety1, dub)
 
         ' Interpret the angle
-        angm = angle * 3.141592653589793 / 180.0
+        angm = angle * Math.PI / 180.0
         s = Math.Sin(angm)
         c = Math.Cos(angm)
 
