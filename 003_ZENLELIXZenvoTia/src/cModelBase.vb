@@ -1611,7 +1611,7 @@ Public MustInherit Class cModelBase
         'base class does not need to do anything; derived class will
     End Sub
 
-    Private Shared Sub SetPropertyNameSorter2(Of K As cPropertyNameSorterBase)(ByRef dest As K, value As K, myType As Type)
+    Private Shared Sub SetPropertyNameSorter(Of K As cPropertyNameSorterBase)(ByRef dest As K, value As K, myType As Type)
         ' The sort order comes from a default instance of myType made by cObjectFactory, not
         ' from the object being sorted.
         dest = value
@@ -1673,7 +1673,7 @@ Public MustInherit Class cModelBase
     Public Class cPropertyNameSorter(Of T As cModelBase)
         Inherits cPropertyNameSorterBase
         Sub New(propertyNameSorter As cPropertyNameSorterBase)
-            SetPropertyNameSorter2(Of cPropertyNameSorterBase)(propertyNameSorter, Me, GetType(T)) 'TEST Populate grid in cFEA
+            SetPropertyNameSorter(Of cPropertyNameSorterBase)(propertyNameSorter, Me, GetType(T)) 'TEST Populate grid in cFEA
         End Sub
     End Class
 
