@@ -11,10 +11,10 @@ Public Class cGraphLegend
 
 #Region " Class version "
     ''' <summary>
-    ''' WriteSelf writes this ahead of the base data. ReadSelf accepts only 1, so a layout change
-    ''' needs a higher value and a branch that still reads version 1.
+    ''' WriteSelf writes this ahead of the base data. ReadSelf accepts 1 and 2; version 2 added
+    ''' HeaderVisible, so a version 1 stream still loads.
     ''' </summary>
-    Private Const s_ClassVersion As Integer = 1
+    Private Const s_ClassVersion As Integer = 2
 #End Region 'Class version
 
     ''' <summary>
@@ -313,18 +313,18 @@ Public Class cGraphLegend
             .ReadStart()
             .Read("s_ClassVersion", s_ClassVersion)
             ' A version of 0 or below falls to the Else branch and is rejected as unknown too.
-            If s_ClassVersion > 1 Then Throw New cException(cException.eType.UnknownVersion)
-            If s_ClassVersion = 1 Then
+            If s_ClassVersion > 2 Then Throw New cException(cException.eType.UnknownVersion)
+            If s_ClassVersion = 1 OrElse s_ClassVersion = 2 Then
                 ' Reads must follow the WriteSelf order exactly: version, base data, Visible,
-                ' HeaderFont, HeaderColor, TextFont, TextColor, IsFixedWidth, FixedWidthInPixels,
-                ' IsOverlappingGraph.
+                ' HeaderFont, HeaderColor, HeaderVisible, TextFont, TextColor, IsFixedWidth,
+                ' FixedWidthInPixels, IsOverlappingGraph.
                 MyBase.ReadSelf(stream)
-                ' HeaderVisible is not part of the version 1 layout, so a load leaves it at the
-                ' value it had before ReadSelf. Storing it changes the stream and needs a new
-                ' class version.
                 .Read("m_Visible", m_Visible)
                 .Read("m_HeaderFont", m_HeaderFont)
                 .Read("m_HeaderColor", m_HeaderColor)
+                ' HeaderVisible is not part of the version 1 layout, so loading a version 1
+                ' stream leaves it at the value it had before ReadSelf.
+                If s_ClassVersion > 1 Then .Read("m_HeaderVisible", m_HeaderVisible)
                 .Read("m_TextFont", m_TextFont)
                 .Read("m_TextColor", m_TextColor)
                 .Read("m_IsFixedWidth", m_IsFixedWidth)
@@ -349,6 +349,7 @@ Public Class cGraphLegend
             .Write("m_Visible", m_Visible)
             .Write("m_HeaderFont", m_HeaderFont)
             .Write("m_HeaderColor", m_HeaderColor)
+            .Write("m_HeaderVisible", m_HeaderVisible)
             .Write("m_TextFont", m_TextFont)
             .Write("m_TextColor", m_TextColor)
             .Write("m_IsFixedWidth", m_IsFixedWidth)

@@ -230,4 +230,26 @@ Public Class GraphTests
             Assert.Equal(blank, CInt(host.Graph.ConvertFrom("SnapFunction", list(1), False)))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub LegendHeaderVisibilityIsSavedAndAVersion1LegendStillLoads()
+        Using host As New GraphHost()
+            host.Graph.Legend.HeaderVisible = False
+            Dim writer As New cXMLStream.cWriter()
+            host.Graph.Legend.Write(writer)
+            writer.Close()
+            Dim xml = New StreamReader(writer.Data).ReadToEnd()
+            Dim loaded As New cGraphLegend
+            loaded.Read(New cXMLStream.cReader(New MemoryStream(System.Text.Encoding.UTF8.GetBytes(xml))))
+            Assert.False(loaded.HeaderVisible)
+
+            ' A legend saved before header visibility was stored: version 1, no such element.
+            Dim v1 = New System.Text.RegularExpressions.Regex("<s_ClassVersion>2<").Replace(xml, "<s_ClassVersion>1<", 1)
+            v1 = v1.Replace("<m_HeaderVisible>false</m_HeaderVisible>", "")
+            Dim old As New cGraphLegend
+            old.Read(New cXMLStream.cReader(New MemoryStream(System.Text.Encoding.UTF8.GetBytes(v1))))
+            Assert.True(old.HeaderVisible)
+            Assert.Equal(host.Graph.Legend.TextColor.ToArgb(), old.TextColor.ToArgb())
+        End Using
+    End Sub
 End Class
