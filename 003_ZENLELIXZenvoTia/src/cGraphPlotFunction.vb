@@ -627,7 +627,7 @@ Public Class cGraphPlotFunction
         ' The existing collection object is kept rather than replaced, so anything holding
         ' PlotPoints sees the new points. m_PlotPoints must not be Nothing here.
         m_PlotPoints.Initialize()
-        m_PlotPoints.Capacity = LastIndex
+        m_PlotPoints.Capacity = LastIndex + 1
         For I As Integer = 0 To LastIndex
             tempPoint = New cGraphPlotPoint
             tempPoint.Alive = True

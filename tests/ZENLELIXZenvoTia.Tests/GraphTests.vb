@@ -252,4 +252,17 @@ Public Class GraphTests
             Assert.Equal(host.Graph.Legend.TextColor.ToArgb(), old.TextColor.ToArgb())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub SetPointsSizesThePointListByTheNumberOfPoints()
+        Using host As New GraphHost()
+            With host.Graph.PlotFunction(0)
+                Assert.True(.SetPoints(New Double() {}, New Double() {}))
+                Assert.Equal(0, .PlotPoints.Count)
+                Assert.True(.SetPoints({0.0, 1.0, 2.0}, {0.0, 1.0, 2.0, 3.0}))
+                Assert.Equal(3, .PlotPoints.Count)
+                Assert.Equal(3, .PlotPoints.Capacity)
+            End With
+        End Using
+    End Sub
 End Class
