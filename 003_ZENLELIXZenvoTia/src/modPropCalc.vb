@@ -2322,7 +2322,7 @@ Module modPropCalc
                        MyY(3), 0.0#) = False Then GoTo NextI
 
             'Get Cross Product
-            If xMath.CrossProduct(MyVector1, MyVector2, MyVector1, 1.0E-20) = False Then GoTo NextI
+            If xMath.CrossProduct(MyVector1, MyVector2, MyVector3, 1.0E-20) = False Then GoTo NextI
             'Get Z component If less than 0 then clockwise
             If MyVector3(2) < 0.0# Then
                 'Switch If clock wise

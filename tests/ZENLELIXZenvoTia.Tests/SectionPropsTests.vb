@@ -160,4 +160,29 @@ Public Class SectionPropsTests
         Assert.Equal(0.0, h)
         Assert.Equal(Color.Red.ToArgb(), CType(xColor.HSL2RGB(h, s, l), Color).ToArgb())
     End Sub
+
+    <Fact>
+    Public Sub ClockwiseMeshElementIsTurnedCounterclockwiseForTheTorsionSolver()
+        ' The meshers give counterclockwise elements, so the check is called directly (it is private)
+        ' with one triangle listed clockwise: (0,0), (0,1), (1,0).
+        Dim asm = GetType(cPropCalc).Assembly
+        Dim pointType = asm.GetType("ZENLELIX.ZenvoTia.modPolygonXY+S_PolyMeshPoint", True)
+        Dim areaType = asm.GetType("ZENLELIX.ZenvoTia.modPolygonXY+S_PolyMeshArea", True)
+        Dim points = Array.CreateInstance(pointType, 4)
+        For Each xy In {({1.0, 0.0, 0.0}), ({2.0, 0.0, 1.0}), ({3.0, 1.0, 0.0})}
+            Dim pt = CType(points.GetValue(CInt(xy(0))), ValueType) ' typed ValueType, so VB does not copy the box
+            pointType.GetField("x").SetValue(pt, xy(1))
+            pointType.GetField("y").SetValue(pt, xy(2))
+            points.SetValue(pt, CInt(xy(0)))
+        Next
+        Dim areas = Array.CreateInstance(areaType, 2)
+        Dim area = CType(areas.GetValue(1), ValueType)
+        areaType.GetField("NumberPoints").SetValue(area, 3)
+        areaType.GetField("Point").SetValue(area, New Integer() {0, 1, 2, 3})
+        areas.SetValue(area, 1)
+        Dim args = New Object() {points, 1, areas}
+        asm.GetType("ZENLELIX.ZenvoTia.modPropCalc", True).GetMethod("CheckMeshAreaPointsCounterclockwise", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, args)
+        Dim turned = CType(areaType.GetField("Point").GetValue(CType(args(2), Array).GetValue(1)), Integer())
+        Assert.Equal({0, 1, 3, 2}, turned)
+    End Sub
 End Class
