@@ -196,4 +196,18 @@ Public Class UnitsTests
         Assert.Equal(cUnits.eLength.m, units.Length)
         Assert.Equal(cUnits.eForce.tonf, units.Force)
     End Sub
+
+    <Fact>
+    Public Sub NonlinearDampingShownUnformattedIsConvertedLikeTheFormattedValue()
+        Dim model = CoreFixture.NewModel()
+        xApplication.DisplayUnitSettings.NLDampCExp = 1
+        Dim damp = model.CurrentDisplayUnitSet(cDisplayUnit.eType.DampNLTrans)
+        damp.Force = cUnits.eForce.kN
+        damp.Length = cUnits.eLength.m
+        ' 1000 lb*(s/in)^1 = 4.4482216 kN / 0.0254 m = 175.127 kN*(s/m)^1, formatted or not.
+        Assert.Equal("175.127", CStr(cDisplayUnit.FormatNum(1000.0, cDisplayUnit.eType.DampNLTrans)).Trim())
+        Assert.Equal(175.127, CDbl(cDisplayUnit.GetDisplayValueWithNoFormatting(1000.0, cDisplayUnit.eType.DampNLTrans)), 3)
+        Assert.Equal("1000", cDisplayUnit.GetDisplayValueWithNoConversion(1000.0, cDisplayUnit.eType.DampNLTrans))
+        CoreFixture.NewModel() ' a fresh application puts the exponent back to 0
+    End Sub
 End Class
