@@ -780,8 +780,8 @@ Public MustInherit Class cGeometricObjectAssignBase
     ''' <param name="userDefined">The type of the Table if user defined 
     ''' Invalid if programDefined is not Nothing</param>
     ''' <remarks></remarks>
-    Public Overridable Sub GetTableDisplayType(ByVal programDefined As Type,
-                                               ByVal userDefined As cUserTableItemCollection.eTableType)
+    Public Overridable Sub GetTableDisplayType(ByRef programDefined As Type,
+                                               ByRef userDefined As cUserTableItemCollection.eTableType)
         programDefined = Nothing
         userDefined = cUserTableItemCollection.eTableType.None
         Return

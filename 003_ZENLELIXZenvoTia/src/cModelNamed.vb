@@ -470,10 +470,6 @@ Public MustInherit Class cModelNamed
             If (newSubObject Is Nothing) Then
                 Return False
             End If
-            ' The old child is killed before the destination is looked up. If no destination is
-            ' found, the function returns False with the old child already dead.
-            oldSubObject.Alive = False
-
             Dim myCollection As INamedCollection = ContainerOfTypeCollection(Of INamedCollection)()
             If (myCollection IsNot Nothing) Then
                 Dim entryIndex As Integer = myCollection.GetIndex(destObjectName)
@@ -490,6 +486,9 @@ Public MustInherit Class cModelNamed
                         ' IBaseCollection.
                         Dim pi As System.Reflection.PropertyInfo = myDataObject.GetType().GetProperty(myDataObjectSubCollectionPropertyName)
                         subCollection = TryCast(pi.GetValue(myDataObject, New Object() {}), IBaseCollection)
+                        ' The old child is killed only once its clone has a destination, so a rename
+                        ' to no destination leaves it alive where it is.
+                        oldSubObject.Alive = False
                         subCollection.Add(newSubObject)
                         Return True
                     End If

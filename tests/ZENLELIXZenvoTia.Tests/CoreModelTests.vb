@@ -42,8 +42,42 @@ End Class
 <TypeText("Host Warning")> Public Class cHostWarning : Inherits cMessageWarning
 End Class
 
+''' <summary>The least a host program writes for an assignment kind.</summary>
+Public Class cPlainAssign : Inherits cGeometricObjectAssignBase
+    Public Sub New()
+        MyBase.New(True)
+    End Sub
+    Public Overrides Function Clone() As cModelBase
+        Return New cPlainAssign
+    End Function
+End Class
+
 <Collection("ZenvoTia core")>
 Public Class CoreModelTests
+    <Fact>
+    Public Sub AssignmentTellsItsCallerItHasNoTableDisplayType()
+        CoreFixture.NewModel()
+        Dim programDefined As Type = GetType(cAssignSet)
+        Dim userDefined = cUserTableItemCollection.eTableType.AllTables
+        Call New cPlainAssign().GetTableDisplayType(programDefined, userDefined)
+        Assert.Null(programDefined)
+        Assert.Equal(cUserTableItemCollection.eTableType.None, userDefined)
+    End Sub
+
+    <Fact>
+    Public Sub ChildMovedToAContainerThatIsNotThereStaysAlive()
+        Dim model = CoreFixture.NewModel()
+        Dim sets = model.AssignSets
+        Dim child = sets(CoreFixture.AddSet(model, "child"))
+        Dim moved As cModelBase = Nothing
+        ' A container in the model's named collection, asked for a name that is not in it.
+        Assert.False(sets(CoreFixture.AddSet(model, "owner")).CheckIfSubCollectionItemToBeSwapped("NoSuchSet", Nothing, "AssignSets", child, moved))
+        Assert.True(child.Alive)
+        ' A container with no named collection above it.
+        Assert.False(New cAssignSet().CheckIfSubCollectionItemToBeSwapped("NoSuchSet", Nothing, "AssignSets", child, moved))
+        Assert.True(child.Alive)
+    End Sub
+
     <Fact>
     Public Sub NamedCollectionAddRenameDeleteUndoRedo()
         Dim model = CoreFixture.NewModel()
