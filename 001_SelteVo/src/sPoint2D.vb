@@ -363,12 +363,12 @@ Public Structure sPoint2D
     Public Sub FlipAboutLine(ByVal inLine As sLine2D) Implements iGraphicEntity2D.FlipAboutLine
         Dim tax As Double = inLine.AngleDeg
 
-        ' The order matters: translate to Pt1, rotate by -tax, negate Y, rotate by tax, then
-        ' translate back. Each step is undone in reverse.
+        ' The order matters: translate to Pt1, rotate by tax (clockwise, onto X), negate Y, rotate
+        ' by -tax, then translate back. Each step is undone in reverse.
         Me.Move(-inLine.Pt1.X, -inLine.Pt1.Y)
-        Me.Rotate(-tax)
-        Y = -Y
         Me.Rotate(tax)
+        Y = -Y
+        Me.Rotate(-tax)
 
         Me.Move(inLine.Pt1.X, inLine.Pt1.Y)
 

@@ -67,6 +67,18 @@ Public Class GeometryTests
         Near(2, 2, leg.Pt1) : Near(8, 2, leg.Pt2)
     End Sub
 
+    ' Flipped about a line, a point lands on its mirror image across it: (1, 0) about y = x is
+    ' (0, 1); about y = x + 1, through (0, 1), it is (-1, 2), and a line's ends go with it.
+    <Fact>
+    Public Sub FlipAboutALineMirrorsAcrossIt()
+        Dim p As New sPoint2D(1, 0)
+        p.FlipAboutLine(New sLine2D(0, 0, 2, 2))
+        Near(0, 1, p)
+        Dim ln As New sLine2D(1, 0, 3, 0)
+        ln.FlipAboutLine(New sLine2D(0, 1, 1, 2))
+        Near(-1, 2, ln.Pt1) : Near(-1, 4, ln.Pt2)
+    End Sub
+
     '------------------------------------------------------------------ polygons
     Private Const LShape As String = "0,0 4,0 4,1 1,1 1,3 0,3"     ' area 4 + 2, centroid (9/6, 6/6)
 
