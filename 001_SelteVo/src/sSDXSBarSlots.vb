@@ -125,9 +125,9 @@ Public Structure sSDXSBarSlots
          Slots(j) = New sPoint2D(locx, 0)
          Slots.Points(j).W = 1.0R
       Next ii
-      ' Flange bars start 1.5 spacings past each web face and alternate left then right. A turn on
-      ' a side already at its flange width still uses up one bar, so fewer than inNBars slots can
-      ' result.
+      ' Flange bars start 1.5 spacings past each web face and alternate left then right. A side
+      ' already at its flange width leaves its turn to the other; only with both full is a bar
+      ' used up unplaced, so fewer than inNBars slots can result.
       If ldx > 0 Then
          lftx = inWebW / 2 + inMinBarCC * 1.5R
          rhtx = inWebW / 2 + inMinBarCC * 1.5R
@@ -139,7 +139,7 @@ Public Structure sSDXSBarSlots
                Slots.Points(j).W = 1.0R
                lftx = lftx + inMinBarCC
                i = i + 1
-            Else
+            ElseIf rhtx >= inRightW Then
                i = i + 1
             End If
             If i >= ldx Then Exit Do
@@ -149,7 +149,7 @@ Public Structure sSDXSBarSlots
                Slots.Points(j).W = 1.0R
                rhtx = rhtx + inMinBarCC
                i = i + 1
-            Else
+            ElseIf lftx >= inLeftW Then
                i = i + 1
             End If
          Loop

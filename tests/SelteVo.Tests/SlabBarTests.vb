@@ -107,4 +107,14 @@ Public Class SlabBarTests
         Next
     End Sub
 
+    ' Eight bars at 2 apart in a T: five fill the 10 wide web. The left flange ends 8 from the
+    ' centre, where the first flange bar (1.5 spacings past the web face) would go, so it is full
+    ' and the other three go out along the right flange (to 20): at 8, 10 and 12.
+    <Fact>
+    Public Sub FlangeBarsGoToTheSideWithRoom()
+        Dim S As New sSDXSBarSlots(10, 8, 20, 8, 2)
+        Assert.Equal(8, S.Slots.Count)
+        Assert.Equal({8.0, 10.0, 12.0}, Enumerable.Range(6, 3).Select(Function(i) S.Slots(i).X))
+    End Sub
+
 End Class
