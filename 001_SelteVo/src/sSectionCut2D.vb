@@ -387,6 +387,8 @@ Public Structure sSectionCut2D
                     CLine = New sLine2D(inFile.AttributesDouble(","))
                 Case "DrawProperties"
                     DrawProperties = New sDrawProperties(inFile.AttributesString(","))
+                Case "TextProperties"
+                    TextProperties = New sTextProperties(inFile.AttributesPairString(","))
 
                 ' Alive is set only when the closing tag or inEndTag is reached. If the file ends
                 ' first, the loop stops and Alive keeps its value.
@@ -457,6 +459,8 @@ Public Structure sSectionCut2D
                   "Y1", cApp.DblToStr(cApp.DblToStr(CLine.Pt1.Y)), _
                   "X2", cApp.DblToStr(CLine.Pt2.X), _
                   "Y2", cApp.DblToStr(cApp.DblToStr(CLine.Pt2.Y)))
+            DrawProps.WriteToXML(inFile, inTabs + 1)
+            TextProps.WriteToXML(inFile, inTabs + 1)
 
             .WriteNodeEnd(XMLTag, inTabs)
         End With

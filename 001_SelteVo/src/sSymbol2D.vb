@@ -637,6 +637,8 @@ Public Structure sSymbol2D
                     CLine = New sLine2D(inFile.AttributesDouble(","))
                 Case "DrawProperties"
                     DrawProperties = New sDrawProperties(inFile.AttributesString(","))
+                Case "TextProperties"
+                    TextProperties = New sTextProperties(inFile.AttributesPairString(","))
 
                 ' Reading stops at the closing tag for XMLTag or at the caller's end tag. Tags not
                 ' listed above are skipped.
@@ -718,6 +720,8 @@ Public Structure sSymbol2D
             .WriteAttributeLine("CLine", inTabs + 1, "X1", cApp.DblToStr(CLine.Pt1.X), _
                 "Y1", cApp.DblToStr(CLine.Pt1.Y), _
                 "X2", cApp.DblToStr(CLine.Pt2.X), "Y2", cApp.DblToStr(CLine.Pt2.Y))
+            DrawProps.WriteToXML(inFile, inTabs + 1)
+            TextProps.WriteToXML(inFile, inTabs + 1)
 
             .WriteNodeEnd(XMLTag, inTabs)
         End With

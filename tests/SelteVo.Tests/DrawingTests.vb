@@ -229,4 +229,31 @@ Public Class DrawingTests
         Assert.Equal("7-#5", T.CellText(2, 2))
     End Sub
 
+    ' A symbol and a section cut saved with a view's notes come back with their pen and text, so
+    ' they are drawn again.
+    <Fact>
+    Public Sub SymbolAndSectionCutKeepPenAndTextThroughTheFile()
+        Dim Dp As New sDrawProperties(Color.Red, 2.0)
+        Dim Tp As New sTextProperties(Color.Blue, "Arial", 12)
+        Dim A As New sAnnotations2D(0)
+        A.Add(New sSymbol2D(Symbol2DTypes.SectionLine, "A", New sLine2D(0, 0, 10, 0)) With {.DrawProps = Dp, .TextProps = Tp})
+        A.Add(New sSectionCut2D(SectionMarkTypes.Simple, SectionMarkTypes.Simple, "B", New sLine2D(0, 5, 10, 5)) With {.DrawProps = Dp, .TextProps = Tp})
+        Dim F As String = Path.Combine(Path.GetTempPath(), "sv_" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim X As New cXMLFile(F, OpenMode.Output)
+        A.WriteToXML(X, 0)
+        X.CloseFile()
+        X = New cXMLFile(F, OpenMode.Input)
+        X.ReadNextLine()
+        Dim R As New sAnnotations2D(0)
+        R.ReadFromXML(X, "/Annotations2D")
+        X.CloseFile()
+        File.Delete(F)
+        Assert.Equal(2, R.Count)
+        For Each E As iGraphicEntity2D In {R(1), R(2)}
+            Assert.True(E.DrawProperties.Visible)
+            Assert.Equal({Color.Red.ToArgb, Color.Blue.ToArgb}, {E.DrawProperties.LineColor.ToArgb, E.TextProperties.Color.ToArgb})
+            Assert.Equal({2.0, 12.0}, {E.DrawProperties.LineWidth, E.TextProperties.Size})
+        Next
+    End Sub
+
 End Class
