@@ -340,7 +340,7 @@ Public Structure sBounds2D
             F.ReadNextLine()
             S = F.TagText
             If S <> "Caption" Then
-                If S = "/TextBox" Then Exit While
+                If S = "/TextBox" OrElse S = inEndTag Then Exit While
             End If
         End While
     End Function

@@ -241,6 +241,22 @@ Public Class GeometryTests
         Assert.Equal({-1.0, -0.4, 11.0, 4.4}, {b.MinX, b.MinY, b.MaxX, b.MaxY}.Select(Function(v) Math.Round(v, 9)))
     End Sub
 
+    ' Bounds read from their own section stop at the end tag given, not past what follows it.
+    <Fact>
+    Public Sub BoundsReadTheirSectionToTheEndTagGiven()
+        Dim f As String = Path.Combine(Path.GetTempPath(), "sv_geo_" & Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllLines(f, {"<Extent>", "</Extent>", "<Caption>Next</Caption>", "</TextBox>"})
+        Dim x As New cXMLFile(f, OpenMode.Input)
+        x.ReadNextLine()
+        Dim b As New sBounds2D(0.0)
+        b.ReadFromXML(x, "/Extent")
+        x.ReadNextLine()
+        Dim after As String = x.TagText
+        x.CloseFile()
+        File.Delete(f)
+        Assert.Equal("Caption", after)
+    End Sub
+
     '------------------------------------------------------------------ 3D
     ' A wall face standing on its plan line, from the panel bottom Z 1 to Z 4, is moved to the line's
     ' start and turned by its mid-plane normal onto Z, as sEDWallPanel does for its elevation: the
