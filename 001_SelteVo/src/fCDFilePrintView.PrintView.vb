@@ -10,9 +10,9 @@ Partial Class fCDFilePrintView
         If myView Is Nothing OrElse myPs Is Nothing OrElse myViewer Is Nothing Then Return FunctionResponse.NotOK
         Dim M As New sMargins2D(CDbl(txtTop.Text) * myUnitFactor, CDbl(txtLeft.Text) * myUnitFactor,
                                 CDbl(txtBot.Text) * myUnitFactor, CDbl(txtRight.Text) * myUnitFactor, True)
-        Dim W As Double = myPs.DefaultPageSettings.PaperSize.Width / 100
-        Dim H As Double = myPs.DefaultPageSettings.PaperSize.Height / 100
-        If myPs.DefaultPageSettings.Landscape Then
+        Dim W As Double = PrintDocView.DefaultPageSettings.PaperSize.Width / 100
+        Dim H As Double = PrintDocView.DefaultPageSettings.PaperSize.Height / 100
+        If PrintDocView.DefaultPageSettings.Landscape Then
             Dim T As Double = W : W = H : H = T
         End If
         myPage = New cReportPage(W, H, M, StdReportPageStyles.SingleView)

@@ -40,6 +40,10 @@ Public Class fCDFilePrintView
         myViewPrinter = New cGrPrinterDrawing(PrintDocView)
 
         myPs = PrintDocView.PrinterSettings
+        ' The document's own page settings carry the choices below to the preview and the print
+        ' (the printer's DefaultPageSettings is a new copy on each read); each dialog starts from
+        ' the printer's defaults, as its controls do.
+        PrintDocView.DefaultPageSettings = New Printing.PageSettings(myPs)
         Me.Refresh()
         '
         Me.Cursor = Cursors.WaitCursor
@@ -220,7 +224,7 @@ Public Class fCDFilePrintView
     Private Sub optPortrait_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optPortrait.CheckedChanged
         If myInternal = True Then Exit Sub
         Try
-            myPs.DefaultPageSettings.Landscape = False
+            PrintDocView.DefaultPageSettings.Landscape = False
             ' Both pictures sit at the same location, and only one is visible at a time.
             picLandscape.Visible = False
             picPortrait.Visible = True
@@ -236,7 +240,7 @@ Public Class fCDFilePrintView
         If myInternal = True Then Exit Sub
         '
         Try
-            myPs.DefaultPageSettings.Landscape = True
+            PrintDocView.DefaultPageSettings.Landscape = True
             picLandscape.Visible = True
             picPortrait.Visible = False
             Me.Refresh()
@@ -251,7 +255,7 @@ Public Class fCDFilePrintView
         If myInternal = True Then Exit Sub
         Try
             Dim xCntr As Integer = cboPaperSize.SelectedIndex
-            myPs.DefaultPageSettings.PaperSize = myPapSizes(xCntr)
+            PrintDocView.DefaultPageSettings.PaperSize = myPapSizes(xCntr)
             PrintView(True)
         Catch ex As Exception
 
@@ -264,7 +268,7 @@ Public Class fCDFilePrintView
         Try
             Dim xCntr As Integer = cboPaperSource.SelectedIndex
             ' Only the tray changes, so the preview is not redrawn.
-            myPs.DefaultPageSettings.PaperSource = myPapSources(xCntr)
+            PrintDocView.DefaultPageSettings.PaperSource = myPapSources(xCntr)
         Catch ex As Exception
 
         End Try
@@ -329,10 +333,10 @@ Public Class fCDFilePrintView
         Dim viewPaperWidth As Double
         ' PaperSize width and height are in hundredths of an inch, so dividing by 100 gives
         ' inches; for example 850 becomes 8.5.
-        viewPaperWidth = myPs.DefaultPageSettings.PaperSize.Width / 100
+        viewPaperWidth = PrintDocView.DefaultPageSettings.PaperSize.Width / 100
 
         Dim viewPaperHeight As Double
-        viewPaperHeight = myPs.DefaultPageSettings.PaperSize.Height / 100
+        viewPaperHeight = PrintDocView.DefaultPageSettings.PaperSize.Height / 100
 
         Dim view2D As sView2D = myView.View2D.Duplicate
 
@@ -407,7 +411,7 @@ Public Class fCDFilePrintView
             getView.ComputeBounds()
 
             ' In landscape, width and height are swapped when the page is built.
-            If myPs.DefaultPageSettings.Landscape Then
+            If PrintDocView.DefaultPageSettings.Landscape Then
                 viewModel = New cReportPage(viewPaperHeight, viewPaperWidth, localMargins, StdReportPageStyles.SingleView)
             Else
                 viewModel = New cReportPage(viewPaperWidth, viewPaperHeight, localMargins, StdReportPageStyles.SingleView)
@@ -459,10 +463,10 @@ Public Class fCDFilePrintView
 
 
         Dim viewPaperWidth As Double
-        viewPaperWidth = myPs.DefaultPageSettings.PaperSize.Width / 100
+        viewPaperWidth = PrintDocView.DefaultPageSettings.PaperSize.Width / 100
 
         Dim viewPaperHeight As Double
-        viewPaperHeight = myPs.DefaultPageSettings.PaperSize.Height / 100
+        viewPaperHeight = PrintDocView.DefaultPageSettings.PaperSize.Height / 100
 
         Dim view2D As sView2D = myView.View2D.Duplicate
         ' The outline of the whole view is fitted here, not a single table border.
@@ -501,7 +505,7 @@ Public Class fCDFilePrintView
         getView.View2D = view2D
         getView.ComputeBounds()
 
-        If myPs.DefaultPageSettings.Landscape Then
+        If PrintDocView.DefaultPageSettings.Landscape Then
             viewModel = New cReportPage(viewPaperHeight, viewPaperWidth, localMargins, StdReportPageStyles.SingleView)
         Else
             viewModel = New cReportPage(viewPaperWidth, viewPaperHeight, localMargins, StdReportPageStyles.SingleView)

@@ -109,4 +109,33 @@ Public Class PrefsPrintTests
         Assert.False(Double.IsNaN(plan.GetBounds.MinX))
         Assert.Contains("Slab Sections (4 of 4)", Captions())
     End Sub
+
+    ' Landscape and a paper size picked in the dialog reach the printer: the print document is set
+    ' to landscape, the page is of the chosen paper (Mono's preview keeps it upright) and what is
+    ' printed on it is laid out wider than tall.
+    <Fact>
+    Public Sub PrintViewPrintsOnTheChosenPaperAndOrientation()
+        SafeSession()
+        Dim chosen As Printing.PaperSize = Nothing, page As Bitmap = Nothing
+        Previewing(Sub(pc)
+            Using w As New fDetMain
+                GetControls(w).OfType(Of ListBox)().First().SelectedIndex = Captions().IndexOf("Beam Rebar")
+                WhenOpen(Of fCDFilePrintView)(Sub(d)
+                                                  Dim sizes = cApp.PrintDocView.PrinterSettings.PaperSizes.Cast(Of Printing.PaperSize).ToList()
+                                                  Dim i As Integer = sizes.FindIndex(Function(z) z.Width <> sizes(0).Width AndAlso z.Height > z.Width)
+                                                  chosen = sizes(i)
+                                                  d.cboPaperSize.SelectedIndex = i
+                                                  d.optLandscape.Checked = True
+                                                  d.btnStartPrinting.PerformClick()
+                                                  page = New Bitmap(pc.GetPreviewPageInfo()(0).Image)
+                                                  Assert.True(cApp.PrintDocView.DefaultPageSettings.Landscape)
+                                              End Sub, Sub() w.PrintView())
+            End Using
+        End Sub)
+        Assert.Equal({chosen.Width, chosen.Height}.OrderBy(Function(v) v), {page.Width, page.Height}.OrderBy(Function(v) v))
+        Dim ink As Func(Of Integer, Integer, Boolean) = Function(x, y) page.GetPixel(x, y).GetBrightness < 0.9
+        Dim xs = Enumerable.Range(0, page.Width).Where(Function(x) Enumerable.Range(0, page.Height).Any(Function(y) ink(x, y))).ToList()
+        Dim ys = Enumerable.Range(0, page.Height).Where(Function(y) Enumerable.Range(0, page.Width).Any(Function(x) ink(x, y))).ToList()
+        Assert.True(xs.Last() - xs.First() > ys.Last() - ys.First())
+    End Sub
 End Class
