@@ -222,8 +222,8 @@ Public Class cDetObjTendon
     End Function
 
     ''' <summary>
-    ''' mySlab must be a cDetObjSlabRC or a cDetObjMatRC; for any other type the cast below gives
-    ''' Nothing and reading SDSlabObject fails.
+    ''' mySlab is a cDetObjSlabRC or a cDetObjMatRC; without either the profile is empty, and the
+    ''' elevation shows the tendon alone.
     ''' </summary>
     Private Function GetXSProfile(inPL As sPolyLine2D) As sSDSlabThicknessProfile
         Dim slabRC As cDetObjSlabRC = TryCast(mySlab, cDetObjSlabRC)
@@ -249,6 +249,7 @@ Public Class cDetObjTendon
         Else
 
             Dim matRC As cDetObjMatRC = TryCast(mySlab, cDetObjMatRC)
+            If matRC Is Nothing Then Return New sSDSlabThicknessProfile
             Dim sdo As sSDSlabObject = matRC.SDSlabObject
             inPL.RemoveIntermediatePoints()
             Dim tExt As Integer = inPL.Points.Count
@@ -360,9 +361,10 @@ Public Class cDetObjTendon
                 Case "SlabID"
                     Try
                         Dim strID As String = inFile.ValString
-                        ' Only the slab submodel is searched, as cDetObjSlabRC; a failed lookup or
-                        ' cast is swallowed and mySlab keeps its previous value.
-                        Dim xSC As cDetObjSlabRC = CType(CType(cAppDet.DetModel(DetModelTypes.Slabs), cDetSubModelSlabs).DetObjects.FindByIDName(strID), cDetObjSlabRC)
+                        ' The slab submodel is searched, then the mats; when neither holds the ID,
+                        ' mySlab keeps its previous value.
+                        Dim xSC As cDetailedObject = cAppDet.DetModel(DetModelTypes.Slabs).DetObjects.FindByIDName(strID)
+                        If xSC Is Nothing Then xSC = cAppDet.DetModel(DetModelTypes.Mats).DetObjects.FindByIDName(strID)
                         If xSC Is Nothing = False Then
                             mySlab = xSC
                         End If

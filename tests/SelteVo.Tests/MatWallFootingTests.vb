@@ -3,7 +3,8 @@ Imports SelteVo
 Imports SelteVo.Globals
 
 ' The wall group layout plans of the ETABS sample, and a SAFE model with a mat (holding an opening
-' of its own) beside the slab and footings: the views and tables of their drawings.
+' of its own) beside the slab and footings: the views and tables of their drawings; tendons in a
+' mat.
 Public Class MatWallFootingTests
 
     ' The SAFE sample with a mat beside the slab holding an opening, two footings of one size and
@@ -58,6 +59,40 @@ Public Class MatWallFootingTests
             Assert.Equal({"Slab1", "Mat1"}, Members("Slabs Views").Concat(Members("Mats Views")))
         End Using
         Assert.Equal({"Slab", "Mat"}, {DetModelTypes.Slabs, DetModelTypes.Mats}.Select(Function(m) cAppDet.DetModel(m).DetObjects.Item(0).MemberType.ToString))
+    End Sub
+
+    ' With the sample's slab made a mat, the tendons in it have no slab: the developed elevation
+    ' draws a tendon alone. A tendon laid in the mat, written and read back, is drawn in the mat's
+    ' section.
+    <Fact>
+    Public Sub TendonElevationDrawsTheMatItLiesInOrTheTendonAlone()
+        StartOn(SampleCopy("SAFE.csx", Function(x) x.Replace("<SectionType>Suspended<", "<SectionType>Mat<")))
+        Dim Elevation = Function(inT As cDetailedObject)
+                            Dim V As cDetBaseView = inT.BaseViews.Item(0)
+                            Assert.Equal(MemberDetViewTypes.ElvationTendonCurve, V.ViewType)
+                            inT.GenerateNewView(V)
+                            Return V.View2D
+                        End Function
+        Dim T1 As cDetObjTendon = cAppDet.DetModel(DetModelTypes.Tendons).DetObjects.Item(0)
+        Dim Alone As sView2D = Elevation(T1)
+        Assert.Equal(0, Alone.Areas.Count)
+        Assert.True(Alone.Lines.Count > 0)
+
+        Dim T As New cDetObjTendon("T", MemberTypes.Tendon, cAppDet.DetModel(DetModelTypes.Mats).DetObjects.Item(0))
+        T.ToBeDetailed = True
+        T.SDTendonObject = T1.SDTendonObject
+        Dim F As String = Path.GetTempFileName()
+        Dim W As New cXMLFile(F, OpenMode.Output)
+        T.WriteToXML(W, 0)
+        W.CloseFile()
+        Dim T2 As New cDetObjTendon
+        Dim R As New cXMLFile(F, OpenMode.Input)
+        R.ReadNextLine()
+        T2.ReadFromXML(R, "/" & T2.XMLTag)
+        R.CloseFile()
+        File.Delete(F)
+        Assert.True(Elevation(T).Areas.Count > 0)
+        Assert.Equal(Elevation(T).Areas.Count, Elevation(T2).Areas.Count)
     End Sub
 
     ' The footings table counts each type's footings: two of the first type, one of the second.
