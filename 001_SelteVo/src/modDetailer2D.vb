@@ -41,7 +41,7 @@ Public Class cDetObjBeamHRS
         Set(value As sEDBeamHRS)
             mySDObj = value
             ' This reads mySDObj.CLine, so the field must be assigned on the line above first.
-            ' Each assignment adds another elevation and section view to the existing base views.
+            ' Each assignment replaces the base views with a new elevation and section view.
             DefineDefaultViews()
             IsDetailed = ToBeDetailed
         End Set
@@ -58,7 +58,7 @@ Public Class cDetObjBeamHRS
         Dim S2D As String
         Dim ID As String
 
-
+        myBaseViews.Clear()
         AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), Caption & ":Elevation", MemberDetViewTypes.Elevation,
                                         s, ss, b, L, pt, "")
 

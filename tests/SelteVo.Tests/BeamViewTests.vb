@@ -2,7 +2,7 @@ Imports SelteVo
 Imports SelteVo.Globals
 
 ' The elevation and section of an RC beam (cDetObjBeamRC) after a new detailing run: they draw what
-' its GenerateRebars put in the schedule.
+' its GenerateRebars put in the schedule. The views of grouped steel beams.
 Public Class BeamViewTests
 
     ' A new detailing run on a model file, as Main starts it; the first RC beam.
@@ -81,6 +81,21 @@ Public Class BeamViewTests
     Public Sub BeamWithLittleDesignSteelTakesTheMinimumPercentOfItsWeb()
         Dim B As cDetailedObject = DetailFirstBeam(SampleCopy("SAFE.csx", Function(t) Text.RegularExpressions.Regex.Replace(t, "<AstBot>[0-9.]*</AstBot>", "<AstBot>0.1</AstBot>")))
         Assert.Equal(3, Ents(ViewOf(B, MemberDetViewTypes.Section).Points, RCDetViewItems.RebarBeamBot).Count)
+    End Sub
+
+    ' Two steel beams (cDetObjBeamHRS) on line 1 of the ETABS sample, grouped: each is set its beam
+    ' anew and keeps one elevation and one section.
+    <Fact>
+    Public Sub GroupedSteelBeamsKeepOneElevationAndOneSection()
+        Dim Beam = Function(inID As String, inX As Integer) String.Join(vbLf, "<EDBeamHRS>", "<IDName>" & inID & "</IDName>", "<StoryID>1</StoryID>", $"<Pt1>{inX},0,144</Pt1>",
+                                                                        $"<Pt2>{inX + 240},0,144</Pt2>", "<EDFrameXS>", "<IDName>W12</IDName>", "<ShapeID>Isection</ShapeID>", "<Depth>12</Depth>", "<TopB>8</TopB>", "</EDFrameXS>", "</EDBeamHRS>", "")
+        StartOn(SampleCopy("ETABS.csx", Function(t) t.Replace("</ETABSDetailingModel>", "<EDBeamsHRS>" & vbLf & Beam("1", 0) & Beam("2", 240) & "</EDBeamsHRS>" & vbLf & "</ETABSDetailingModel>")))
+        Dim O As cDetailedObjects = cAppDet.DetModel(DetModelTypes.BeamsHRS).DetObjects
+        cAppDet.DetModel.GenerateNewGroup(DetModelTypes.BeamsHRS, "SG", {"", "1", "2"})
+        For I As Integer = 0 To 1
+            Dim V As cDetBaseViews = O.Item(I).BaseViews
+            Assert.Equal({"Elevation", "Section"}, Enumerable.Range(0, V.Count).Select(Function(k) V.Item(k).ViewType.ToString))
+        Next
     End Sub
 
 End Class
