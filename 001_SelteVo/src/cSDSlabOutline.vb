@@ -847,6 +847,7 @@ Public Structure sSDSlabOutline
 
         inFile.WriteValueLine("Thickness", DblToStr(Thickness), inTabs + 1)
         inFile.WriteValueLine("OffsetZ", DblToStr(OffsetZ), inTabs + 1)
+        MatProps.WriteToXML(inFile, inTabs + 1, "RCMaterialProps")
 
         ' Forced to "MidPlane" because that is the tag ReadFromXML looks for.
         MidPlane.XMLTag = "MidPlane"

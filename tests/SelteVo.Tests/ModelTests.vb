@@ -197,6 +197,9 @@ Public Class ModelTests
         ' The names of the beams a continuous beam is made of.
         Dim BeamIDs = Function(X As cDetailedModel) CType(X(DetModelTypes.BeamsRC).DetObjects.Item(0), cDetObjBeamRC).SDBeamObject.Beams.Items.Skip(1).Select(Function(b) b.IDName & "")
         If inSameText Then Assert.Equal({"B1", "B2"}, BeamIDs(M2))
+        ' The slab outline's strengths and covers (4 ksi and 1 in in the sample).
+        Dim Mat = Function(X As cDetailedModel) CType(X(DetModelTypes.Slabs).DetObjects.Item(0), cDetObjSlabRC).SDSlabObject.Slabs(1).MatProps
+        If inSameText Then Assert.Equal({4.0, 1.0}, {Mat(M2).ConcFc, Mat(M2).CoverT})
         W = New cXMLFile(F2, OpenMode.Output)
         M2.WriteToXML(W, 0)
         W.CloseFile()
