@@ -213,8 +213,8 @@ Public Structure sDOBarSelectRuleSlab
     End Function
 
     ''' <summary>
-    ''' Converts the limit lengths, the opening extension and the four typical X/Y spacings. Every
-    ''' other field keeps the value read from preferences.
+    ''' Converts the limit lengths, the opening extension, the four typical X/Y spacings and the
+    ''' waffle top slab spacing. Every other field keeps the value read from preferences.
     ''' </summary>
     Public Sub ConvertToModelUnits()
         MinSpacing = cApp.WorkUnits.ConvertToModelUnits(MinSpacing, DataTypes.Length)
@@ -227,6 +227,7 @@ Public Structure sDOBarSelectRuleSlab
 
         TopBarYDirSp = cApp.WorkUnits.ConvertToModelUnits(TopBarYDirSp, DataTypes.Length)
         BotBarYDirSp = cApp.WorkUnits.ConvertToModelUnits(BotBarYDirSp, DataTypes.Length)
+        WaffleTopSlabBarSp = cApp.WorkUnits.ConvertToModelUnits(WaffleTopSlabBarSp, DataTypes.Length)
     End Sub
 
     ''' <summary>

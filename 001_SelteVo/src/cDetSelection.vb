@@ -408,7 +408,7 @@ Public Structure sDOPrefColumn
     End Sub
     ''' <summary>
     ''' The hoop and tie values are read in preference units. ConvertToModelUnits changes the hoop
-    ''' values afterwards.
+    ''' and tie values afterwards.
     ''' </summary>
     Public Function UpdateFromPrefs() As FunctionResponse
         Dim mainPref As cDetPreferance = PrefSets.Memb.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainColumn)
@@ -439,6 +439,7 @@ Public Structure sDOPrefColumn
         MinSpliceL = cApp.WorkUnits.ConvertToModelUnits(MinSpliceL, DataTypes.Length)
         HoopLength = cApp.WorkUnits.ConvertToModelUnits(HoopLength, DataTypes.Length)
         HoopSp = cApp.WorkUnits.ConvertToModelUnits(HoopSp, DataTypes.Length)
+        TieSP = cApp.WorkUnits.ConvertToModelUnits(TieSP, DataTypes.Length)
 
     End Sub
 

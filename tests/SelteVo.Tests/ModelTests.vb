@@ -207,6 +207,23 @@ Public Class ModelTests
         File.Delete(F1) : File.Delete(F2)
     End Sub
 
+    ' With lengths set to be worked in feet, a detailing run's start takes the preferences'
+    ' lengths into model units (inches): the column tie spacing and the waffle slab's top bar
+    ' spacing as the others.
+    <Fact>
+    Public Sub PreferenceSpacingsAreTakenIntoModelUnits()
+        StartOn(Sample("SAFE.csx"))
+        cAppDet.PrefSets.SetPrefValUnitMain(DetDimensionUnitMain.Length, "Foot")
+        cAppDet.PrefMain.UpdateFromDetPrefSets()
+        cAppDet.PrefMain.ConvertToModelUnits()
+        Dim InInches = Function(inPref As DetPrefOptsMain, inName As String) 12 * CDbl(cAppDet.PrefSets.Memb.GetMainPreference(inPref)(inName))
+        With cAppDet.PrefMain.Memb
+            Assert.Equal(InInches(DetPrefOptsMain.DetPrefOptsMainColumn, "HoopSp"), .ColumnRC.HoopSp)
+            Assert.Equal(InInches(DetPrefOptsMain.DetPrefOptsMainColumn, "TieSP"), .ColumnRC.TieSP)
+            Assert.Equal(InInches(DetPrefOptsMain.DetPrefOptsMainSlab, "WaffleTopSlabBarSp"), .Slab.BarSelect.WaffleTopSlabBarSp)
+        End With
+    End Sub
+
     ' A sub model's base view by caption, generated anew.
     Private Shared Function SubModelView(ByVal inType As DetModelTypes, ByVal inCap As String) As sView2D
         Dim S As cDetailedSubModel = cAppDet.DetModel(inType)
