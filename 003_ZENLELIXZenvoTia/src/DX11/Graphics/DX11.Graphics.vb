@@ -398,6 +398,7 @@ Namespace DX11.Graphics
                 exportClr = TempColor.ToArgb
             ElseIf clr < 0 Then
                 exportClr = clr
+                TempColor = Global.System.Drawing.Color.FromArgb(clr)
             Else
                 TempColor = ConvertIntegerToColorXOR(clr, Tfactor)
                 exportClr = TempColor.ToArgb
