@@ -293,11 +293,11 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
 
       Dim oldName As String = item.Name
       ' The index is re-keyed only when the names differ ignoring case. Dictionary.Add throws
-      ' if another item already holds the new name, so the caller must check for duplicates
-      ' first.
+      ' if another item already holds the new name, before the old key is removed, so the
+      ' caller must check for duplicates first.
       If Not String.Compare(oldName, name, True) = 0 Then
-         Me.m_SortedData.Remove(oldName)
          Me.m_SortedData.Add(name, n)
+         Me.m_SortedData.Remove(oldName)
       End If
    End Sub
 
@@ -491,7 +491,7 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
       If oKToDeleteWithCommonTos AndAlso Not m_OKToDeleteLastItem Then
          ' Live items minus protected positions must stay at least 1. With 3 live items and 2
          ' immutable the difference is 1 and deletion may go ahead. With 2 and 2 it is 0 and
-         ' deletion is refused.
+         ' deletion is refused. The last live item is never deleted either.
          If (Me.CountAlive - Me.ImmutableItems.Count) < 1 OrElse Me.CountAlive <= 1 Then
             oKToDeleteWithCommonTos = False
          End If

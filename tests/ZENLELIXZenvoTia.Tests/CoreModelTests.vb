@@ -105,6 +105,11 @@ Public Class CoreModelTests
         Dim redoName As String = ""
         Assert.True(model.CanRedo(redoName))
         Assert.Equal("&Redo Rename", redoName)
+        ' A second set renamed to a name in use is refused and keeps its own name in the index.
+        Dim j = CoreFixture.AddSet(model, "second")
+        Dim secondName = sets(j).Name
+        Assert.ThrowsAny(Of ArgumentException)(Sub() sets(j).Name = firstName)
+        Assert.Equal(j, sets.GetIndex(secondName))
     End Sub
 
     <Fact>
