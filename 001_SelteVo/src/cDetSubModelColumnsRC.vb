@@ -71,8 +71,8 @@ Public Class cDetSubModelColumnsRC
 #End Region
 
     ''' <summary>
-    ''' For BOQ, the view is filled, but control still reaches the NotOK return. Framing, the
-    ''' section table, rebar table and rebar schedule return their own result.
+    ''' Framing, the section table, rebar table and rebar schedule return their own result. BOQ
+    ''' builds no view and returns NotOK.
     ''' </summary>
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
 

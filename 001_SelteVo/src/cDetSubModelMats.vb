@@ -75,11 +75,11 @@ Public Class cDetSubModelMats
 
         ' Temporary view of type PlanNoBars. Only the first mat object draws the plan, so Item(0)
         ' requires at least one mat object.
-        Dim BV As New cDetBaseView("ID", "Layout Plan", MemberDetViewTypes.PlanNoBars, inView.ScaleX, inView.ScaleY, Bounds, Me, TL, PLoc, "")
-
         If Me.DetObjects.Count = 0 Then
             Return FunctionResponse.NotOK
         End If
+        Dim BV As New cDetBaseView("ID", "Layout Plan", MemberDetViewTypes.PlanNoBars, inView.ScaleX, inView.ScaleY, Bounds, Me, TL, PLoc, "")
+
         CType(Me.DetObjects.Item(0), cDetObjMatRC).GenerateNewView(BV)
         Dim PV As sView2D = BV.View2D
 

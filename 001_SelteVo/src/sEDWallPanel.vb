@@ -358,8 +358,6 @@ Public Structure sEDWallPanel
                 ' the edge tests fail.
                 Me.FindEdgeConditionsForDetQuad(dQd, localBnds)
                 dQd.Quad.Move(-startPt.X, -startPt.Y)
-                Dim nbnds As New sBounds2D(0.0)
-                dQd.Quad.UpdateBounds(nbnds)
                 dQd.Thickness = Me.FindThicknessAtPoint(dQd.Bounds.GetMidPoint())
                 dQd.DetType = inDetType
                 dQd.PanelCL = CLine
@@ -382,8 +380,6 @@ Public Structure sEDWallPanel
                 dQd.Quad.Rotate(90)
                 Me.FindEdgeConditionsForDetQuad(dQd, localBnds)
                 dQd.Quad.Move(-startPt.X, -startPt.Y)
-                Dim nbnds As New sBounds2D(0.0)
-                dQd.Quad.UpdateBounds(nbnds)
                 dQd.Thickness = Me.FindThicknessAtPoint(dQd.Bounds.GetMidPoint())
                 dQd.DetType = inDetType
                 dQd.PanelCL = CLine
@@ -453,8 +449,6 @@ Public Structure sEDWallPanel
                 dQd.Quad = meshed(i)
                 Me.FindEdgeConditionsForDetQuad(dQd, localBnds)
                 dQd.Quad.Move(-startPt.X, -startPt.Y)
-                Dim nbnds As New sBounds2D(0.0)
-                dQd.Quad.UpdateBounds(nbnds)
                 dQd.Thickness = Me.FindThicknessAtPoint(dQd.Bounds.GetMidPoint())
                 dQd.DetType = inDetType
                 dQd.PanelCL = CLine
@@ -471,8 +465,6 @@ Public Structure sEDWallPanel
                 dQd.Quad.Rotate(90)
                 Me.FindEdgeConditionsForDetQuad(dQd, localBnds)
                 dQd.Quad.Move(-startPt.X, -startPt.Y)
-                Dim nbnds As New sBounds2D(0.0)
-                dQd.Quad.UpdateBounds(nbnds)
                 dQd.Thickness = Me.FindThicknessAtPoint(dQd.Bounds.GetMidPoint())
                 dQd.DetType = inDetType
                 dQd.PanelCL = CLine

@@ -270,7 +270,6 @@ Public Structure sSDRCBeams
           If Cnt > Items.GetUpperBound(0) Then ReDim Preserve Items(Cnt + 10)
           Items(Cnt).ReadFromXML(inFile, inFile.TagTextEnd())
         Case inEndTag
-          ReDim Preserve Items(Cnt)
           result = True
           Exit While
       End Select

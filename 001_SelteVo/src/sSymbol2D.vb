@@ -929,12 +929,8 @@ Public Structure sSymbol2D
         tLines(6) = New sLine2D(-tWidth, -(tLength + TextProps.GetTextHeight()), _
            0, 0)
         tAngleDeg = inLine.AngleDeg
-        For I = 1 To tNumLines
-            Dim tRotLine As sLine2D = tLines(I)
-            tRotLine.Rotate(-Int(CLine.AngleDeg()))
-            tRotLine.Move(inLine.Pt1.X, inLine.Pt1.Y)
-            tLines(I) = tRotLine
-        Next
+        tLines.Rotate(-Int(CLine.AngleDeg()))
+        tLines.Move(inLine.Pt1.X, inLine.Pt1.Y)
         For I = 1 To tNumLines - 2
             inGRF.WriteLine2D(tLines(I))
         Next
