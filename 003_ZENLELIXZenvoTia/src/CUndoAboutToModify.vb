@@ -140,8 +140,6 @@ Public Class cUndoAboutToModify : Inherits cUndo
   Public Overrides Function GetHashCode() As Integer
     If m_AboutToModifyType = eAboutToModifyType.ObjectInACollection Then
       Return MyBase.GetHashCode()
-    ElseIf m_AboutToModifyType = eAboutToModifyType.ObjectFromProperty Then
-      Return System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(m_Original)
     Else
       Return System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(m_Original)
     End If

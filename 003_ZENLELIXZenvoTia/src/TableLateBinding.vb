@@ -611,10 +611,10 @@ Public Module TableLateBinding
             '
         Catch ex As Exception
             cPgmMsgBox.Display(ex.Message.ToString, MsgBoxStyle.Exclamation)
-            DbCon.Close()
             Return False
+        Finally
+            DbCon.Close()
         End Try
-        DbCon.Close()
         '
         ' IF WE GOT HERE, SUCCESS
         '

@@ -33,19 +33,10 @@ Public Class cCalculatorEditor
         ' the ZenleLixTextSpecified_NoTranslation suffix. For example, "Length" plus the suffix
         ' reads "Length". Nothing becomes 0.
         If value Is Nothing Then
-            If TypeOf CurrentObject Is ZenvoTia.cDesignDouble Then
-                If Not context Is Nothing And Not context.Instance Is Nothing Then
-                    If context.PropertyDescriptor.Name.EndsWith(ZenvoTia.xApplication.ZenleLixTextSpecified_NoTranslation) Then
-                        'Then we have to manufacture the current value of the number, but only if the property is not a bool or text.
-                        CheckProp = context.PropertyDescriptor.Name.Substring(0, (context.PropertyDescriptor.Name.Length - ZenvoTia.xApplication.ZenleLixTextSpecified_NoTranslation.Length))
-                        value = context.Instance.GetType().GetProperty(CheckProp).GetValue(context.Instance, Nothing)
-                        If value Is Nothing Then value = 0
-                    End If
-                End If
-            ElseIf TypeOf CurrentObject Is ZenvoTia.cDesignInteger Then
-                'we have to manufacture the current value of the number, but only if the property is not a text. This could theoretically happen, but none are defined.
+            If TypeOf CurrentObject Is ZenvoTia.cDesignDouble OrElse TypeOf CurrentObject Is ZenvoTia.cDesignInteger Then
                 If Not context Is Nothing AndAlso Not context.Instance Is Nothing Then
                     If context.PropertyDescriptor.Name.EndsWith(ZenvoTia.xApplication.ZenleLixTextSpecified_NoTranslation) Then
+                        'Then we have to manufacture the current value of the number, but only if the property is not a bool or text.
                         CheckProp = context.PropertyDescriptor.Name.Substring(0, (context.PropertyDescriptor.Name.Length - ZenvoTia.xApplication.ZenleLixTextSpecified_NoTranslation.Length))
                         value = context.Instance.GetType().GetProperty(CheckProp).GetValue(context.Instance, Nothing)
                         If value Is Nothing Then value = 0

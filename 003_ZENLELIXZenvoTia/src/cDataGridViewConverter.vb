@@ -196,8 +196,8 @@ Public Class cDataGridViewConverter
             End If
         Next
 
-        ' Unit types numbered 140 to 145 return the value unchanged, before any formatting.
-        If CInt(unitsType) >= cDisplayUnit.eType.Text And CInt(unitsType) <= cDisplayUnit.eType.TextYesNo Then
+        ' Text unit types return the value unchanged, before any formatting.
+        If cDisplayUnit.UnitsTypeIsText(unitsType) Then
             Return value
         End If
 

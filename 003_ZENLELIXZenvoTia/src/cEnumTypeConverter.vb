@@ -67,9 +67,7 @@ Public Class cEnumTypeConverter
             Dim ItemName As String = MyEnumItem.ToString()
             Dim ItemInfo As Reflection.FieldInfo = myType.GetField([Enum].GetName(myType, MyEnumItem))
             ' A member without any DescriptionAttribute is returned by its name.
-            Dim descAttributes() As Object = ItemInfo.GetCustomAttributes(GetType(DescriptionAttribute), False)
-            Dim MyDescriptionAttribute As DescriptionAttribute = Nothing
-            If descAttributes.Length > 0 Then MyDescriptionAttribute = CType(descAttributes(0), DescriptionAttribute)    'the description custom attribute is expected to be first
+            Dim MyDescriptionAttribute As DescriptionAttribute = TryCast(ItemInfo.GetCustomAttributes(GetType(DescriptionAttribute), False).FirstOrDefault(), DescriptionAttribute)    'the description custom attribute is expected to be first
 
             If MyDescriptionAttribute IsNot Nothing Then
                 ' Untranslated text is returned only for cDescriptionAttributeBase. A plain
@@ -143,9 +141,7 @@ Public Class cEnumTypeConverter
 						currentElement = currentElement + 1
 
 						' A member without any DescriptionAttribute is listed by its name.
-						Dim descAttributes() As Object = info.GetCustomAttributes(GetType(System.ComponentModel.DescriptionAttribute), False)
-						Dim Description As DescriptionAttribute = Nothing
-						If descAttributes.Length > 0 Then Description = TryCast(descAttributes(0), DescriptionAttribute)
+						Dim Description As DescriptionAttribute = TryCast(info.GetCustomAttributes(GetType(System.ComponentModel.DescriptionAttribute), False).FirstOrDefault(), DescriptionAttribute)
 						If Description IsNot Nothing Then
 							returnStringArray(currentElement) = Description.Description
 						Else
@@ -182,9 +178,7 @@ Public Class cEnumTypeConverter
 		For Each s In enumNames
 			Dim ItemInfo As Reflection.FieldInfo = MyEnumType.GetField(s)
 			' A member without any DescriptionAttribute is skipped.
-			Dim descAttributes() As Object = ItemInfo.GetCustomAttributes(GetType(DescriptionAttribute), False)
-			Dim MyDescriptionAttribute As DescriptionAttribute = Nothing
-			If descAttributes.Length > 0 Then MyDescriptionAttribute = CType(descAttributes(0), DescriptionAttribute)    'the description custom attribute is expected to be first
+			Dim MyDescriptionAttribute As DescriptionAttribute = TryCast(ItemInfo.GetCustomAttributes(GetType(DescriptionAttribute), False).FirstOrDefault(), DescriptionAttribute)    'the description custom attribute is expected to be first
 			If MyDescriptionAttribute IsNot Nothing Then
 				Dim sDescription As String = MyDescriptionAttribute.Description
 				If DoNotTranslate Then

@@ -589,12 +589,10 @@ Public MustInherit Class cModelBase
     <cOutsideReference()>
     Public ReadOnly Property ModelCollection() As INamedCollection
         Get
-            Dim current As cModelBase = Me
             Dim test As cModelBase = Me.Container
 
             If test IsNot Nothing Then
                 Do Until TypeOf test Is INamedCollection
-                    current = test
                     test = test.Container
                     If test Is Nothing Then
                         test = Nothing

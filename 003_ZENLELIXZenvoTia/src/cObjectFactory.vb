@@ -252,8 +252,8 @@ Public Class cObjectFactory
 	End Function
 	Public Shared Function Clone(ByVal obj As Type) As Type
 		If obj IsNot Nothing Then
-			' The type is resolved again by its assembly-qualified name.
-			Return Type.GetType(obj.AssemblyQualifiedName)
+			' A Type is shared, not copied.
+			Return obj
 		End If
 		Return Nothing
 	End Function

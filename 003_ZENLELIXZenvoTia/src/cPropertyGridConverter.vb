@@ -106,7 +106,7 @@ Public Class cPropertyGridConverter
         Next
 
         '** Just return text unedited for text properties
-        If unitType >= cDisplayUnit.eType.Text And unitType <= cDisplayUnit.eType.TextYesNo Then Return value
+        If cDisplayUnit.UnitsTypeIsText(unitType) Then Return value
 
         '** Add the units string for units types
         If destinationType Is GetType(System.String) AndAlso TypeOf value Is System.Double Then

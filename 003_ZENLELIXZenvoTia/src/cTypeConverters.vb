@@ -66,7 +66,7 @@ Public Class cGlobalConverter
     Next tAttr
 
     ' These unit types are returned as given, without display-unit formatting.
-    If CInt(tCurrentUnitsType) >= cDisplayUnit.eType.Text And CInt(tCurrentUnitsType) <= cDisplayUnit.eType.TextYesNo Then Return value
+    If cDisplayUnit.UnitsTypeIsText(tCurrentUnitsType) Then Return value
     ' This converts from 3.8 to a displayed value, say 3.2 Kip.  3.2 will come back in ConvertFrom
     If destinationType Is GetType(String) AndAlso TypeOf value Is Double Then
       Return cDisplayUnit.GetDisplayValue(CDbl(value), tCurrentUnitsType)

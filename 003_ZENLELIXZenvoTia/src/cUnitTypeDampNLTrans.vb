@@ -15,9 +15,8 @@ Friend Class cUnitTypeDampNLTrans
 
     '================================================
     Friend Overrides Function ConversionFactor(ByVal displayUnit As cDisplayUnit, ByVal units As cUnits, ByVal baseLengthUnits As cUnits.eLength, ByVal baseForceUnits As cUnits.eForce, ByVal baseTemperatureUnits As cUnits.eTemperature) As Double
-        'conversion factor from internal units to display units: force over length ^ Cexp, as ConvertDampNLTrans
-        ConversionFactor = cUnits.Factor.Force(units.Force) / cUnits.Factor.Force(baseForceUnits) _
-                           / (cUnits.Factor.Length(units.Length) / cUnits.Factor.Length(baseLengthUnits)) ^ xApplication.DisplayUnitSettings.NLDampCExp
+        'conversion factor from internal units to display units: force over length ^ Cexp
+        ConversionFactor = cDisplayUnit.ConvertDampNLTrans(1.0, baseLengthUnits, baseForceUnits, units.Length, units.Force)
     End Function
 
 

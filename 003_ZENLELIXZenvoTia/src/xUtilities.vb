@@ -61,9 +61,6 @@ Public Class xUtilities
         ' File open error handler
         On Error GoTo HandlerExit
 
-' Each read starts here. This resets the counters and combinedLine, and then the next line
-' is read.
-Begin:
         ReadTextInputLine = False
 
         ' Initialize

@@ -719,8 +719,6 @@ Public NotInheritable Class Utilities
         Catch ex As Exception
             ' The first failing row stops the loop; rows inserted before it stay in the table.
             MsgBox(String.Format("An error occurred while writing the table {0} to the Access database.", tableData.TableName))
-        Finally
-            conn.Close()
         End Try
         Finally
             conn.Close()

@@ -348,12 +348,7 @@ Public Class ColorShaderW
     Public Sub Dispose() Implements IDisposable.Dispose
         'dispose all objects in the class that are not direct copies
         'objects that are copies should be set to nothing
-        If Me.m_VertexShader IsNot Nothing Then Me.m_VertexShader.Dispose()
-        If Me.m_PixelShader IsNot Nothing Then Me.m_PixelShader.Dispose()
-        If Me.m_Layout IsNot Nothing Then Me.m_Layout.Dispose()
-        If Me.m_ConstantMatrixBuffer IsNot Nothing Then Me.m_ConstantMatrixBuffer.Dispose()
-        If Me.m_GeometryShaderWide IsNot Nothing Then Me.m_GeometryShaderWide.Dispose()
-        If Me.m_GeometryShaderDashed IsNot Nothing Then Me.m_GeometryShaderDashed.Dispose()
+        ShuddownShader()
     End Sub
 End Class
 End Namespace

@@ -214,11 +214,7 @@ Namespace DX11.Graphics
 		End Function
 
 		Public Sub Dispose() Implements IDisposable.Dispose
-			If m_VertexShader IsNot Nothing Then m_VertexShader.Dispose()
-			If m_PixelShader IsNot Nothing Then m_PixelShader.Dispose()
-			If m_Layout IsNot Nothing Then m_Layout.Dispose()
-			If m_ConstantMatrixBuffer IsNot Nothing Then m_ConstantMatrixBuffer.Dispose()
-
+			ShuddownShader()
 		End Sub
 
 	End Class

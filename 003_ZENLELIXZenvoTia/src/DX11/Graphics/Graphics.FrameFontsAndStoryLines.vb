@@ -407,14 +407,7 @@ Namespace DX11.Graphics
                     Else
                         outAngle = -Math.PI / 2
                     End If
-                ElseIf ScrX2 < ScrX1 AndAlso ScrY2 - ScrY1 > 0 Then
-                    outAngle = outAngle + Math.PI
-                    If InHAlign = 1 Then
-                        HShift = CSng(Factor * inAsize * TextSize.X)
-                    ElseIf InHAlign = -1 Then
-                        HShift = -CSng(Factor * inAsize * TextSize.X)
-                    End If
-                ElseIf ScrX2 < ScrX1 AndAlso ScrY2 - ScrY1 < 0 Then
+                ElseIf ScrX2 < ScrX1 Then
                     outAngle = outAngle + Math.PI
                     If InHAlign = 1 Then
                         HShift = CSng(Factor * inAsize * TextSize.X)
