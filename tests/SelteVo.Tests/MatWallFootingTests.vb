@@ -91,8 +91,9 @@ Public Class MatWallFootingTests
         T2.ReadFromXML(R, "/" & T2.XMLTag)
         R.CloseFile()
         File.Delete(F)
-        Assert.True(Elevation(T).Areas.Count > 0)
-        Assert.Equal(Elevation(T).Areas.Count, Elevation(T2).Areas.Count)
+        Dim InMat As Integer = Elevation(T).Areas.Count
+        Assert.True(InMat > 0)
+        Assert.Equal(InMat, Elevation(T2).Areas.Count)
     End Sub
 
     ' The footings table counts each type's footings: two of the first type, one of the second.

@@ -19,7 +19,7 @@ Public Class SlabBarTests
 
     ' One callout per design peak: top bars over each support (three along X, two along Y per
     ' strip), one bottom run per strip; each bar line runs along its strip. The view shows its own
-    ' name.
+    ' name, and an edge line on each side of every one of the six strips (12).
     <Theory>
     <InlineData("Slab Rebar Plan - Top Bars", "Top Rebar Plan", 15, 6)>
     <InlineData("Slab Rebar Plan - Bottom Bars", "Bottom Rebar Plan", 6, 3)>
@@ -37,6 +37,8 @@ Public Class SlabBarTests
             If Dy > Dx Then AlongY += 1
         Next
         Assert.Equal(inAlongY, AlongY)
+        Dim L As sLines2D = V.View2D.Lines
+        Assert.Equal(12, Enumerable.Range(1, L.Count).Count(Function(i) L.Item(i).DisplayTag = RCDetViewItems.RebarStripOL.ToString))
     End Sub
 
     ' Every cut through the slab shows bars along it with their callouts, and the bars it cuts
@@ -95,16 +97,6 @@ Public Class SlabBarTests
         Dim Laid As List(Of String) = Ends(M)
         Assert.Equal(21, Laid.Count)
         Assert.Equal(Laid, Ends(M2))
-    End Sub
-
-    ' Both rebar plans outline every one of the six strips, an edge line on each side.
-    <Fact>
-    Public Sub RebarPlansOutlineEveryStrip()
-        DetailNew(Sample("SAFE.csx"))
-        For Each D As String In {"Slab Rebar Plan - Top Bars", "Slab Rebar Plan - Bottom Bars"}
-            Dim L As sLines2D = Views(D).Single().View2D.Lines
-            Assert.Equal(12, Enumerable.Range(1, L.Count).Count(Function(i) L.Item(i).DisplayTag = RCDetViewItems.RebarStripOL.ToString))
-        Next
     End Sub
 
     ' Eight bars at 2 apart in a T: five fill the 10 wide web. The left flange ends 8 from the

@@ -85,12 +85,7 @@ Public Class UnitsTests
         Assert.Equal(66.0, CDbl(text), 9)
         text = "2 parsecs"
         Assert.False(CheckCell(model, text))
-    End Sub
-
-    <Fact>
-    Public Sub FeetAndInchesWithTwoDecimalPointsInTheInchesAreRejected()
-        Dim model = CoreFixture.NewModel()
-        Dim text = "5'6.5"""
+        text = "5'6.5"""
         Assert.True(CheckCell(model, text))
         Assert.Equal(66.5, CDbl(text), 9)
         text = "5'6.5.5"""
