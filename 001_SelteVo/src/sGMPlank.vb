@@ -217,6 +217,7 @@ Public Structure sGMPlank
             WriteMidPlaneToXML(inFile, inTabs + 1)
             .WriteValueLine("Thickness", Thickness, inTabs + 1)
             .WriteValueLine("Material", Material, inTabs + 1)
+            Movement.WriteToXML(inFile, inTabs + 1)
             .WriteNodeEnd("Plank", inTabs)
         End With
     End Function

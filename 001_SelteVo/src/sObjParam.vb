@@ -66,6 +66,7 @@ Public Structure sObjParam
             .WriteValueLine("MinVal", MinVal, inTabs + 1)
             .WriteValueLine("MaxVal", MaxVal, inTabs + 1)
             If IsComputed Then .WriteValueLine("DataSource", "Computed", inTabs + 1)
+            .WriteValueLine("DataType", DataType, inTabs + 1)
             .WriteValueLine("Desc", Desc, inTabs + 1)
             .WriteNodeEnd("ObjParameter", inTabs)
         End With

@@ -116,6 +116,8 @@ Public Structure sObjParams
                     If C > Params.GetUpperBound(0) Then
                         ReDim Preserve Params(C + 100)
                     End If
+                    ' The writer leaves out Editable and Visible when True, so a fresh slot starts at True.
+                    Params(C).Editable = True : Params(C).Visible = True
                     Params(C).ReadFromXML(inFile, inEndTag)
                 ElseIf S = inEndTag Or S = "/" & Me.XMLTag Then
                     ' After trimming, the upper bound equals the number of parameters read.

@@ -238,6 +238,7 @@ Public Structure sPoint2D
             .WriteValueLine("Dia", cApp.DblToStr(Dia), inTabs + 1)
             If DispTag <> "" Then .WriteValueLine("DispTag", DispTag, inTabs + 1)
             If Tag <> "" Then .WriteValueLine("Tag", Tag, inTabs + 1)
+            DrawProps.WriteToXML(inFile, inTabs + 1)
 
             ' The closing tag is always Point2DFull whatever XMLTag is. ReadFromXML accepts that
             ' as an end marker.

@@ -178,6 +178,11 @@ Public Class GeometryTests
         t.Dx = 2 : t.ZOffset = 5 : t.Rz = 30
         Dim dl As New sDimLine2D("12", 0, 0, 4, 0) With {.IDName = "D7", .Tag = "Top"}
         Dim co As New sCallOut2D("4-#5", 2, 3, 4, 1) With {.IDName = "C3", .Tag = "Bars"}
+        ' A point keeps its draw properties, a plank its movement, a parameter its flags and type.
+        Dim pt As New sPoint2D(1, 2) With {.DrawProps = New sDrawProperties(Drawing.Color.Blue, 2.0)}
+        Dim pk As New sGMPlank With {.MidPlane = New sGMAreas(0), .Movement = New sMovement With {.MoveType = "Swing", .MaxVal = 90}}
+        Dim op As New sObjParams(1)
+        op.Params(1) = New sObjParam With {.IDName = "Cover", .Editable = True, .Visible = True, .DataType = "Number"}
         Dim x As New cXMLFile(f, OpenMode.Output)
         x.WriteNodeStart("Shapes", 0)
         ln.WriteToXML(x, 1)
@@ -186,11 +191,13 @@ Public Class GeometryTests
         t.WriteToXML(x, 1)
         dl.WriteToXML(x, 1)
         co.WriteToXML(x, 1)
+        pt.WriteToXML(x, 1) : pk.WriteToXML(x, 1) : op.WriteToXML(x, 1)
         x.WriteNodeEnd("Shapes", 0)
         x.CloseFile()
 
         Dim ln2 As New sLine2D(0, 0, 0, 0), pg2 As New sPolygon2D(0), pgs2 As New sPolygons2D(0)
         Dim t2 As New sTransforms2D(0), dl2 As New sDimLine2D(""), co2 As New sCallOut2D("")
+        Dim pt2 As New sPoint2D(0, 0), pk2 As New sGMPlank, op2 As New sObjParams(0)
         x = New cXMLFile(f, OpenMode.Input)
         While Not x.EOF
             x.ReadNextLine()
@@ -201,6 +208,9 @@ Public Class GeometryTests
                 Case "Transformation" : t2.ReadFromXML(x, "/Transformation")
                 Case "DimLine" : dl2.ReadFromXML(x, "/DimLine")
                 Case "Callout" : co2.ReadFromXML(x, "/Callout")
+                Case "Point2DFull" : pt2.ReadFromXML(x, "/Point2DFull")
+                Case "Plank" : pk2.ReadFromXML(x, "/Plank")
+                Case "ObjParameters" : op2.ReadFromXML(x, "/ObjParameters")
             End Select
         End While
         x.CloseFile()
@@ -215,6 +225,9 @@ Public Class GeometryTests
         Next
         Assert.Equal({2.0, 5.0, 30.0}, {t2.Dx, t2.ZOffset, t2.Rz})
         Assert.Equal({"D7", "Top", "C3", "Bars"}, {dl2.IDName, dl2.Tag, co2.IDName, co2.Tag})
+        Assert.Equal({Drawing.Color.Blue.ToArgb, 2}, {pt2.DrawProps.LineColor.ToArgb, CInt(pt2.DrawProps.LineWidth)})
+        Assert.Equal({"Swing", "90"}, {pk2.Movement.MoveType, pk2.Movement.MaxVal.ToString})
+        Assert.Equal({"True", "True", "Number"}, {op2.Params(1).Editable.ToString, op2.Params(1).Visible.ToString, op2.Params(1).DataType})
     End Sub
 
     ' A file read into a cXMLArray reads back line by line to its last line, then reports its end.
