@@ -103,9 +103,11 @@ Public Structure sSDTendon
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function Duplicate() As sSDTendon
-        ' Assigning Me copies the structure's fields by value, but any reference-type data reached
-        ' through those fields is not deep-copied by this assignment.
+        ' Assigning Me copies the structure's fields by value; the plan and 3D point lists get
+        ' their own copies, so editing the copy's geometry leaves this tendon alone.
         Duplicate = Me
+        Duplicate.CLPlan = CLPlan.Duplicate
+        Duplicate.Curve3D = Curve3D.Duplicate
     End Function
 
     ''' <summary>

@@ -39,6 +39,11 @@ Public Class ModelTests
             Assert.Equal({"T2", "132", "Jack", "Anchor", "3", "7"}, {.IDName, .JackingForce.ToString, .StartType.ToString, .EndType.ToString, .CLPlan.Points.Count.ToString, .Curve3D.Points.Count.ToString})
             Assert.Equal(-7.5, .Curve3D.Points(4).Z)
         End With
+        ' A duplicate's plan and 3D points are its own: editing them leaves the tendon alone.
+        Dim Copy As sSDTendon = sd.Tendons(2).Duplicate
+        Copy.CLPlan.Points.Points(1).X = 1000000.0 : Copy.Curve3D.Points.Points(4).Model.Z = 0
+        Assert.NotEqual(1000000.0, sd.Tendons(2).CLPlan.Points(1).X)
+        Assert.Equal(-7.5, sd.Tendons(2).Curve3D.Points(4).Z)
         ' One slab system, the two edge beams made continuous over their columns, two tendons.
         Assert.Equal({1, 2, 2}, {ObjCount(DetModelTypes.Slabs), ObjCount(DetModelTypes.BeamsRC), ObjCount(DetModelTypes.Tendons)})
         Assert.Equal(6, CType(cAppDet.DetModel(DetModelTypes.Slabs).DetObjects.Item(0), cDetObjSlabRC).SDSlabObject.Columns.Count)
