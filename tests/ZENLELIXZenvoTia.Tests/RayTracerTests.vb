@@ -99,6 +99,16 @@ Public Class RayTracerTests
     End Sub
 
     <Fact>
+    Public Sub RayThroughATransparentCylinderGoesOnStraight()
+        ' The cylinder turns half transparent; with refraction 1 the ray at y = -1.5 passes it unbent and meets the green wall.
+        Dim scene = MakeScene()
+        Dim glass As New RT.SolidMaterial(New RT.Color(1, 0, 0), 0, 0.5, 0)
+        scene.Shapes(0).Material = glass
+        Dim c = New RT.RayTracer(RT.AntiAliasing.None, True, True, False, False, True).CalculateColor(New RT.Ray(New RT.Vector(10, -1.5, 0), New RT.Vector(-1, 0, 0)), scene)
+        Assert.True(c.g > 0.2 AndAlso c.b < 0.01, c.ToString())
+    End Sub
+
+    <Fact>
     Public Sub QuadWithTwoEqualCornersIsHitAsATriangle()
         Dim scene = MakeScene()
         Dim green As New RT.SolidMaterial(New RT.Color(0, 1, 0), 0, 0, 0)

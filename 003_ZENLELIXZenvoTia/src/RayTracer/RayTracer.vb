@@ -1156,11 +1156,13 @@ Public Class RayTracer
         Dim mynent As Double = N.Dot(V)
         Dim k As Double = 1 - refraction*refraction*(1 - mynent*mynent)
 
-        If (k < 0) Then
+        If (k >= 0) Then
             k = Sqrt(k)
         End If
 
-        Dim R1 As Vector = (N*(refraction*mynent - k) - V*refraction)*-1
+        ' The root takes the sign of N.V, so N may face toward or away from the ray; with refraction 1
+        ' the ray goes on unbent either way.
+        Dim R1 As Vector = (N*(refraction*mynent - Sign(mynent)*k) - V*refraction)*-1
         R1.Normalize()
         Return New Ray(P, R1)
     End Function
