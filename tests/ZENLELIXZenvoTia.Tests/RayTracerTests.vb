@@ -56,11 +56,14 @@ Public Class RayTracerTests
 
     <Fact>
     Public Sub Camera3ParallelPathDrawsThePictureAndStopsOnCancel()
-        Dim tracer As New RT.RayTracer(RT.AntiAliasing.Quick, True, True, True, True, True)
-        Using bmp As New Bitmap(W, W), g = Graphics.FromImage(bmp)
-            tracer.RayTraceSceneForCamera3(g, New Rectangle(0, 0, W, W), MakeScene(), bmp, True, New CancellationTokenSource())
-            AssertPicture(bmp)
-        End Using
+        Dim tracer As RT.RayTracer
+        For Each aa In {RT.AntiAliasing.Quick, RT.AntiAliasing.None}
+            tracer = New RT.RayTracer(aa, True, True, True, True, True)
+            Using bmp As New Bitmap(W, W), g = Graphics.FromImage(bmp)
+                tracer.RayTraceSceneForCamera3(g, New Rectangle(0, 0, W, W), MakeScene(), bmp, True, New CancellationTokenSource())
+                AssertPicture(bmp)
+            End Using
+        Next
 
         tracer = New RT.RayTracer(RT.AntiAliasing.Quick, True, True, True, True, True)
         Dim cts As New CancellationTokenSource()

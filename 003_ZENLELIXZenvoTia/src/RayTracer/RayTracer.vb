@@ -391,14 +391,14 @@ Public Class RayTracer
                              End Sub)
 
                 ' First-pass preview: each cell is drawn blended halfway with Color(1, 1, 1). When
-                ' AntiAliasing is None, this preview is the final image.
+                ' AntiAliasing is None, no second pass follows, so the cells are drawn as traced.
                 Dim border As Color = New Color(1, 1, 1)
 
                 'copy Image
                 For y As Integer = 0 To tmpviewport.Height + 1
                     For x As Integer = 0 To tmpviewport.Width + 1
                         If ((x > 1) And (y > 1)) Then
-                            Dim blended As Color = buffer(x - 1, y - 1).Blend(border, 0.5)
+                            Dim blended As Color = If(AntiAliasing = AntiAliasing.None, buffer(x - 1, y - 1), buffer(x - 1, y - 1).Blend(border, 0.5))
                             If Not (blended Is Nothing) Then
                                 Try
                                     bmp2.SetPixel(x - 2, y - 2, blended.ToArgb())
