@@ -462,8 +462,8 @@ Public Class PlaneQuad
         ' The plane goes through pt1, pt2 and pt3 as chosen above.
         Me.FindPlaneEquation(pt1.x, pt1.y, pt1.z, pt2.x, pt2.y, pt2.z, pt3.x, pt3.y, pt3.z, outx, outy, outz, outd)
 
-        ' FindPlaneEquation gives a, b, c, d of ax+by+cz+d=0 through p1, p2, p3. Position keeps
-        ' (a, b, c) and D keeps d, as ToString prints them.
+        ' FindPlaneEquation gives a, b, c, d of ax+by+cz+d=0 through those three points. Position
+        ' keeps (a, b, c) and D keeps d, as ToString prints them.
         Position = New Vector(outx, outy, outz)
         D = outd
 
