@@ -4,7 +4,7 @@ Imports ZENLELIX.ZenvoTia.QuickAnalysis
 
 Public Class QuickAnalysisTests
     ' A w x h rectangle in nx x ny cells, counter-clockwise quads or each quad split in two triangles (node 4 = 0).
-    Private Shared Function TorsionOfRectangle(w As Double, h As Double, nx As Integer, ny As Integer, triangles As Boolean) As Double
+    Private Shared Function TorsionOfRectangle(w As Double, h As Double, nx As Integer, ny As Integer, triangles As Boolean, Optional ByRef stress(,) As Double = Nothing) As Double
         Dim nNode = (nx + 1) * (ny + 1), nElem = nx * ny * If(triangles, 2, 1)
         Dim x(nNode) As Double, y(nNode) As Double, node(nElem, 4) As Integer, g(nElem) As Double
         For j = 0 To ny
@@ -26,15 +26,21 @@ Public Class QuickAnalysisTests
             Next
         Next
         For e = 1 To nElem : g(e) = 1.0 : Next
-        Return cJConst.Calculate(nNode, nElem, x, y, node, g)
+        If stress IsNot Nothing Then ReDim stress(nNode, 3)
+        Return cJConst.Calculate(nNode, nElem, x, y, node, g, stress)
     End Function
 
     <Theory>
     <InlineData(1.0, 1.0, False, 0.1406)>
     <InlineData(1.0, 1.0, True, 0.1406)>
     Public Sub TorsionConstantOfRectangleIsSaintVenants(w As Double, h As Double, triangles As Boolean, expected As Double)
-        Dim j = TorsionOfRectangle(w, h, CInt(20 * w), 20, triangles)
+        Dim stress(0, 0) As Double
+        Dim j = TorsionOfRectangle(w, h, CInt(20 * w), 20, triangles, stress)
         Assert.InRange(j, expected * 0.99, expected * 1.01)
+        ' The peak shear, 0.675 G a at the middle of a side (node 11), averaged from the Gauss points
+        ' next to each node; row 0 is no node.
+        Assert.InRange(stress(11, 3), 0.635, 0.675)
+        Assert.Equal(0.0, stress(0, 0))
     End Sub
 
     <Fact>

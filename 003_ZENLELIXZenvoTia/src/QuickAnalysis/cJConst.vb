@@ -479,8 +479,10 @@ Public Class cJConst
         Dim rt3 As Double = 1 / Sqrt(3)
         Dim ss As Double, tt As Double, nodalBendingForce(,) As Double
         Dim DXXX, DYYY, XSJ As Double, i, j As Integer
-        Static s1() As Double = {0, rt3, -rt3, -rt3, rt3}
-        Static t1() As Double = {0, rt3, rt3, -rt3, -rt3}
+        ' Gauss point i is the one nearest the element's i-th corner, (-,-), (+,-), (+,+), (-,+) as in Shape.
+        Static s1() As Double = {0, -rt3, rt3, rt3, -rt3}
+        Static t1() As Double = {0, -rt3, -rt3, rt3, rt3}
+        Dim iJoint As Integer
         Dim dxdr, dxds, GJ, tau_x, tau_y, tau As Double
 
         ReDim nodalBendingForce(3, 4)
@@ -510,12 +512,15 @@ Public Class cJConst
                 tau_x = modG * dxdr
                 tau_y = modG * dxds
                 tau = Sqrt(tau_x ^ 2 + tau_y ^ 2)
+                ' A triangle's collapsed corner 4 (node 0) is its node 3.
+                iJoint = Plate(ElemNumber, i)
+                If iJoint = 0 Then iJoint = Plate(ElemNumber, 3)
                 '--- Track the number of elements sharing a joint (the averaging is done in "Calculate")
-                stress(Plate(ElemNumber, i), 0) = stress(Plate(ElemNumber, i), 0) + 1
+                stress(iJoint, 0) = stress(iJoint, 0) + 1
                 '--- Tally the stress
-                stress(Plate(ElemNumber, i), 1) = stress(Plate(ElemNumber, i), 1) + tau_x
-                stress(Plate(ElemNumber, i), 2) = stress(Plate(ElemNumber, i), 2) + tau_y
-                stress(Plate(ElemNumber, i), 3) = stress(Plate(ElemNumber, i), 3) + tau
+                stress(iJoint, 1) = stress(iJoint, 1) + tau_x
+                stress(iJoint, 2) = stress(iJoint, 2) + tau_y
+                stress(iJoint, 3) = stress(iJoint, 3) + tau
             Next i
         End If
 #End Region
