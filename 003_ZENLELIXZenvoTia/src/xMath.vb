@@ -2560,7 +2560,7 @@ NextJ:
 		Return (True)       'Success
 	End Function
 	'************************************************************************************************
-	Public Shared Function MatTrans(ByVal A(,) As Double, ByVal B(,) As Double) As Boolean
+	Public Shared Function MatTrans(ByRef A(,) As Double, ByVal B(,) As Double) As Boolean
 		Dim j As Integer, i As Integer
 
 		ReDim A(B.GetLength(1) - 1, B.GetLength(0) - 1) 'Transpose check

@@ -141,12 +141,15 @@ Public Class SectionPropsTests
     End Sub
 
     <Fact>
-    Public Sub PackedSymmetricMatrixExpandsBackAndOneOfThreeGivesThreeCombinations()
+    Public Sub PackedSymmetricMatrixExpandsBackARowTransposesToAColumnAndOneOfThreeGivesThreeCombinations()
         Dim a = {{1.0, 2.0}, {2.0, 3.0}}, b() As Double = Nothing, back(1, 1) As Double
         Assert.True(xMath.MatCondenseToColumns(a, b))
         Assert.Equal({1.0, 2.0, 3.0}, b)
         Assert.True(xMath.MatExpandfromColumns(b, back, 2))
         Assert.Equal(a, back)
+        Dim t(,) As Double = Nothing
+        Assert.True(xMath.MatTrans(t, {{1.0, 2.0, 3.0}}))
+        Assert.Equal({{1.0}, {2.0}, {3.0}}, t)
         Dim c(,) As Boolean = Nothing, nc As Integer
         xMath.GetCombinations(c, nc, 1, 3)
         Assert.Equal(3, nc)
