@@ -482,6 +482,8 @@ Partial Public Class cDisplayUnit
             xApplication.DisplayUnitSettings.IgnoreCurrentTableControl = True
             If xApplication.ObjectModel IsNot Nothing Then
                 NewValue = Value / xApplication.ObjectModel.CurrentDisplayUnitSet.Item(MyUnitsType).ConversionFactor
+                ' FormatNum's temperature step is undone the same way.
+                If MyUnitsType = eType.TempAbsolute Then NewValue = ConvertAbsTempUnits(NewValue, xApplication.ObjectModel.CurrentDisplayUnitSet.Item(MyUnitsType).Temperature, xApplication.ObjectModel.DatabaseUnits.Temperature)
             Else
                 ' Static will do the "New" on allocation.
                 Static displayUnits As New cDisplayUnitSet()
@@ -515,6 +517,8 @@ Partial Public Class cDisplayUnit
 
             If xApplication.ObjectModel IsNot Nothing Then
                 newValue = Value * xApplication.ObjectModel.CurrentDisplayUnitSet.Item(MyUnitsType).ConversionFactor
+                ' Absolute temperature is then converted from database to display units, as in FormatNum.
+                If MyUnitsType = eType.TempAbsolute Then newValue = ConvertAbsTempUnits(newValue, xApplication.ObjectModel.DatabaseUnits.Temperature, xApplication.ObjectModel.CurrentDisplayUnitSet.Item(MyUnitsType).Temperature)
             Else
                 ' Static will do the "New" on allocation.
                 Static displayUnits As New cDisplayUnitSet()

@@ -193,7 +193,7 @@ Public Class UnitsTests
     End Sub
 
     <Fact>
-    Public Sub NonlinearDampingShownUnformattedIsConvertedLikeTheFormattedValue()
+    Public Sub NonlinearDampingAndTemperatureShownUnformattedAreConvertedLikeTheFormattedValue()
         Dim model = CoreFixture.NewModel()
         xApplication.DisplayUnitSettings.NLDampCExp = 1
         Dim damp = model.CurrentDisplayUnitSet(cDisplayUnit.eType.DampNLTrans)
@@ -203,6 +203,10 @@ Public Class UnitsTests
         Assert.Equal("175.127", CStr(cDisplayUnit.FormatNum(1000.0, cDisplayUnit.eType.DampNLTrans)).Trim())
         Assert.Equal(175.127, CDbl(cDisplayUnit.GetDisplayValueWithNoFormatting(1000.0, cDisplayUnit.eType.DampNLTrans)), 3)
         Assert.Equal("1000", cDisplayUnit.GetDisplayValueWithNoConversion(1000.0, cDisplayUnit.eType.DampNLTrans))
+        model.CurrentDisplayUnitSet(cDisplayUnit.eType.TempAbsolute).Temperature = cUnits.eTemperature.C
+        ' 212 F is shown as 100 C, formatted or not; shown with no conversion it stays 212.
+        Assert.Equal(100.0, CDbl(cDisplayUnit.GetDisplayValueWithNoFormatting(212.0, cDisplayUnit.eType.TempAbsolute)), 9)
+        Assert.Equal("212", cDisplayUnit.GetDisplayValueWithNoConversion(212.0, cDisplayUnit.eType.TempAbsolute))
         CoreFixture.NewModel() ' a fresh application puts the exponent back to 0
     End Sub
 End Class
