@@ -525,14 +525,14 @@ Public Module TableLateBinding
             CommandText.Append(MyDataTable.Columns(iDataCol).ColumnName)
             CommandText.Append("] ")
 
-            ' Integer maps to INTEGER and Double to DOUBLE. Every other column type becomes text
-            ' of at most 100 characters.
+            ' Integer maps to INTEGER and Double to DOUBLE. Every other column type becomes memo,
+            ' so text of any length fits.
             If MyDataTable.Columns(iDataCol).DataType Is GetType(Integer) Then    '  or define long
                 CommandText.Append("INTEGER")
             ElseIf MyDataTable.Columns(iDataCol).DataType Is GetType(Double) Then
                 CommandText.Append("DOUBLE")
             Else
-                CommandText.Append("TEXT(100)")
+                CommandText.Append("MEMO")
             End If
         Next
 

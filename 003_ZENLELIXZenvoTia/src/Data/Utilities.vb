@@ -640,8 +640,8 @@ Public NotInheritable Class Utilities
             ElseIf tableData.Columns(i).DataType Is GetType(Double) Then
                 createSQL.Append("DOUBLE")
             Else
-                ' Types other than Integer and Double become text columns of up to 100 characters.
-                createSQL.Append("TEXT(100)")
+                ' Types other than Integer and Double become memo columns, so text of any length fits.
+                createSQL.Append("MEMO")
             End If
         Next
         createSQL.Append(")")
