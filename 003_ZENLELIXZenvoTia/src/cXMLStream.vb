@@ -121,8 +121,8 @@ Public Class cXMLStream
         Public Overrides Sub Read(ByVal itemTag As String, ByRef value As String)
             value = m_Reader.ReadElementContentAsString
             m_Reader.MoveToContent()
-            ' A string equal to NothingObject is read back as Nothing.
-            If value.CompareTo(NothingObject) = 0 Then
+            ' A string equal to NothingString (written for a Nothing string) is read back as Nothing.
+            If value.CompareTo(NothingString) = 0 Then
                 value = Nothing
             End If
         End Sub
@@ -263,7 +263,7 @@ Public Class cXMLStream
         End Sub
 
         Public Overrides Sub Write(ByVal itemTag As String, ByVal value As String)
-            m_Writer.WriteElementString(itemTag, value)
+            m_Writer.WriteElementString(itemTag, If(value, NothingString))
         End Sub
 
         Public Overrides Sub Write(ByVal itemTag As String, ByVal value As Char)

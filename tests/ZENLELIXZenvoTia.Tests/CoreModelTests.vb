@@ -236,6 +236,24 @@ Public Class CoreStreamTests
     End Sub
 
     <Fact>
+    Public Sub XmlStreamRoundTripOfANothingStringAndANothingObject()
+        CoreFixture.NewModel()
+        Dim writer As New cXMLStream.cWriter()
+        writer.WriteStart("values")
+        writer.Write("s", CStr(Nothing))
+        writer.Write("o", CType(Nothing, cModelBase))
+        writer.WriteEnd()
+        writer.Close()
+        Dim reader As New cXMLStream.cReader(writer.Data)
+        Dim s As String = "", o As New cAssignSet
+        reader.ReadStart()
+        reader.Read("s", s)
+        reader.Read("o", o)
+        Assert.Null(s)
+        Assert.Null(o)
+    End Sub
+
+    <Fact>
     Public Sub XmlStreamRoundTripOfNumbersUnderACommaCultureAndANullableByte()
         Dim saved = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
