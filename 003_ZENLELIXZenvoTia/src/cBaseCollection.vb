@@ -219,8 +219,8 @@ End Property
       Return Me.Item(n)
     End Get
     Set(value As cModelBase)
-      ' A value that is not a T becomes Nothing, so the slot is cleared rather than rejected.
-      Me.Item(n) = TryCast(value, T)
+      ' A value that is not a T throws an InvalidCastException, and the slot keeps its item.
+      Me.Item(n) = DirectCast(value, T)
     End Set
   End Property
 #End Region 'Access to base functions via IBaseCollection

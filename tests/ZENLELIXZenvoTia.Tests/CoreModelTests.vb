@@ -164,6 +164,9 @@ Public Class CoreModelTests
         ' The replaced object changes again, and the type list survives a language change.
         changer.SetCurrentType("Host Error")
         Assert.IsType(Of cHostError)(model.Messages(0))
+        ' A value that is not a cMessage, set through the collection interface, is refused.
+        Assert.Throws(Of InvalidCastException)(Sub() DirectCast(model.Messages, IBaseCollection)(0) = New cAssignSet())
+        Assert.IsType(Of cHostError)(model.Messages(0))
         xApplication.ChangeLangauge()
         Assert.Equal({"Host Error", "Host Warning"}, changer.GetDescriptionList())
     End Sub
