@@ -716,10 +716,9 @@ using System.Drawing.Drawing2D;
                         // Double
                         try
                         {
-                            // Conversion.Val reads leading numeric characters and returns 0 for
-                            // non-numeric text, so "12abc" is 12 and "abc" is checked as 0 against
-                            // the range.
-                            double Val2 = Conversion.Val(inVal);
+                            // double.Parse rejects non-numeric text, such as "abc" or "12abc",
+                            // which falls to the numerical error message.
+                            double Val2 = double.Parse(inVal);
                             // Bounds are inclusive; only values strictly outside fail.
                             if (Val2 < inMinVal | Val2 > inMaxVal)
                             {

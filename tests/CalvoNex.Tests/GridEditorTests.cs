@@ -168,6 +168,7 @@ namespace CalvoNex.Tests
         [Theory]
         [InlineData(1, "", "Some value must be sepecified.")]
         [InlineData(1, "100", null)]
+        [InlineData(1, "abc", "A numerical value is required.")]
         [InlineData(2, "500", null)]
         public void LimitRule_OpensValidatorOnlyForEntriesOutsideTheColumnLimits(int col, string text, string message)
         {
