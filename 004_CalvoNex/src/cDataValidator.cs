@@ -178,6 +178,7 @@ namespace CalvoNex
             {
                 var withBlock = myCmbList;
                 withBlock.Visible = false;
+                withBlock.DropDownClosed += myCmbList_DropDownClosed;
             }
 
             myLblCancel = new Label();
@@ -445,6 +446,15 @@ namespace CalvoNex
                 lCell.Value = inVal;
             };
             lCell.DataGridView.CellEndEdit += lEndEdit;
+        }
+
+        /// <summary>
+        /// Closing the list puts the item it shows in the cell, as the grid's own list does.
+        /// </summary>
+        private void myCmbList_DropDownClosed(object sender, System.EventArgs e)
+        {
+            myForm.Close();
+            UseValue(myCmbList.SelectedItem);
         }
 
         private void myCancel_Click(object sender, System.EventArgs e)

@@ -165,6 +165,24 @@ namespace CalvoNex.Tests
             Assert.Equal("20", grid[0, 1]);
         }
 
+        [Fact]
+        public void ValidatorList_ClosingTheListPutsItsChoiceInTheCell()
+        {
+            var grid = Host();
+            grid.ColumnCount = 2;
+            grid.RowCount = 2;
+            grid[0, 1] = "250";
+
+            WithPopups(() => new cDataValidator().InitializeDisplay(grid.Rows[0].Cells[1], "Out of range", null, null, new object[] { "10", "20" }), popup =>
+            {
+                var list = popup.Controls.OfType<ComboBox>().Single();
+                list.SelectedIndex = 1;
+                CallProtected(list, "OnDropDownClosed", EventArgs.Empty);
+            });
+
+            Assert.Equal("20", grid[0, 1]);
+        }
+
         [Theory]
         [InlineData(1, "", "Some value must be sepecified.")]
         [InlineData(1, "100", null)]
