@@ -468,6 +468,7 @@ Public Structure sEDColumnRC
         dBD3 = 1.25 'the hook back length
         dDB3 = 2.5
         dUTieMax = 60 'the distance where U tie is used
+        dMinSp = 3.0# 'the bar spacing up to which no cross tie is needed
         aSH = New sRebarShape(sDesig, dDia)
         aSH.MakeTieRect45End(aR2D.Width, aR2D.Height, dDB3, dBD3)
         AddTieBar(aSH, 0, 0, 0)

@@ -62,6 +62,15 @@ Public Class DrawingSetTests
         Assert.Equal({8, 10}, {V.Items(1).Points.Count, V.Items(2).Points.Count})
     End Sub
 
+    ' The columns with seven bars along Y (2.67 in apart, within the 3 in that needs no cross tie)
+    ' and three along X get the outer tie and one cross tie along X only.
+    <Fact>
+    Public Sub ColumnBarsWithinTheMinimumSpacingGetNoCrossTie()
+        Run("ETABS.csx", Function(t) t.Replace("<BarsAlongY>3-#8</BarsAlongY>", "<BarsAlongY>7-#8</BarsAlongY>"))
+        Dim C As cDetObjColumnStackRC = cAppDet.DetModel(DetModelTypes.ColumnsRC).DetObjects.Item(0)
+        Assert.All(Enumerable.Range(1, C.SDColumnObject.Columns.Count), Sub(i) Assert.Equal(2, C.SDColumnObject.Columns.Item(i).GetTiePlines().Count))
+    End Sub
+
     ' A mat beside the slab: the slab's opening changes the slab plan, and the mat plan is the same
     ' with or without it.
     <Fact>
