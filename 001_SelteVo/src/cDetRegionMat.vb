@@ -191,7 +191,8 @@ Public Class cDetRegionMat
         Return myView
     End Function
     Public Overrides Function GetAstProfileData(inIsTop As Boolean) As sSDAstProfile
-        Return myDR.TopProf
+        If inIsTop Then Return myDR.TopProf
+        Return myDR.BotProf
     End Function
     Private Function AddRebearRegionsToPlanView(ByVal inView As cDetBaseView) As sView2D
         Dim myView As New sView2D("Test")
