@@ -27,20 +27,21 @@ Public Class cDetailedProject
     End Function
 
     ''' <summary>
-    ''' The function has no Return, so callers get the default value whether or not the file was
-    ''' written.
+    ''' OK when the file was written, NotOK when it could not be opened.
     ''' </summary>
     Public Function SaveToXML(ByVal inFile As String, ByVal inTag As String) As FunctionResponse
         Dim myXML As cXMLFile = New cXMLFile(inFile, OpenMode.Output)
         ' A non-empty inTag replaces XMLTag on this object for later saves as well.
         If inTag <> "" Then XMLTag = inTag
 
-        ' If the file did not open, nothing is written and no error is raised.
+        ' If the file did not open, nothing is written and NotOK is returned.
         If myXML.IsFileOpen Then
             myXML.WriteHeaderLine("SAFEDetailer-" & Application.ProductVersion & " (" & Application.CompanyName & ")")
             WriteToXML(myXML, 0)
             myXML.CloseFile()
+            Return FunctionResponse.OK
         End If
+        Return FunctionResponse.NotOK
     End Function
 
     Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean

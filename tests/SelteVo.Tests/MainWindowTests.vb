@@ -99,6 +99,8 @@ Public Class MainWindowTests
         Dim caps As List(Of String) = Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i).Caption).ToList()
         Dim views As Integer = Enumerable.Range(0, cAppDet.Drawings.Count).Sum(Function(i) cAppDet.Drawings(i).GrViews.Count)
         Dim f As String = Path.Combine(Path.GetTempPath(), "sv_proj_" & Guid.NewGuid().ToString("N") & ".xml")
+        ' A project saved into a folder that does not exist says it was not written.
+        Assert.Equal(FunctionResponse.NotOK, New cDetailedProject().SaveToXML(Path.Combine(f, "p.xml"), ""))
         Using w As New fDetMain
             Assert.Equal(FunctionResponse.OK, w.SaveDetailing(f))
             cAppDet.Drawings.Clear()
