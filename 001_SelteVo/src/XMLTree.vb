@@ -606,9 +606,11 @@ Public Structure sXMLChange
     ''' <summary>
     ''' The change file is a random-access file holding the base model text, then a count N, then N
     ''' change texts at 1..N. All of them are read and written in sequence with variable-length
-    ''' strings.
+    ''' strings, one a record of RecLen bytes, the most a string's 2-byte length can reach, so a
+    ''' text of up to RecLen - 2 bytes fits.
     ''' </summary>
     Public Function UppdateChangeFile(ByVal inChangeFile As String, ByVal inNewFile As String) As FunctionResponse
+        Const RecLen As Integer = 32767
         Dim fastA As Integer = FreeFile()
         Dim iFound As Integer = 0
         Dim FastAUsed As Boolean = False
@@ -616,7 +618,7 @@ Public Structure sXMLChange
         ' If the change file is missing or empty, no diff is made and the entry recorded for this
         ' run is a single space. A change file that holds data but cannot be read is an error.
         Try
-            FileOpen(fastA, inChangeFile, OpenMode.Random)
+            FileOpen(fastA, inChangeFile, OpenMode.Random, , , RecLen)
             FileGet(fastA, BaseModel, -1, False)
             FileGet(fastA, iFound) : ReDim Changes(iFound)
             For i As Integer = 1 To iFound : FileGet(fastA, Changes(i), -1, False) : Next
@@ -661,7 +663,7 @@ Public Structure sXMLChange
         ' write everything back to the change file
         Dim aFree As Integer = FreeFile()
         ' The whole change file is rewritten from the start with the updated base, count and list.
-        FileOpen(aFree, inChangeFile, OpenMode.Random)
+        FileOpen(aFree, inChangeFile, OpenMode.Random, , , RecLen)
         Try
             FilePut(aFree, BaseModel, -1, False)
             FilePut(aFree, iFound)

@@ -51,6 +51,20 @@ Public Class PreviousDetailingTests
         Next
     End Sub
 
+    ' The change history beside a model (its base text longer than a default record): the second
+    ' run reads back what the first stored and adds its own entry.
+    <Fact>
+    Public Sub ChangeHistoryIsStoredAndReadBack()
+        Dim m As String = SampleCopy("ETABS.csx")
+        Activate(m)
+        Dim ch As sXMLChange
+        ch.UppdateChangeFile(Path.ChangeExtension(m, ".csdc"), m)
+        ch.UppdateChangeFile(Path.ChangeExtension(m, ".csdc"), m)
+        Assert.Equal(2, ch.Changes.GetUpperBound(0))
+        Assert.Equal(" ", ch.Changes(1))
+        Assert.StartsWith("<ETABSDetailingModel>", ch.Changes(2))
+    End Sub
+
     ' A host that loads the detailer as a library in a new process gets what the program's start
     ' gives: the detailed model, its drawing set with the schedules, and the full return file on
     ' closing; whether it hands over its activation and its model in memory, or its model file.
