@@ -120,8 +120,11 @@ Public Structure sViewOptions
         Dim vstr() As String = New String() {"General", "GridLines", "DimLines", "ConcreteEdges", "ConcreteSection", "CenterLines",
                                              "HiddenLines1", "SubText", "Rebars", "RebarCalls", "Tendons"}
         Dim vclr() As String = New String() {"1", "9", "7", "3", "4", "7", "9", "5", "1", "21", "11"}
-        Layers = New sSelectableList(vstr)
-        LayerColors = vclr
+        ' The items' layers stay; those named here take their colour from this list.
+        For i As Integer = 1 To layerCnt
+            Dim k As Integer = Array.IndexOf(vstr, Layers(i).Value)
+            If k >= 0 Then LayerColors(i) = vclr(k)
+        Next
 
         Return Layers
 

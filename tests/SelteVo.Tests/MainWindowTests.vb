@@ -26,6 +26,12 @@ Public Class MainWindowTests
         Assert.Equal(" ZENLELIXDetailer", cap)
         Assert.Equal({"Sheet1"}, items)
         Assert.Same(cAppDet.Drawings(0), model)
+        ' The view options' layer list holds the layers their items draw on (Text among them), the
+        ' standard ones with their colours (Tendons 11).
+        With cApp.ViewOptions
+            Assert.Contains(.Layers.Items, Function(l) l.Value = "Text")
+            Assert.Equal("11", .LayerColors(Array.FindIndex(.Layers.Items, Function(l) l.Value = "Tendons")))
+        End With
     End Sub
 
     Private Shared Function Field(ByVal inObj As Object, ByVal inName As String) As Object
