@@ -34,6 +34,8 @@ Public Structure sTableRow
                     ' name is not a VerAlignTypes member.
                     Align = CType([Enum].Parse(GetType(VerAlignTypes), cXMLFile.FindStrAttrFromPairList(AttrList, "Align", "FullAuto")), VerAlignTypes)
                     Filled = cXMLFile.FindBoolAttrFromPairList(AttrList, "Filled", False)
+                    FillColor = cXMLFile.FindRGBAttrFromPairList(AttrList, "FillColor", FillColor)
+                    Transparancy = cXMLFile.FindIntAttrFromPairList(AttrList, "Transparency", 0)
                     NoLine = cXMLFile.FindBoolAttrFromPairList(AttrList, "NoLine", False)
 
                 Case "Caption"
@@ -72,6 +74,8 @@ Public Structure sTableCol
                     ' As with rows, an Align name outside HorAlignTypes throws.
                     Align = CType([Enum].Parse(GetType(HorAlignTypes), cXMLFile.FindStrAttrFromPairList(AttrList, "Align", "FullAuto")), HorAlignTypes)
                     Filled = cXMLFile.FindBoolAttrFromPairList(AttrList, "Filled", False)
+                    FillColor = cXMLFile.FindRGBAttrFromPairList(AttrList, "FillColor", FillColor)
+                    Transparancy = cXMLFile.FindIntAttrFromPairList(AttrList, "Transparency", 0)
                     NoLine = cXMLFile.FindBoolAttrFromPairList(AttrList, "NoLine", False)
 
                 Case "Caption"

@@ -1617,6 +1617,8 @@ ErrorHandler:
                         "Width", DblToStr(Cols(iCol).Width),
                         "Align", Cols(iCol).Align.ToString,
                         "Filled", Cols(iCol).Filled.ToString,
+                        "FillColor", cApp.ColorARGBToStr(Cols(iCol).FillColor),
+                        "Transparency", Cols(iCol).Transparancy,
                         "NoLine", Cols(iCol).NoLine.ToString
                         )
             inFile.WriteNodeEnd("TableColumn", inTabs + 2)
@@ -1630,6 +1632,8 @@ ErrorHandler:
                         "Height", DblToStr(Rows(iRow).Height),
                         "Align", Rows(iRow).Align.ToString,
                         "Filled", Rows(iRow).Filled.ToString,
+                        "FillColor", cApp.ColorARGBToStr(Rows(iRow).FillColor),
+                        "Transparency", Rows(iRow).Transparancy,
                 "NoLine", Rows(iRow).NoLine.ToString
                         )
             inFile.WriteNodeEnd("TableRow", inTabs + 2)

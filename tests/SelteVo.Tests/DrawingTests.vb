@@ -229,6 +229,27 @@ Public Class DrawingTests
         Assert.Equal("7-#5", T.CellText(2, 2))
     End Sub
 
+    ' A filled row and a filled column saved with the table keep their fill colour and transparency.
+    <Fact>
+    Public Sub TableFillColourAndTransparencyComeBackFromTheFile()
+        Dim T As New sTextTable(0, 0, 4, 2, 2, 2)
+        T.SetRowFormat(1, Color.Black, Color.FromArgb(100, 200, 200, 200), 9.0, True, False, VerAlignTypes.Mid, True, 40)
+        T.SetColumnFormat(2, Color.Black, Color.Yellow, 8.0, False, False, HorAlignTypes.Left, True, 60)
+        Dim F As String = Path.Combine(Path.GetTempPath(), "sv_" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim X As New cXMLFile(F, OpenMode.Output)
+        T.WriteToXML(X, 0)
+        X.CloseFile()
+        X = New cXMLFile(F, OpenMode.Input)
+        X.ReadNextLine()
+        Dim R As sTextTable
+        R.ReadFromXML(X, "/TextTable")
+        X.CloseFile()
+        File.Delete(F)
+        Assert.Equal({Color.FromArgb(100, 200, 200, 200).ToArgb, Color.Yellow.ToArgb}, {R.Rows(1).FillColor.ToArgb, R.Cols(2).FillColor.ToArgb})
+        Assert.Equal({40, 60}, {R.Rows(1).Transparancy, R.Cols(2).Transparancy})
+        Assert.True(R.Rows(1).Filled And R.Cols(2).Filled)
+    End Sub
+
     ' A symbol and a section cut saved with a view's notes come back with their pen and text, so
     ' they are drawn again.
     <Fact>
